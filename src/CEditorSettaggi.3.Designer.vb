@@ -1,0 +1,4 @@
+Partial Class CEditorSettaggi
+    Inherits System.Windows.Forms.UserControl
+
+End Class
