@@ -1,21 +1,21 @@
-' Stand-in for the Jet OLE DB provider: turns the Jet SQL this program sends into SQLite's, runs it through
-' Mono.Data.Sqlite and types the result columns by their declared type, as Jet does.
+' Stand-in for the Jet OLE DB provider: turns the Jet SQL forms this program sends (only those) into SQLite's,
+' runs them through Mono.Data.Sqlite and types the result columns by their declared type, as Jet does.
 Imports System.Globalization
 Imports Mono.Data.Sqlite
 
 Namespace Global.System.Data.OleDb
 
-    Friend Module JetSql
-        ' A CREATE TABLE [x] with no columns gets this column; it is hidden and dropped at the first ADD.
+    Friend NotInheritable Class JetSql
+        ' (A class, not a Module, so nothing here is promoted into the namespace.) A CREATE TABLE [x] with no columns gets this column; it is hidden and dropped at the first ADD.
         Friend Const Segnaposto As String = "zz_jet_vuota"
-        Private _registrate As Boolean
+        Private Shared _registrate As Boolean
 
-        Friend Function Messaggio(ex As Exception) As String
+        Friend Shared Function Messaggio(ex As Exception) As String
             Return ex.Message.Replace("SQLite error", "").Trim()
         End Function
 
         ' Declared SQL type -> .NET type (Nothing when the column is an expression).
-        Friend Function TipoDichiarato(d As String) As Type
+        Friend Shared Function TipoDichiarato(d As String) As Type
             d = If(d, "").ToUpperInvariant()
             If d = "" Then Return Nothing
             If d.Contains("CHAR") OrElse d.Contains("TEXT") OrElse d.Contains("MEMO") Then Return GetType(String)
@@ -28,7 +28,7 @@ Namespace Global.System.Data.OleDb
             Return GetType(String)
         End Function
 
-        Friend Function CodiceJet(t As Type) As Integer
+        Friend Shared Function CodiceJet(t As Type) As Integer
             If t Is GetType(Integer) Then Return 3
             If t Is GetType(Double) Then Return 5
             If t Is GetType(Single) Then Return 4
@@ -38,7 +38,7 @@ Namespace Global.System.Data.OleDb
             Return 130
         End Function
 
-        Private Function Converti(v As Object, t As Type) As Object
+        Private Shared Function Converti(v As Object, t As Type) As Object
             If v Is Nothing OrElse IsDBNull(v) OrElse v.GetType() Is t Then Return If(v, DBNull.Value)
             Try
                 If t Is GetType(DateTime) Then Return DateTime.Parse(v.ToString(), CultureInfo.InvariantCulture)
@@ -50,7 +50,7 @@ Namespace Global.System.Data.OleDb
             End Try
         End Function
 
-        Private Function Parametro(v As Object) As Object
+        Private Shared Function Parametro(v As Object) As Object
             If v Is Nothing Then Return DBNull.Value
             If TypeOf v Is DateTime Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
             If TypeOf v Is Boolean OrElse TypeOf v Is [Enum] Then Return CInt(v)
@@ -58,7 +58,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         ' Runs the command; fills dt (columns added when missing) and returns the rows changed (-1 after a SELECT).
-        Friend Function Esegui(cmd As OleDbCommand, dt As DataTable, chiave As Boolean) As Integer
+        Friend Shared Function Esegui(cmd As OleDbCommand, dt As DataTable, chiave As Boolean) As Integer
             If cmd.Connection Is Nothing OrElse cmd.Connection.Interno Is Nothing Then Throw New InvalidOperationException("ExecuteReader requires an open and available Connection.")
             Dim cn As SqliteConnection = cmd.Connection.Interno
             Dim tabAlter As String = Nothing
@@ -136,7 +136,7 @@ Namespace Global.System.Data.OleDb
             Return affette
         End Function
 
-        Private Sub TogliSegnaposto(cn As SqliteConnection, tabella As String)
+        Private Shared Sub TogliSegnaposto(cn As SqliteConnection, tabella As String)
             Using c As New SqliteCommand("SELECT COUNT(*) FROM pragma_table_info(@t) WHERE name=@n", cn)
                 c.Parameters.AddWithValue("@t", tabella)
                 c.Parameters.AddWithValue("@n", Segnaposto)
@@ -147,7 +147,7 @@ Namespace Global.System.Data.OleDb
             End Using
         End Sub
 
-        Private Function Parole(sql As String) As List(Of String)
+        Private Shared Function Parole(sql As String) As List(Of String)
             Dim t As New List(Of String)
             Dim i As Integer = 0
             While i < sql.Length
@@ -184,7 +184,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         ' Index of the next (passo 1) or previous (passo -1) token that is not blank; -1 when none.
-        Private Function Vicino(t As List(Of String), k As Integer, passo As Integer) As Integer
+        Private Shared Function Vicino(t As List(Of String), k As Integer, passo As Integer) As Integer
             k += passo
             While k >= 0 AndAlso k < t.Count
                 If t(k).Trim() <> "" Then Return k
@@ -193,11 +193,11 @@ Namespace Global.System.Data.OleDb
             Return -1
         End Function
 
-        Private Function U(t As List(Of String), k As Integer) As String
+        Private Shared Function U(t As List(Of String), k As Integer) As String
             Return If(k < 0, "", t(k).ToUpperInvariant())
         End Function
 
-        Friend Function Traduci(sql As String, ByRef tabAlter As String) As String
+        Friend Shared Function Traduci(sql As String, ByRef tabAlter As String) As String
             Dim t As List(Of String) = Parole(sql.Trim().TrimEnd(";"c))
             Dim nPar As Integer = 0
             Dim limite As String = Nothing
@@ -267,7 +267,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         ' Text columns compare without case, as in Jet; MEMO is stored as TEXT (SQLite would read it as numeric).
-        Private Sub TipoTesto(t As List(Of String), k As Integer)
+        Private Shared Sub TipoTesto(t As List(Of String), k As Integer)
             Dim tipo As String = U(t, k)
             If tipo = "MEMO" OrElse tipo = "LONGTEXT" Then t(k) = "TEXT"
             If Not {"TEXT", "MEMO", "LONGTEXT", "VARCHAR", "CHAR", "NVARCHAR", "NCHAR"}.Contains(tipo) Then Return
@@ -276,7 +276,7 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         ' 'so[_]%' -> 'so\_%' ESCAPE '\' (a bracketed character is taken literally).
-        Private Function ModelloLike(s As String) As String
+        Private Shared Function ModelloLike(s As String) As String
             Dim b As New Text.StringBuilder
             Dim i As Integer = 0
             While i < s.Length
@@ -293,7 +293,7 @@ Namespace Global.System.Data.OleDb
             Return b.ToString() & " ESCAPE '\'"
         End Function
 
-        Friend Sub RegistraFunzioni()
+        Friend Shared Sub RegistraFunzioni()
             If _registrate Then Return
             SqliteFunction.RegisterFunction(GetType(JetDateValue))
             SqliteFunction.RegisterFunction(GetType(JetYear))
@@ -301,12 +301,12 @@ Namespace Global.System.Data.OleDb
             _registrate = True
         End Sub
 
-        Friend Function Data(v As Object) As Object
+        Friend Shared Function Data(v As Object) As Object
             Dim d As DateTime
             If v Is Nothing OrElse IsDBNull(v) OrElse Not DateTime.TryParse(v.ToString(), CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return Nothing
             Return d
         End Function
-    End Module
+    End Class
 
     ' Jet functions the code uses, as SQLite functions: Datevalue(x) (midnight of x), Year(x), isnull(x).
     <SqliteFunction(Name:="jet_datevalue", Arguments:=1, FuncType:=FunctionType.Scalar)>

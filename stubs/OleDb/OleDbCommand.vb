@@ -11,9 +11,6 @@ Namespace Global.System.Data.OleDb
 
         Public Sub New()
         End Sub
-        Public Sub New(cmdText As String)
-            CommandText = cmdText
-        End Sub
         Public Sub New(cmdText As String, connection As OleDbConnection)
             CommandText = cmdText
             Me.Connection = connection
@@ -46,8 +43,6 @@ Namespace Global.System.Data.OleDb
         Public Property Value As Object
         Public Property OleDbType As OleDbType = OleDbType.VarWChar
 
-        Public Sub New()
-        End Sub
         Public Sub New(name As String, value As Object)
             ParameterName = name
             Me.Value = value
@@ -200,8 +195,6 @@ Namespace Global.System.Data.OleDb
         Public Property SelectCommand As OleDbCommand
         Public Property MissingSchemaAction As System.Data.MissingSchemaAction = System.Data.MissingSchemaAction.Add
 
-        Public Sub New()
-        End Sub
         Public Sub New(selectCommand As OleDbCommand)
             Me.SelectCommand = selectCommand
         End Sub

@@ -9,12 +9,6 @@ Namespace Global.System.Data.OleDb
         Friend Interno As SqliteConnection
         Public Property ConnectionString As String = ""
 
-        Public Sub New()
-        End Sub
-        Public Sub New(connectionString As String)
-            Me.ConnectionString = connectionString
-        End Sub
-
         Private Function Voce(chiave As String) As String
             For Each parte As String In ConnectionString.Split(";"c)
                 Dim i As Integer = parte.IndexOf("="c)
@@ -26,11 +20,6 @@ Namespace Global.System.Data.OleDb
         Public ReadOnly Property Provider As String
             Get
                 Return Voce("Provider")
-            End Get
-        End Property
-        Public ReadOnly Property DataSource As String
-            Get
-                Return Voce("Data Source")
             End Get
         End Property
         Public ReadOnly Property State As ConnectionState
@@ -47,9 +36,9 @@ Namespace Global.System.Data.OleDb
             If Not (p.StartsWith("MICROSOFT.JET.OLEDB") OrElse p.StartsWith("MICROSOFT.ACE.OLEDB")) Then
                 Throw New OleDbException("[DBNETLIB][ConnectionOpen (Connect()).]SQL Server does not exist or access denied.")
             End If
-            Dim f As String = DataSource
+            Dim f As String = Voce("Data Source")
             If IO.Path.DirectorySeparatorChar = "/"c Then f = f.Replace("\"c, "/"c)
-            If f = "" OrElse Not IO.File.Exists(f) Then Throw New OleDbException("Could not find file '" & DataSource & "'.")
+            If f = "" OrElse Not IO.File.Exists(f) Then Throw New OleDbException("Could not find file '" & Voce("Data Source") & "'.")
             JetSql.RegistraFunzioni()
             Dim c As New SqliteConnection("Data Source=" & f)
             Try
