@@ -89,13 +89,13 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        ''' <summary>False: the button takes no focus when clicked or tabbed.</summary>
+        ''' <summary>False: the button is skipped by the Tab key.</summary>
         Public Property AllowFocus As Boolean
             Get
                 Return _AllowFocus
             End Get
             Set(value As Boolean)
-                _AllowFocus = value : TabStop = value : SetStyle(ControlStyles.Selectable, value)
+                _AllowFocus = value : TabStop = value
             End Set
         End Property
 
