@@ -270,6 +270,7 @@ Namespace Global.System.Data.OleDb
         Private Shared Sub TipoTesto(t As List(Of String), k As Integer)
             Dim tipo As String = U(t, k)
             If tipo = "MEMO" OrElse tipo = "LONGTEXT" Then t(k) = "TEXT"
+            If tipo = "COUNTER" Then t(k) = "INTEGER" ' Jet's autonumber: INTEGER PRIMARY KEY numbers the rows in SQLite
             If Not {"TEXT", "MEMO", "LONGTEXT", "VARCHAR", "CHAR", "NVARCHAR", "NCHAR"}.Contains(tipo) Then Return
             If Vicino(t, k, 1) >= 0 AndAlso t(Vicino(t, k, 1)) = "(" Then k = t.IndexOf(")", k)
             t(k) &= " COLLATE NOCASE"
