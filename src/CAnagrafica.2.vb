@@ -20,7 +20,6 @@ Partial Class CAnagrafica
         End Get
     End Property
     Public Property VisualizzaTabella As Boolean = True Implements IPagina.VisualizzaTabella
-    Public Property NodoAttuale As TreeListNode = Nothing
     Dim NomeCampoAlbero As String = ""
     Private _VisualizzaAlbero As Boolean = False
     ''' <summary>

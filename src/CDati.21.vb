@@ -18,7 +18,7 @@ Imports DevExpress.Office.History
 Imports DevExpress.XtraTreeList
 Imports System.Data.SqlTypes
 Imports System.Linq
-Imports BcRypt = BCrypt.Net.BCrypt
+Imports BcRyptHash = BCrypt.Net.BCrypt
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraEditors

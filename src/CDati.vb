@@ -8,10 +8,6 @@ Partial Class CDati
 
     Private ElencoValute As Dictionary(Of String, Object())
 
-    Structure DatCategoriaBitWise
-        Public idNumerico As Integer
-        Public nome As String
-    End Structure
 
     Structure DatValuta
         Public coddiv As String
@@ -41,15 +37,6 @@ Partial Class CDati
     End Function
 
 
-    Public Structure TabellaAI
-        Public NomeTabella As String
-        Public Parametri As Dictionary(Of String, Object)
-        Public Campi As Dictionary(Of String, CampoAI)
-        Public Structure CampoAI
-            Public NomeCampo As String
-            Public TipoCampo As CDati.TipoCampo
-        End Structure
-    End Structure
     Public Function CreaDescrizioneAI(ByRef Sistema As CSistema, Optional ConIstruzioni As Boolean = True) As String
         Dim descrizione As String = ""
         Dim Tabelle As New Dictionary(Of String, TabellaAI)

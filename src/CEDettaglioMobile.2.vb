@@ -1,7 +1,6 @@
 Partial Friend Class CEDettaglioMobile
     Inherits System.Windows.Forms.UserControl
 
-    Public Property PaginaTAB As DevExpress.XtraTab.XtraTabPage
 
     Public Property MODATT() As Boolean
         Get

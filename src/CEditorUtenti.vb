@@ -3,7 +3,6 @@ Partial Friend Class CEditorUtenti
     Inherits System.Windows.Forms.UserControl
     Implements IOpzioni
 
-    Private NodoAttuale As DevExpress.XtraTreeList.Nodes.TreeListNode
 
     'UserControl esegue l'override del metodo Dispose per pulire l'elenco dei componenti.
     <System.Diagnostics.DebuggerNonUserCode()>

@@ -15,28 +15,6 @@ Partial Friend Class CPocketSell
         End Set
     End Property
 
-    Public ColoreBordoControllo As System.Drawing.Color
-    Public ColoreSfondoFinestre As System.Drawing.Color
-    Public ColoreSfondo As System.Drawing.Color
-    Public ColoreSfondoCampo As System.Drawing.Color
-    Public ColoreTestoCampo As System.Drawing.Color
-    Public ColoreEtichettaCampo As System.Drawing.Color
-    Public ColoreSfondoColonna As System.Drawing.Color
-    Public ColoreTestoColonna As System.Drawing.Color
-    Public ColoreFiltro As System.Drawing.Color
-    Public ColoreColonnaIND As System.Drawing.Color
-    Public ColoreTestoColonnaIND As System.Drawing.Color
-    Public ColoreFocusSfondoRiga As System.Drawing.Color
-    Public ColoreFocusTestoRiga As System.Drawing.Color
-    Public ColoreSelezioneSfondoRiga As System.Drawing.Color
-    Public ColoreSelezioneTestoRiga As System.Drawing.Color
-    Public ColoreDisattivatoCampo As System.Drawing.Color
-    Public ColoreFocusCampo As System.Drawing.Color
-    Public ColoreTestoFocusCampo As System.Drawing.Color
-    Public ColoreSfondoMenu As System.Drawing.Color
-    Public ColoreVoceGruppo As System.Drawing.Color
-    Public ColoreVoceHover As System.Drawing.Color
-    Public ColoreVoceSelezionata As System.Drawing.Color
     Public Proxy As String
     Public ScaricaBeta As Integer
     Public ScaricaAggiornamenti As Integer
@@ -85,7 +63,6 @@ Partial Friend Class CPocketSell
 
     Private TraduzioniInterne As Dictionary(Of String, String)
     Public TraduzioniDataBase As Dictionary(Of String, String)
-    Private Const SKEY As String = "CHANGE-ME-SECRET-KEY-24!"
 
     Public AccountMCP As Dictionary(Of String, CSettaggi)
     Public AccountAttuale As String

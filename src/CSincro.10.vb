@@ -386,12 +386,6 @@ Partial Friend Class CSincro
         End Try
     End Function
 
-    Private Enum ConfrontoFile
-        Nessuna
-        ScaricaFile
-        ElimnaRemoto
-        EliminaLocale
-    End Enum
 
 
     Private Function ConfrontaFile(ByVal Sistema As CSistema, ByVal NomeTabella As String, ByVal NomeCampo As String, ByVal GGUIDRiferimento As String, ByVal ValoreConfronto As String, ByRef GGUIDOld As String) As ConfrontoFile

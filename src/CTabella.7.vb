@@ -57,14 +57,6 @@ Partial Class CTabella
         End Set
     End Property
 
-    Private Property Editabile As Boolean
-        Get
-            Return Nothing
-        End Get
-        Set(value As Boolean)
-
-        End Set
-    End Property
 
     Public Property Obbligatorio As Boolean Implements IControlloCampo.Obbligatorio
         Get
@@ -142,13 +134,6 @@ Partial Class CTabella
         End Set
     End Property
 
-    Private Property Dettaglio As IDettaglio
-        Get
-            Return Nothing
-        End Get
-        Set(value As IDettaglio)
-        End Set
-    End Property
 
     Public Property NomeTabella As String
         Get
@@ -567,14 +552,6 @@ Partial Class CTabella
         End Set
     End Property
 
-    Public Property TabellaDB As CDati.CTabellaDB
-        Get
-            Return _TabellaDB
-        End Get
-        Set(value As CDati.CTabellaDB)
-            _TabellaDB = value
-        End Set
-    End Property
 
     ''' <summary>
     ''' The key dictionary is rebuilt on every call, with duplicates dropped and every value set to

@@ -14,7 +14,6 @@ Imports DevExpress.XtraEditors.Repository
 Partial Friend Class FCampo
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Public Property TipoCampoAttuale As CDati.TipoCampo
 
     ''' <summary> Il campo impostato </summary>
     Public Property Campo As CDati.CCampo

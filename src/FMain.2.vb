@@ -6,7 +6,7 @@ Imports DevExpress.Utils
 Imports Newtonsoft.Json
 Imports System.Net
 
-Partial Public Class FMain
+Partial Class FMain
     Inherits DevExpress.XtraEditors.XtraForm
 
 #Region " 1 - DICHIARAZIONI VARIABILI "

@@ -8,7 +8,6 @@ Imports FEditorScriptLUA
 Partial Friend Class FReportScript
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Public Property Riga As DataRow
 
     Private Sub FReportScript_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Alpha 100 of 255 makes the marker translucent, so text under a highlighted word stays

@@ -100,7 +100,6 @@ Partial Class FReportScript
 
 #Region "NCRules"
 
-    Public Delegate Sub CallBackVisualizzaErrore(ByVal messaggio As String)
 
     Private Sub NavButton11_ElementClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.Navigation.NavElementEventArgs) Handles NavButton11.ElementClick
 

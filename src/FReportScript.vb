@@ -63,7 +63,6 @@ Partial Friend Class FReportScript
     ''' the same digit suffix, and those sets must stay matched: editor 1 goes with mnav1, popmenu1,
     ''' nomioggetti1, the labels and help controls ending in 1, listacomandi1 and testo1.
     ''' </summary>
-    Dim WithEvents RC1, RC2, RC3 As FastColoredTextBoxNS.FastColoredTextBox
 
 
     Private popmenu1 As AutocompleteMenu
