@@ -446,7 +446,7 @@ Partial Friend Class CAnagrafica
                 SimpleButton2.Text = MMain.NT.TR("SAVE")
                 CTabella1.VisualizzaBottoni = True
                 CTabella1.VisualizzaBottoniSettaggi = False
-                CTabella1.Bottone(CTabella.TipoBottone.Aggiungi) = True
+                CTabella1.VisualizzaBottone(CTabella.TipoBottone.Aggiungi) = True
                 CTabella1.VisualizzaBottone(CTabella.TipoBottone.DettaglioRecord) = True
             End If
 

@@ -11,7 +11,7 @@ Partial Friend Class CAnagrafica
     Inherits System.Windows.Forms.UserControl
     Implements IPagina
 
-    Public Delegate Sub CallBackCaricaDati(StringaSQL As String, ByRef errore As CQuaraRix.CErrore)
+    Public Delegate Sub CallBackCaricaDati(StringaSQL As String, ByRef errore As CPocketSell.CErrore)
     Public Delegate Sub CallBackInizializza()
 
     Enum TipoAgenda

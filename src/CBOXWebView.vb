@@ -70,7 +70,7 @@ Friend Class CBoxWebView
                     WebView21.Source = New Uri("file:///" & NT.PercorsoProgramma & "webview\" & NT.Sistema.NomeSistema & "\" & GGUIDControllo & ".html")
                 End If
             ElseIf scriptwebview <> "" Then
-                Dim S As CLUA.CScriptLUA = LUA.GeneraScript("", scriptwebview, CQuaraRix.TipoScript.AzioneProgramma, Errore)
+                Dim S As CLUA.CScriptLUA = LUA.GeneraScript("", scriptwebview, CPocketSell.TipoScript.AzioneProgramma, Errore)
                 If Not IsNothing(S) Then
                     If Not LUA.Esegui(S, Errore, False) Then
                         WebView21.Source = New System.Uri("about:blank")

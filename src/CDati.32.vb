@@ -7,7 +7,7 @@ Partial Friend Class CDati
     ''' repeated calls with different rules share one list. Returns False with E034 on any
     ''' exception, and the lists may then hold entries added before the failure.
     ''' </summary>
-    Public Function AggiungiMovimenti(Sistema As CSistema, Parametro As JObject, Movimentazioni As List(Of DatMovimentazioni), MovimentiDistinta As List(Of DatMovDistinta), Tabella As DataTable, Inverti As Boolean, DettaglioPadre As IDettaglio, RigaPadre As DataRow, ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function AggiungiMovimenti(Sistema As CSistema, Parametro As JObject, Movimentazioni As List(Of DatMovimentazioni), MovimentiDistinta As List(Of DatMovDistinta), Tabella As DataTable, Inverti As Boolean, DettaglioPadre As IDettaglio, RigaPadre As DataRow, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         'Aggiunge un elenco di movimentazioni in base a quanto contenuto nella tabella
         Try
@@ -173,7 +173,7 @@ Partial Friend Class CDati
         Return True
     End Function
 
-    Public Function MuoviStatiDocumento(Sistema As CSistema, NomeTabella As String, GGUIDPadre As String, Parametri As JArray, Inverti As Boolean, ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function MuoviStatiDocumento(Sistema As CSistema, NomeTabella As String, GGUIDPadre As String, Parametri As JArray, Inverti As Boolean, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
             Dim Movimentazioni As New List(Of DatMovimentazioni)

@@ -14,7 +14,7 @@ Imports DevExpress.XtraCharts
 Imports DevExpress.XtraGrid
 Imports System.Data.SqlClient
 Imports FastColoredTextBoxNS
-Imports CQuaraRix
+Imports Zenrerex.CPocketSell
 Imports DevExpress.XtraBars
 Imports Ionic.Zip
 Imports Newtonsoft.Json
@@ -1072,7 +1072,7 @@ Partial Friend Class CEditorDataBase
                     Dim SINCRO As New CSincro
                     PACCHETTO = SINCRO.EstraiDataBase(SS, False, Errore)
                     If IsNothing(PACCHETTO) Then FM.VisualizzaErrore(Errore.MessaggioErrore)
-                    If Not SINCRO.InviaPacchettoMyNios(NT.AccountMCP(CStr(RIGA("nomeaccount"))), SS, SS.Etichetta, PACCHETTO, 0, Errore) Then
+                    If Not SINCRO.InviaPacchettoMyIxrirex(NT.AccountMCP(CStr(RIGA("nomeaccount"))), SS, SS.Etichetta, PACCHETTO, 0, Errore) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                     Else
                         FM.VisualizzaConferma(Replace(NT.TR("PAKMYNIOSUPCORRECT"), "*s*", SiglaProgramma))

@@ -119,7 +119,7 @@ Partial Friend Class CEditorSettaggi
 
             ' The empty first item lets the user clear the AI model.
             RepositoryItemComboBox4.Items.Add("")
-            RepositoryItemComboBox4.Items.Add(MMain.ModelloAI_DONE)
+            RepositoryItemComboBox4.Items.Add(MMain.ModelloAI_LANVEBEX)
 
             For Each s As String In MMain.NT.Sistema.ListaUtenti.Values
                 RepositoryItemCheckedComboBoxEdit1.Items.Add(s)

@@ -32,7 +32,7 @@ Friend Class CElencoStampe
         BarButtonItem10.Caption = NT.TR("PRINTPREVIEW")
         BarButtonItem14.Caption = NT.TR("GUIDE")
 
-        If DistributoreDOne = False Then
+        If DistributoreLanveBex = False Then
             BarButtonItem14.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
         End If
 

@@ -40,7 +40,7 @@ Friend Class CImportatoreDati
         Me.BarButtonItem13.Caption = MMain.NT.TR("GUIDE")
         Me.BarButtonItem13.Glyph = Me.BarButtonItem8.Glyph
 
-        If MMain.DistributoreDOne = False Then
+        If MMain.DistributoreLanveBex = False Then
             Me.BarButtonItem13.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
             Me.BarButtonItem8.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
         End If

@@ -37,7 +37,7 @@ Partial Class COpzioni
         Me.XtraTabPage20 = New DevExpress.XtraTab.XtraTabPage()
         Me.CEditorSettaggi1 = New Zenrerex.CEditorSettaggi()
         Me.XtraTabPage18 = New DevExpress.XtraTab.XtraTabPage()
-        Me.CEditorSettaggi2 = New Zenrerex.CEditorSettaggiDONE()
+        Me.CEditorSettaggi2 = New Zenrerex.CEditorSettaggiLANVEBEX()
         Me.XtraTabPage15 = New DevExpress.XtraTab.XtraTabPage()
         Me.XtraTabPage21 = New DevExpress.XtraTab.XtraTabPage()
         Me.CImportatoreDati1 = New Zenrerex.CImportatoreDati()
@@ -717,7 +717,7 @@ Partial Class COpzioni
     Friend WithEvents XtraTabPage17 As DevExpress.XtraTab.XtraTabPage
     Friend WithEvents CEditorReport1 As CEditorReport
     Friend WithEvents XtraTabPage18 As DevExpress.XtraTab.XtraTabPage
-    Friend WithEvents CEditorSettaggi2 As CEditorSettaggiDONE
+    Friend WithEvents CEditorSettaggi2 As CEditorSettaggiLANVEBEX
     Friend WithEvents XtraTabPage19 As DevExpress.XtraTab.XtraTabPage
     Friend WithEvents CEditorMail1 As CEditorMail
     Friend WithEvents XtraTabPage20 As DevExpress.XtraTab.XtraTabPage

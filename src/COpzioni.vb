@@ -109,7 +109,7 @@ Friend Class COpzioni
 
         SimpleButton4.Text = MMain.NT.TR("SAVE")
         SimpleButton3.Text = MMain.NT.TR("GUIDE")
-        SimpleButton3.Visible = MMain.DistributoreDOne
+        SimpleButton3.Visible = MMain.DistributoreLanveBex
         SimpleButton1.Text = MMain.NT.TR("ACTIONS")
 
         Label1.Text = MMain.NT.TR("OPTIONS")

@@ -82,7 +82,7 @@ Partial Class CPaginaStore
         End Set
     End Property
 
-    Public Function CaricaStore(ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function CaricaStore(ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
             AccordionControl2.BeginUpdate()
@@ -475,7 +475,7 @@ Partial Class CPaginaStore
         End If
     End Sub
 
-    Public Function ScaricaEInstallaPacchetto(Sincro As CSincro, Riga As DataRow, ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function ScaricaEInstallaPacchetto(Sincro As CSincro, Riga As DataRow, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
             If IsNothing(Sincro) Then

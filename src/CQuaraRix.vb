@@ -2,15 +2,10 @@ Imports System.CodeDom.Compiler
 Imports System.Reflection
 Imports DevExpress.Spreadsheet
 
-Partial Class CQuaraRix
+Partial Class CPocketSell
 
-    Private _PercorsoProgramma As String
 
-    Public Sistema As CSistema
-    Public AccountMCP As Dictionary(Of String, CSettaggi)
-    Public AccountAttuale As String
 
-    Public IDAnonimo As String
 
     Public Function LeggiSerialePC() As String
 

@@ -183,10 +183,10 @@ Class CReportAD
             ' The "all" entry means no user filter. Otherwise the shown display name is mapped
             ' back to its key, and the first match wins. If no name matches, codUten stays "" and
             ' no user filter is applied.
-            If _ReportBase.Item("UTENTE").Properties.Value <> MMain.NT.TR("ALLS") Then
+            If _ReportBase("UTENTE").Properties.Value <> MMain.NT.TR("ALLS") Then
                 Dim lu As New List(Of String)(MMain.NT.Sistema.ListaUtenti.Keys)
                 For Each k As String In lu
-                    If MMain.NT.Sistema.ListaUtenti(k) = _ReportBase.Item("UTENTE").Properties.Value Then
+                    If MMain.NT.Sistema.ListaUtenti(k) = _ReportBase("UTENTE").Properties.Value Then
                         codUten = k
                         Exit For
                     End If
@@ -221,7 +221,7 @@ Class CReportAD
             If _ReportBase.Valore("CHECKDATA") <> 0 Then
                 Dim d = _ReportBase.Valore("DADATA")
                 If IsNothing(d) Then
-                    MMain.FM.VisualizzaErrore(MMain.NT.TR("NOVALUETOPROCEED") & " (" & _ReportBase.Item("DADATA").Properties.Caption & ")")
+                    MMain.FM.VisualizzaErrore(MMain.NT.TR("NOVALUETOPROCEED") & " (" & _ReportBase("DADATA").Properties.Caption & ")")
                     Exit Sub
                 End If
                 Dim da As Date = d
@@ -231,7 +231,7 @@ Class CReportAD
 
                 d = _ReportBase.Valore("ADATA")
                 If IsNothing(d) Then
-                    MMain.FM.VisualizzaErrore(MMain.NT.TR("NOVALUETOPROCEED") & " (" & _ReportBase.Item("ADATA").Properties.Caption & ")")
+                    MMain.FM.VisualizzaErrore(MMain.NT.TR("NOVALUETOPROCEED") & " (" & _ReportBase("ADATA").Properties.Caption & ")")
                     Exit Sub
                 End If
                 Dim a As Date = d
@@ -351,7 +351,7 @@ Class CReportAD
     ''' Opens the settings dialog seeded from the JSON string. It returns the new JSON, the input
     ''' unchanged if the dialog is closed with X, or "" with error E338 on an exception.
     ''' </summary>
-    Public Function Impostazioni(StringaImpostazioni As String, ByRef errore As CQuaraRix.CErrore) As String Implements IReport.Impostazioni
+    Public Function Impostazioni(StringaImpostazioni As String, ByRef errore As CPocketSell.CErrore) As String Implements IReport.Impostazioni
         errore.Reset()
         Dim ris As String
         Try

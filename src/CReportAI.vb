@@ -114,14 +114,14 @@ Friend Class CReportAI
                         DescrizioneDB = _Settaggi("DESCDB").ToString
                     End If
                     If MMain.NT.SuperU Then
-                        If ModelloAI = "" Then ModelloAI = MMain.ModelloAI_DONE
-                        If ChiaveAI = "" Then ChiaveAI = MMain.ChiaveAI_DONE
+                        If ModelloAI = "" Then ModelloAI = MMain.ModelloAI_LANVEBEX
+                        If ChiaveAI = "" Then ChiaveAI = MMain.ChiaveAI_LANVEBEX
                     End If
 
                     ' The client is created only once, and only for the default model. Later
                     ' assignments never replace it or change its key.
                     If IsNothing(CAI) Then
-                        If ModelloAI = MMain.ModelloAI_DONE Then
+                        If ModelloAI = MMain.ModelloAI_LANVEBEX Then
                             CAI = New COpenAIZenrerex
                             CAI.KEYAPI = ChiaveAI
                         End If

@@ -27,7 +27,7 @@ Partial Friend Class CSincro
     Private ContaSYNC_Upload As Single = 0
     Private TotaleRigheSYNC As Single = 0
 
-    Public Function ControllaEsistenzaUtenteLocale(ByVal Sistema As CSistema, ByVal Utente As JObject, ByVal TIDUtente As String, ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function ControllaEsistenzaUtenteLocale(ByVal Sistema As CSistema, ByVal Utente As JObject, ByVal TIDUtente As String, ByRef errore As CPocketSell.CErrore) As Boolean
         '19.1.2021
         errore.Reset()
 
@@ -166,7 +166,7 @@ Partial Friend Class CSincro
         Throw New FormatException(Testo)
     End Function
 
-    Public Function RicalcolaDocumentoInverso(ByVal Sistema As CSistema, ByVal RicalcoliInversi As Dictionary(Of String, DatRicalcoloInverso), ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function RicalcolaDocumentoInverso(ByVal Sistema As CSistema, ByVal RicalcoliInversi As Dictionary(Of String, DatRicalcoloInverso), ByRef errore As CPocketSell.CErrore) As Boolean
         '19.1.2021
         errore.Reset()
 
@@ -236,7 +236,7 @@ Partial Friend Class CSincro
 
     End Function
 
-    Public Function CalcolaDocumento(ByVal Sistema As CSistema, ByVal GGUID As String, ByVal NomeTabella As String, ByRef errore As CQuaraRix.CErrore) As Boolean
+    Public Function CalcolaDocumento(ByVal Sistema As CSistema, ByVal GGUID As String, ByVal NomeTabella As String, ByRef errore As CPocketSell.CErrore) As Boolean
         '13.5.2023
         errore.Reset()
         Try
@@ -351,7 +351,7 @@ Partial Friend Class CSincro
         TabellaDocumento = Nothing
     End Sub
 
-    Public Function ScaricaFile(ByVal Settaggi As CQuaraRix.CSettaggi, ByVal Sistema As CSistema, ByVal NomeTabella As String, ByVal GGUIDRif As String, ByVal ScaricaThumb As Boolean, ByRef errore As CQuaraRix.CErrore) As Byte()
+    Public Function ScaricaFile(ByVal Settaggi As CPocketSell.CSettaggi, ByVal Sistema As CSistema, ByVal NomeTabella As String, ByVal GGUIDRif As String, ByVal ScaricaThumb As Boolean, ByRef errore As CPocketSell.CErrore) As Byte()
         '20.11.2020
         errore.Reset()
 
@@ -427,7 +427,7 @@ Partial Friend Class CSincro
         Return Risp
     End Function
 
-    Public Function RecuperaSpazioCloud(ByVal Settaggi As CQuaraRix.CSettaggi, ByVal Sistema As CSistema, ByRef errore As CQuaraRix.CErrore) As Dictionary(Of String, Object)
+    Public Function RecuperaSpazioCloud(ByVal Settaggi As CPocketSell.CSettaggi, ByVal Sistema As CSistema, ByRef errore As CPocketSell.CErrore) As Dictionary(Of String, Object)
         '11.6.2021
         errore.Reset()
         Try

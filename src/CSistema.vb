@@ -27,8 +27,8 @@ Friend Class CSistema
     Public TipoBackup As Integer = 0
     Public ChiaveAI As String = ""
     Public UtentiAI As String = ""
-    Public ModelloAI As String = ModelloAI_DONE
-    Public ServiziAI As String = ServiziAI_DONE
+    Public ModelloAI As String = ModelloAI_LANVEBEX
+    Public ServiziAI As String = ServiziAI_LANVEBEX
     Public TabellaTraduzioniDataBase As String = ""
     Public CampoChiaveTraduzioniDataBase As String = ""
     Public CampoSpecialeTraduzioniDataBase As String = ""

@@ -114,7 +114,7 @@ Partial Friend Class CStampa
 
     Public Function RecuperaImmagine(RigaDati As DataRow, Nometabella As String, NomeCampo As String, ByRef errore As CPocketSell.CErrore) As Object
         Dim Riga As DataRow = RigaDati
-        Dim NT As CNewtonky = MMain.NT
+        Dim NT As CPocketSell = MMain.NT
         Dim DB As CDati = MMain.DB
         errore.Reset()
         Try

@@ -423,7 +423,7 @@ Partial Class CTabella
         Set(value As Boolean)
             ' Without DistributoreDOne, the video button is always hidden whatever value is
             ' passed.
-            If Not MMain.DistributoreDOne Then
+            If Not MMain.DistributoreLanveBex Then
                 value = False
             End If
             For Each btn In BottoniSecondari.Buttons
@@ -447,7 +447,7 @@ Partial Class CTabella
         Set(value As Boolean)
             ' Without DistributoreDOne, the guide button is always hidden whatever value is
             ' passed.
-            If Not MMain.DistributoreDOne Then
+            If Not MMain.DistributoreLanveBex Then
                 value = False
             End If
             For Each btn In BottoniSecondari.Buttons

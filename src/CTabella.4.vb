@@ -75,7 +75,7 @@ Partial Friend Class CTabella
             If Not IsNothing(_TabellaDB) Then
                 Dim ListaCampiDefault As New List(Of String)(_TabellaDB.ValoriDefault.Keys)
                 For Each nf As String In ListaCampiDefault
-                    Dim TipoCampo As CDati.CCampoFisico
+                    Dim TipoCampo As CDati.CCampo
                     TipoCampo = _TabellaDB.Campi(nf)
                     ' A date field takes a default only when it is the "**NOW**" marker, which
                     ' becomes the current local time; any other date default leaves the field

@@ -228,7 +228,7 @@ Partial Friend Class FCampo
         category1.Properties.Caption = MMain.NT.TR("PARAMETER")
         SimpleButton4.Text = MMain.NT.TR("OK")
         SimpleButton2.Text = MMain.NT.TR("GUIDE")
-        SimpleButton2.Visible = MMain.DistributoreDOne
+        SimpleButton2.Visible = MMain.DistributoreLanveBex
     End Sub
 
     Private Sub PremutoAbbinamentiSottoSottoTabelle(sender As Object, e As EventArgs)

@@ -155,7 +155,7 @@ Friend Class FCampoStampa
                             End If
 
 
-                        Case CDati.TipoCampo.Numero, CDati.TipoCampo.Decimale
+                        Case CDati.TipoCampo.NumeroIntero, CDati.TipoCampo.NumeroVirgola
 
                             Me.row.Visible = True
                             Me.row.Properties.Value = Me.Dizionario("MS").ToString

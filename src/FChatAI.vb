@@ -31,10 +31,10 @@ Public Class FChatAI
 
     Private Sub FChatAI_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ' Only the built-in model gets a key here; other models do not create CAI.
-        If MMain.NT.Sistema.ModelloAI = MMain.ModelloAI_DONE Then
+        If MMain.NT.Sistema.ModelloAI = MMain.ModelloAI_LANVEBEX Then
             If MMain.NT.SuperU Then
                 CChatAI1.CAI = New COpenAIZenrerex
-                CChatAI1.CAI.KEYAPI = MMain.ChiaveAI_DONE
+                CChatAI1.CAI.KEYAPI = MMain.ChiaveAI_LANVEBEX
             Else
                 ' Without a key of their own, CAI is not created and text input is disabled.
                 If MMain.NT.Sistema.ChiaveAI = "" Then

@@ -109,7 +109,7 @@ Friend Class FEditorScriptLUA
         SimpleButton2.Text = NT.TR("SAVE")
         SimpleButton1.Text = NT.TR("ACTIONS")
         SimpleButton5.Text = NT.TR("GUIDE")
-        SimpleButton5.Visible = DistributoreDOne
+        SimpleButton5.Visible = DistributoreLanveBex
 
         NavButton2.Caption = NT.TR("READY")
         XtraTabPage4.Text = NT.TR("TABLES")

@@ -539,7 +539,7 @@ Partial Friend Class FMain
         Dim Pulsante As Boolean = False
 
         For Each Sc As Object() In NT.Sistema.ElencoScript
-            If Mid(CStr(Sc(0)), 1, 2) = "**" And Sc(1) = CQuaraRix.TipoScript.AzioneProgramma Then
+            If Mid(CStr(Sc(0)), 1, 2) = "**" And Sc(1) = CPocketSell.TipoScript.AzioneProgramma Then
                 Pulsante = True
                 Exit For
             End If
@@ -548,7 +548,7 @@ Partial Friend Class FMain
         If Pulsante = False Then
             'Controllo su LUA
             For Each SC As CLUA.CScriptLUA In NT.Sistema.ElencoScriptLUA
-                If Mid(SC.NomeTabella, 1, 2) = "**" And SC.TipoScript = CQuaraRix.TipoScript.AzioneProgramma Then
+                If Mid(SC.NomeTabella, 1, 2) = "**" And SC.TipoScript = CPocketSell.TipoScript.AzioneProgramma Then
                     Pulsante = True
                     Exit For
                 End If

@@ -144,7 +144,7 @@ Partial Class FMain
                 AddHandler BottonePoP.ItemClick, AddressOf PremoBottonePOP
             End If
             Dim listagbb As New List(Of Object())
-            If MMain.DistributoreDOne = True Then
+            If MMain.DistributoreLanveBex = True Then
                 BottonePoP = MMain.FM.AggiungiVocePopMenu(MMain.NT.TR("GUIDEAI"), {"GUIDAAI"}, My.Resources.chatbot32, True)
                 AddHandler BottonePoP.ItemClick, AddressOf PremoBottonePOP
             End If

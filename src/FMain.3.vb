@@ -190,7 +190,7 @@ Partial Class FMain
             F.ShowDialog()
         End If
 
-        If DistributoreDOne Then
+        If DistributoreLanveBex Then
             If PrimaPartenza Then
                 Dim F As New FVendita
 

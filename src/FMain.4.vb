@@ -382,7 +382,7 @@ Partial Friend Class FMain
                   px.Dock = DockStyle.Fill
                   AccordionControl1.EndUpdate()
                Else
-                  If MMain.DistributoreDOne Then
+                  If MMain.DistributoreLanveBex Then
                      Dim Px As New CDBVuoto
                      NP.Controls.Add(Px)
                      Px.Dock = DockStyle.Fill

@@ -622,7 +622,7 @@ Partial Friend Class FPromemoria
             End If
         Next
         If Not IsNothing([MOD]) Then
-            Dim DIA As DettaglioInAttesa = FM.AggiungiDettaglio(Me, _GGUIDPadre, [MOD], Nothing, Nothing, Errore)
+            Dim DIA As IDettaglio = FM.AggiungiDettaglio(Me, _GGUIDPadre, [MOD], Nothing, Nothing, Errore)
             DIA.BloccaPromemoria = True
             ' E000 is the success code. Any other code shows its message.
             If Errore.CodiceErrore <> "E000" Then

@@ -327,7 +327,7 @@ Partial Friend Class FReportScript
         SimpleButton5.Text = MMain.NT.TR("GUIDE")
 
         ' The guide button is visible only when MMain.DistributoreDOne is True.
-        SimpleButton5.Visible = MMain.DistributoreDOne
+        SimpleButton5.Visible = MMain.DistributoreLanveBex
 
         XtraTabPage6.Text = MMain.NT.TR("GLOSSARY")
         XtraTabPage7.Text = MMain.NT.TR("TABLES")

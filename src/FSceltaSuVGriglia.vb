@@ -661,7 +661,7 @@ Friend Class FSceltaSuVGriglia
                 riga.Properties.Value = ""
                 riga.Tag = New Object() {Verbo, RigaPadre, ""}     '...agg. categoria che fa da padre a questo campo e nel terzo campo stato del figlio nella riga superiore
                 el.Items.Add("")
-                el.Items.Add(MMain.ModelloAI_DONE)
+                el.Items.Add(MMain.ModelloAI_LANVEBEX)
                 riga.Properties.RowEdit = el
 
             Case TipoRiga.Data

@@ -43,7 +43,7 @@ Partial Friend Class FStart
                 FM("", "") = False
 
                 If Not IsNothing(MyNios) Then
-                    CModelliOnLine1.DatiMyNios = MyNios
+                    CModelliOnLine1.DatiMyIxrirex = MyNios
                 End If
 
 

@@ -241,7 +241,7 @@ Partial Friend Class FStart
     Public Function CreaDBDaTemplate(ByVal PercorsoTemplate As String, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
-            ShowSplash(MMain.NT.TR("CREATEDB"), MMain.NT.TR("PROGRAMCREATEDB"), True)
+            VisualizzaAttesa(MMain.NT.TR("CREATEDB"), MMain.NT.TR("PROGRAMCREATEDB")) = True
             ' TEMP is emptied before extraction so that estrazione.txt cannot come from an earlier
             ' template.
             MMain.NT.SvuotaTEMP()
@@ -271,7 +271,7 @@ Partial Friend Class FStart
             ' makes a new .mdb file.
             S = CreaSistemaLocale(SAccount, ParametriDataBase, Not DbLocale, errore)
             If IsNothing(S) Then
-                ShowSplash("", "", False)
+                VisualizzaAttesa("", "") = False
                 Return False
             End If
             ' Existing settings are cleared so that those in the package replace them instead of
@@ -279,16 +279,16 @@ Partial Friend Class FStart
             S.EseguiSQL("DELETE FROM so_settings", errore, "XXX", False)
             Dim Si As New CSincro
             If Not Si.InstallaPacchetto(SAccount, S, False, vvalori, False, True, False, False, errore, Nothing, Nothing, True) Then
-                ShowSplash("", "", False)
+                VisualizzaAttesa("", "") = False
                 Return False
             End If
             If Not Si.CambiaCampiValuta(S, errore) Then
-                ShowSplash("", "", False)
+                VisualizzaAttesa("", "") = False
                 Return False
             End If
             'Dati e patch
             If Not S.EseguiSQL("DELETE FROM so_dbversion", errore, "206", False) Then
-                ShowSplash("", "", False)
+                VisualizzaAttesa("", "") = False
                 Return False
             End If
             If vvalori.ContainsKey("data") Then
@@ -314,18 +314,18 @@ Partial Friend Class FStart
             ' point to the new system at this point.
             If GGUIDAcquisto <> "" Then
                 If Not InstallaLicenza(errore) Then
-                    ShowSplash("", "", False)
+                    VisualizzaAttesa("", "") = False
                     Return False
                 End If
             End If
 
             MMain.NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
             If Not MMain.NT.SalvaSettaggiMCP(MMain.NT.AccountMCP, MMain.NT.CNMCP, errore) Then
-                ShowSplash("", "", False)
+                VisualizzaAttesa("", "") = False
                 Return False
             End If
 
-            ShowSplash("", "", False)
+            VisualizzaAttesa("", "") = False
 
             ' Basic seeds need no further configuration, so the wizard closes. Any other seed goes
             ' on to database configuration.
@@ -335,7 +335,7 @@ Partial Friend Class FStart
                 ConfiguraDataBase()
             End If
         Catch ex As Exception
-            ShowSplash("", "", False)
+            VisualizzaAttesa("", "") = False
             errore.CodiceErrore = "E315"
             errore.MessaggioErrore = ex.Message
             Return False
@@ -350,11 +350,11 @@ Partial Friend Class FStart
                 VisualizzaErrore(MMain.NT.TR("INSERCODEMAIL"))
                 Exit Sub
             End If
-            ShowSplash(MMain.NT.TR("CREATEACCOUNT"), MMain.NT.TR("CHECKMAIL"), True)
+            VisualizzaAttesa(MMain.NT.TR("CREATEACCOUNT"), MMain.NT.TR("CHECKMAIL")) = True
             Dim Si As New CSincro
             SAccount = Si.ControlloCodiceMail(CTestone5.TestoInserito, CTestone4.TestoInserito, CTestone11.TestoInserito, MMain.Errore)
             Si = Nothing
-            ShowSplash("", "", False)
+            VisualizzaAttesa("", "") = False
             If IsNothing(SAccount) Then
                 ' Only an invalid confirmation code gets a translated message. Any other error
                 ' shows the server's text as it is.
@@ -365,14 +365,14 @@ Partial Friend Class FStart
                 End If
                 ' The browser is shown again so the sign-up can be retried.
                 WebBrowser1.Visible = True
-                ShowSplash("", "", False)
+                VisualizzaAttesa("", "") = False
                 Exit Sub
             End If
             ' This flag is set only after the server returned an account.
             NuovoUtenteCloud = True
             CreazioneFinaleUtente()
         Catch ex As Exception
-            ShowSplash("", "", False)
+            VisualizzaAttesa("", "") = False
             MMain.Errore.CodiceErrore = "E315B"
             MMain.Errore.MessaggioErrore = ex.Message
         End Try

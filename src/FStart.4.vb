@@ -60,7 +60,7 @@ Partial Friend Class FStart
                     End If
                 Next
                 Dim response As HttpWebResponse
-                CaricaDati(NT.TR("ECOMMERCE"), NT.TR("UPLOADTEMPONLINE")) = True
+                VisualizzaAttesa(NT.TR("ECOMMERCE"), NT.TR("UPLOADTEMPONLINE")) = True
 
                 response = NT.CreaConnessioneHTTP("https://app.service.example/_master/?action=product_template_details&seed=" + CModelliOnLine1.SemeTemplate + "&currency=" + NT.Valuta + "&system=" + LCase(SiglaProgramma)).GetResponse()
                 Dim resStream As StreamReader = New StreamReader(response.GetResponseStream())
@@ -71,7 +71,7 @@ Partial Friend Class FStart
                 response.Dispose()
                 response = Nothing
                 If APIJSONRit.ContainsKey("error") Then
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     If APIJSONRit.Item("error") = True Then
                         VisualizzaErrore(APIJSONRit.Item("error_message"))
                         Exit Sub
@@ -80,7 +80,7 @@ Partial Friend Class FStart
                 Dim aa As String = APIJSONRit.Item("product")("seed")
                 Dim CS As New CSincro
                 If CS.ControllaNomeDatabaseCloud(SAccount, aa, CTestone7.TestoInserito, Errore) Then
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     VisualizzaErrore(NT.TR("NAMEDBALREADYEX"))
                     Exit Sub
                 End If
@@ -235,7 +235,7 @@ Partial Friend Class FStart
                 Titolo = NT.TR("INSERTYOURDATA")
                 NavIndietro.Visible = False
                 XtraTabControl1.SelectedTabPage = XtraTabPage11
-                CaricaDati = False
+                VisualizzaAttesa = False
                 NavAvanti.Caption = NT.TR("FORWARD")
                 Exit Sub
             End If
@@ -243,7 +243,7 @@ Partial Friend Class FStart
                 Titolo = NT.TR("INSERTVALUECOUNTER")
                 NavIndietro.Visible = False
                 XtraTabControl1.SelectedTabPage = XtraTabPage12
-                CaricaDati = False
+                VisualizzaAttesa = False
                 NavAvanti.Caption = NT.TR("FORWARD")
 
 
@@ -253,7 +253,7 @@ Partial Friend Class FStart
                 Titolo = NT.TR("CHECKVALUECOUNTER")
                 NavIndietro.Visible = False
                 XtraTabControl1.SelectedTabPage = XtraTabPage13
-                CaricaDati = False
+                VisualizzaAttesa = False
                 NavAvanti.Caption = NT.TR("FORWARD")
                 Exit Sub
             End If
@@ -276,7 +276,7 @@ Partial Friend Class FStart
 
                 If CreaDBDaTemplate(CTestone9.TestoInserito, Errore) = False Then
                     VisualizzaErrore(Errore.MessaggioErrore)
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     Exit Sub
                 End If
                 Exit Sub
@@ -327,19 +327,19 @@ Partial Friend Class FStart
                         File.Delete(NT.PercorsoTempUpdate + "pack.zenrerex")
                     End If
 
-                    CaricaDati(NT.TR("LOADTEMPLATEONLINE"), NT.TR("DOWNTEMPLATESEL")) = True
+                    VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("DOWNTEMPLATESEL")) = True
                     Try
                         Dim wClient As New Net.WebClient
                         wClient.DownloadFile(CModelliOnLine1.LinkTemplate, NT.PercorsoTempUpdate + "pack.zenrerex")
                     Catch ex As Exception
 
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(ex.Message)
                         Exit Sub
                     End Try
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     If CreaDBDaTemplate(NT.PercorsoTempUpdate + "pack.zenrerex", Errore) = False Then
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Sub
                     End If
@@ -358,7 +358,7 @@ Partial Friend Class FStart
                             VisualizzaErrore(NT.TR("NOSTRINGCON"))
                             Exit Sub
                         End If
-                        CaricaDati(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
+                        VisualizzaAttesa(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
                         Dim CN1 As New OleDb.OleDbConnection
                         Try
                             CN1.ConnectionString = MemoEdit1.Text
@@ -372,7 +372,7 @@ Partial Friend Class FStart
                         Dim nn As Dictionary(Of String, Object) = CS.EstraiDataBase(NT.Sistema, True, Errore)
                         If IsNothing(nn) Then
                             VisualizzaErrore(Errore.MessaggioErrore)
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             Exit Sub
                         End If
                         Dim SSS As CSistema = New CSistema
@@ -391,13 +391,13 @@ Partial Friend Class FStart
                         SSS.StringaDataBase = MemoEdit1.Text
                         If Not DB.CreaDataBaseBase(SSS, SSS.NomeUtente, SSS.PassWordUtente, True, Errore, True) Then
                             VisualizzaErrore(Errore.MessaggioErrore)
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             Exit Sub
                         End If
                         Dim NNS As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(JsonConvert.SerializeObject(nn))
                         If Not CS.InstallaPacchetto(SAccount, SSS, False, NNS, False, False, False, False, Errore, Nothing, Nothing, False) Then
                             VisualizzaErrore(Errore.MessaggioErrore)
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             Exit Sub
                         End If
 
@@ -406,10 +406,10 @@ Partial Friend Class FStart
                         NT.Sistema.PercorsoDataBase = ""
                         NT.Sistema.CN = CN1
 
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                             VisualizzaErrore(Errore.CodiceErrore)
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             Exit Sub
                         End If
                         Conferma = True
@@ -473,7 +473,7 @@ Partial Friend Class FStart
                     NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
                     If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                         VisualizzaErrore(Errore.CodiceErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     SSistema = CC
@@ -481,24 +481,24 @@ Partial Friend Class FStart
                 Else
 
 
-                    CaricaDati(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
+                    VisualizzaAttesa(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
                     nSistema = CreaSistemaLocale(SAccount, ParametriDataBase, Not DbLocale, Errore, MemoEdit1.Text, TpDB)
                     If IsNothing(nSistema) Then
                         VisualizzaErrore(Errore.MessaggioErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     If NT.AccountMCP.ContainsKey(SAccount.NomeAccount) Then NT.AccountMCP.Remove(SAccount.NomeAccount)
                     NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
                     If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                         VisualizzaErrore(Errore.CodiceErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     SSistema = nSistema
                 End If
                 If RadioGroup3.SelectedIndex = 0 Then
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     VaiAConferma()
 
                     Exit Sub
@@ -516,11 +516,11 @@ Partial Friend Class FStart
                     Dim CS As New CSincro
                     If Not CS.InstallaPacchetto(SAccount, SSistema, True, nn, False, False, False, False, Errore, Nothing, Nothing, False) Then
                         VisualizzaErrore(Errore.MessaggioErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     If Not CS.CambiaCampiValuta(SSistema, Errore) Then
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Sub
                     End If
@@ -530,17 +530,17 @@ Partial Friend Class FStart
                     End If
                     If Not SSistema.SalvaSettaggiSO(Errore) Then
                         VisualizzaErrore(Errore.CodiceErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                 End If
 
                 If RadioGroup3.SelectedIndex = 1 Then
                     Dim nSist As CSistema = NT.Sistema
                     If IsNothing(nSist) Then
                         VisualizzaErrore(NT.TR("NOFINDDB"))
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     SSistema.Seme = nSist.Seme
@@ -548,29 +548,29 @@ Partial Friend Class FStart
                     Dim nn As Dictionary(Of String, Object) = CS.EstraiDataBase(nSist, True, Errore)
                     If IsNothing(nn) Then
                         VisualizzaErrore(Errore.MessaggioErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     SSistema.EseguiSQL("DELETE FROM so_settings", Errore, "XXX", False)
                     Dim NNS As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(JsonConvert.SerializeObject(nn))
                     If Not CS.InstallaPacchetto(SAccount, SSistema, True, NNS, False, False, False, False, Errore, Nothing, Nothing, False) Then
                         VisualizzaErrore(Errore.MessaggioErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     If Not SSistema.SalvaSettaggiSO(Errore) Then
                         VisualizzaErrore(Errore.CodiceErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     VaiAConferma()
                     Exit Sub
                 End If
 
 
                 If RadioGroup3.SelectedIndex = 2 Then
-                    CaricaDati = False
+                    VisualizzaAttesa = False
 
                     If CModelliOnLine1.LinkTemplate = "" Then
                         VisualizzaErrore(NT.TR("SELECTPATHTEMPLATEDB"))
@@ -591,18 +591,18 @@ Partial Friend Class FStart
                         File.Delete(NT.PercorsoTempUpdate + "pack.zenrerex")
                     End If
 
-                    CaricaDati(NT.TR("LOADTEMPLATEONLINE"), NT.TR("DOWNTEMPLATESEL")) = True
+                    VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("DOWNTEMPLATESEL")) = True
                     Try
                         Dim wClient As New Net.WebClient
                         wClient.DownloadFile(CModelliOnLine1.LinkTemplate, NT.PercorsoTempUpdate + "pack.zenrerex")
                     Catch ex As Exception
 
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(ex.Message)
                         Exit Sub
                     End Try
-                    CaricaDati = False
-                    CaricaDati(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
+                    VisualizzaAttesa = False
+                    VisualizzaAttesa(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
                     NT.SvuotaTEMP()
 
                     Using CC As ZipFile = ZipFile.Read(NT.PercorsoTempUpdate + "pack.zenrerex")
@@ -615,28 +615,28 @@ Partial Friend Class FStart
                     End If
                     Dim CS As New CSincro
                     If Not CS.InstallaPacchetto(SAccount, SSistema, False, nn, False, True, False, False, Errore, Nothing, Nothing, False) Then
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(Errore.MessaggioErrore)
                     End If
                     If Not CS.CambiaCampiValuta(SSistema, Errore) Then
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(Errore.MessaggioErrore)
                     End If
 
                     If Not SSistema.EseguiSQL("DELETE FROM so_dbversion", Errore, "214", False) Then
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         VisualizzaErrore(Errore.MessaggioErrore)
                     End If
                     If GGUIDAcquisto <> "" Then
                         If Not InstallaLicenza(Errore) Then
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             VisualizzaErrore(Errore.MessaggioErrore)
                         End If
                     End If
                     If Not SSistema.SalvaSettaggiSO(Errore) Then
                         VisualizzaErrore(Errore.MessaggioErrore)
                     End If
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     ConfiguraDataBase()
                     Exit Sub
                 End If
@@ -720,9 +720,9 @@ Partial Friend Class FStart
                 End If
             End If
             If XtraTabControl1.SelectedTabPage.Equals(XtraTabPage8) Then
-                CaricaDati(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
+                VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
                 Dim STemplate As String = NT.CercaTemplateDefault
-                CaricaDati = False
+                VisualizzaAttesa = False
                 If STemplate <> "" Then
                     If RadioGroup2.SelectedIndex = 0 Then
                         NUOVO = True
@@ -795,7 +795,7 @@ Partial Friend Class FStart
             End If
 
             If XtraTabControl1.SelectedTabPage.Equals(XtraTabPage16) Then
-                CaricaDati = False
+                VisualizzaAttesa = False
                 Dim AS1 As New CSincro
                 Dim CID As New Dictionary(Of String, Object)
                 CID.Add("informazioni_promozionali", IIf(WebBrowser1.Document.GetElementById("flag_attivita_promozionali").GetAttribute("checked") = "True", 1, 0))
@@ -808,7 +808,7 @@ Partial Friend Class FStart
                 CID.Add("intermediari", IIf(WebBrowser1.Document.GetElementById("flag_intermediari").GetAttribute("checked") = "True", 1, 0))
                 CID.Add("subfornitori", IIf(WebBrowser1.Document.GetElementById("flag_subfornitori").GetAttribute("checked") = "True", 1, 0))
                 SAccount = AS1.CreaAccountPocketSell(CTestone5.TestoInserito, CTestone4.TestoInserito, CID, Errore)
-                CaricaDati(NT.TR("CREATEACCOUNT"), NT.TR("CREATEACCOUNTD")) = True
+                VisualizzaAttesa(NT.TR("CREATEACCOUNT"), NT.TR("CREATEACCOUNTD")) = True
                 If IsNothing(SAccount) Then
                     If Errore.CodiceErrore = "user_requires_confirm_code" Then
                         LabelControl21.Text = "-02:00"
@@ -817,13 +817,13 @@ Partial Friend Class FStart
                         Timer4.Enabled = True
                         HyperlinkLabelControl3.Enabled = False
                         WebBrowser1.Visible = True
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
 
                     VisualizzaErrore(Errore.MessaggioErrore)
                     WebBrowser1.Visible = True
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     Exit Sub
                 End If
                 NuovoUtenteCloud = True
@@ -860,11 +860,11 @@ Partial Friend Class FStart
                 End If
 
 
-                CaricaDati(NT.TR("ACCOUNTD"), NT.TR("ICONNECT")) = True
+                VisualizzaAttesa(NT.TR("ACCOUNTD"), NT.TR("ICONNECT")) = True
                 Dim AS1 As New CSincro
 
                 Dim CC As Boolean = AS1.ControllaEsistenzaAccount(CTestone5.TestoInserito, Errore)
-                CaricaDati = False
+                VisualizzaAttesa = False
                 If Errore.MessaggioErrore <> "" Then
                     VisualizzaErrore(Errore.MessaggioErrore)
                     Exit Sub
@@ -911,18 +911,18 @@ Partial Friend Class FStart
                     Exit Sub
                 End If
 
-                CaricaDati(NT.TR("ACCOUNTD"), NT.TR("ICONNECT")) = True
+                VisualizzaAttesa(NT.TR("ACCOUNTD"), NT.TR("ICONNECT")) = True
                 Dim AS1 As New CSincro
                 If Not AS1.AggiungiAccountPocketSell(CTestone2.TestoInserito, CTestone3.TestoInserito, Errore) Then
                     If Errore.CodiceErrore = "not_logged_unconfirmed" Then
                         VisualizzaErrore(NT.TR("REPEATREGISTERMAIL"))
                         CTestone5.TestoInserito = CTestone2.TestoInserito
                         XtraTabControl1.SelectedTabPage = XtraTabPage9
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     VisualizzaErrore(Errore.MessaggioErrore)
-                    CaricaDati = False
+                    VisualizzaAttesa = False
                     Exit Sub
                 End If
                 If NUOVO Then
@@ -936,25 +936,25 @@ Partial Friend Class FStart
                     ID = AS1.RecuperMyNios(SAccount, Errore)
                     If IsNothing(ID) Then
                         VisualizzaErrore(Errore.MessaggioErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
-                    CModelliOnLine1.DatiMyNios = ID
+                    CModelliOnLine1.DatiMyIxrirex = ID
                 End If
 
-                CaricaDati = False
+                VisualizzaAttesa = False
                 If SAccount.Sistemi.Count = 0 Then
                     If NUOVO Then
-                        CaricaDati(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
+                        VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
                         Dim STemplate As String = NT.CercaTemplateDefault
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         If STemplate <> "" Then
                             CTestone7.TestoInserito = NT.TR("DBSTANDARD")
                             CTestone10.TestoInserito = NT.TR("DBSTANDARD")
 
                             If CreaDBDaTemplate(STemplate, Errore) = False Then
                                 VisualizzaErrore(Errore.MessaggioErrore)
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 Exit Sub
                             End If
                         Else
@@ -978,7 +978,7 @@ Partial Friend Class FStart
                     NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
                     If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                         VisualizzaErrore(Errore.CodiceErrore)
-                        CaricaDati = False
+                        VisualizzaAttesa = False
                         Exit Sub
                     End If
                     PrimaPartenza = False
@@ -1043,10 +1043,10 @@ Partial Friend Class FStart
                                 Exit Sub
                             End If
                             NavIndietro.Visible = False
-                            CaricaDati(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
+                            VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
                             Dim STemplate As String = NT.CercaTemplateDefault
-                            CaricaDati = False
-                            CaricaDati(NT.TR("CREATEACCOUNT"), NT.TR("CREATEACCOUNTD")) = True
+                            VisualizzaAttesa = False
+                            VisualizzaAttesa(NT.TR("CREATEACCOUNT"), NT.TR("CREATEACCOUNTD")) = True
                             CTestone7.TestoInserito = NomeDatabaseStandard
                             CTestone10.TestoInserito = NomeDatabaseStandard
                             CTestone1.TestoInserito = NT.TR("ANONYMOUS")
@@ -1055,21 +1055,21 @@ Partial Friend Class FStart
                             NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
                             If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                                 VisualizzaErrore(Errore.CodiceErrore)
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 Exit Sub
                             End If
-                            CaricaDati = False
+                            VisualizzaAttesa = False
 
                             If STemplate <> "" Then
                                 CTestone7.TestoInserito = NomeDatabaseStandard
                                 CTestone10.TestoInserito = NomeDatabaseStandard
                                 If CreaDBDaTemplate(STemplate, Errore) = False Then
                                     VisualizzaErrore(Errore.MessaggioErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
                             Else
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 Titolo = NT.TR("SELECTMODELDB")
                                 NavIndietro.Visible = False
                                 RadioGroup3.SelectedIndex = 2
@@ -1135,7 +1135,7 @@ Partial Friend Class FStart
                         Next
                         If RadioGroup2.SelectedIndex = 0 Or RadioGroup2.SelectedIndex = 2 Then
                             NavIndietro.Visible = True
-                            CaricaDati(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
+                            VisualizzaAttesa(NT.TR("CREATEDB"), NT.TR("PROGRAMCREATEDB")) = True
                             If Not DbLocale Then
                                 Dim SincroP As New CSincro
                                 Dim SUtente As String = ""
@@ -1162,7 +1162,7 @@ Partial Friend Class FStart
 
                                 If Not DB.CreaDataBaseBase(SSistema, SUtente, SPassword, True, Errore, False) Then
                                     VisualizzaErrore(Errore.MessaggioErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
 
@@ -1172,7 +1172,7 @@ Partial Friend Class FStart
                             Else
                                 If RadioGroup3.SelectedIndex = 2 Then
                                     If Not CreaDBDaTemplate(NT.PercorsoTempUpdate + "pack.zenrerex", Errore) Then
-                                        CaricaDati = False
+                                        VisualizzaAttesa = False
                                         VisualizzaErrore(Errore.MessaggioErrore)
                                         Exit Sub
                                     End If
@@ -1182,7 +1182,7 @@ Partial Friend Class FStart
                             End If
                             If IsNothing(SSistema) Then
                                 VisualizzaErrore(Errore.MessaggioErrore)
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 Exit Sub
                             End If
                             If RadioGroup3.SelectedIndex = 3 Then
@@ -1198,7 +1198,7 @@ Partial Friend Class FStart
                                 If Not CS.InstallaPacchetto(SAccount, SSistema, True, nn, False, True, False, False,
                                                         Errore, Nothing, Nothing, True) Then
                                     VisualizzaErrore(Errore.MessaggioErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
                                 If nn.ContainsKey("data") Then
@@ -1208,7 +1208,7 @@ Partial Friend Class FStart
                                 If nn.ContainsKey("file") Then
                                     If Not NT.CaricaFileDaPacchetto(SAccount, SSistema, nn.Item("file"), Errore) Then
                                         VisualizzaErrore(Errore.MessaggioErrore)
-                                        CaricaDati = False
+                                        VisualizzaAttesa = False
                                         Exit Sub
                                     End If
                                 End If
@@ -1216,7 +1216,7 @@ Partial Friend Class FStart
 
                                 If Not SSistema.SalvaSettaggiSO(Errore) Then
                                     VisualizzaErrore(Errore.CodiceErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
                             End If
@@ -1226,7 +1226,7 @@ Partial Friend Class FStart
                                 Dim nSist As CSistema = NT.Sistema
                                 If IsNothing(nSist) Then
                                     VisualizzaErrore(NT.TR("NOFINDDB"))
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
                                 SSistema.Seme = nSist.Seme
@@ -1234,19 +1234,19 @@ Partial Friend Class FStart
                                 Dim nn As Dictionary(Of String, Object) = CS.EstraiDataBase(nSist, True, Errore)
                                 If IsNothing(nn) Then
                                     VisualizzaErrore(Errore.MessaggioErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
                                 Dim NNS As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(JsonConvert.SerializeObject(nn))
                                 If Not CS.InstallaPacchetto(SAccount, SSistema, True, NNS, False, False, False, False, Errore, Nothing, Nothing, False) Then
                                     VisualizzaErrore(Errore.MessaggioErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
 
                                 If Not SSistema.SalvaSettaggiSO(Errore) Then
                                     VisualizzaErrore(Errore.CodiceErrore)
-                                    CaricaDati = False
+                                    VisualizzaAttesa = False
                                     Exit Sub
                                 End If
                             End If
@@ -1255,10 +1255,10 @@ Partial Friend Class FStart
                             NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
                             If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                                 VisualizzaErrore(Errore.CodiceErrore)
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 Exit Sub
                             End If
-                            CaricaDati = False
+                            VisualizzaAttesa = False
 
 
                             If RadioGroup3.SelectedIndex = 0 Then
@@ -1348,7 +1348,7 @@ Partial Friend Class FStart
                             NT.AccountMCP.Add(SAccount.NomeAccount, SAccount)
                             If Not NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) Then
                                 VisualizzaErrore(Errore.CodiceErrore)
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 Exit Sub
                             End If
 
@@ -1387,13 +1387,13 @@ Partial Friend Class FStart
                             File.Delete(NT.PercorsoTempUpdate + "pack.zenrerex")
                         End If
 
-                        CaricaDati(NT.TR("LOADTEMPLATEONLINE"), NT.TR("DOWNTEMPLATESEL")) = True
+                        VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("DOWNTEMPLATESEL")) = True
                         Try
                             Dim wClient As New Net.WebClient
                             wClient.DownloadFile(CModelliOnLine1.LinkTemplate, NT.PercorsoTempUpdate + "pack.zenrerex")
                         Catch ex As Exception
 
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             VisualizzaErrore(ex.Message)
                             Exit Sub
                         End Try
@@ -1401,19 +1401,19 @@ Partial Friend Class FStart
 
                         If Storia = TipoStoria.NuovaInstallazione Then
                             If CreaDBDaTemplate(NT.PercorsoTempUpdate + "pack.zenrerex", Errore) = False Then
-                                CaricaDati = False
+                                VisualizzaAttesa = False
                                 VisualizzaErrore(Errore.MessaggioErrore)
                                 Exit Sub
                             End If
                         Else
 
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                             LabelControl14.Text = NT.TR("")
                             PictureBox17.Image = My.Resources.database256
 
                             CTestone8.Visible = False
                             XtraTabControl1.SelectedTabPage = XtraTabPage10
-                            CaricaDati = False
+                            VisualizzaAttesa = False
                         End If
                     End If
 

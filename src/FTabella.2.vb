@@ -77,7 +77,7 @@ Partial Friend Class FTabella
         Me.SimpleButton2.Text = NT.TR("GUIDE")
         ' The first guide button appears only when DistributoreDOne is set. The second one is
         ' always hidden here.
-        Me.SimpleButton1.Visible = DistributoreDOne
+        Me.SimpleButton1.Visible = DistributoreLanveBex
         Me.SimpleButton2.Visible = False
 
         Me.category3.Properties.Caption = NT.TR("FEATURES") ' "Caratteristiche"

@@ -174,26 +174,26 @@ Partial Class FStart
             If NT.SalvaSettaggiMCP(NT.AccountMCP, NT.CNMCP, Errore) = False Then
                 VisualizzaErrore(Errore.CodiceErrore)
                 WebBrowser1.Visible = True
-                PROGRESS() = False
+                VisualizzaAttesa() = False
                 Exit Sub
             End If
         End If
-        PROGRESS() = False
+        VisualizzaAttesa() = False
         NuovoAccount = True
         Timer2.Enabled = False
 
         If NUOVO = True Then
-            PROGRESS(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
+            VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
             Dim Template As String = ""
             Template = NT.CercaTemplateDefault
-            PROGRESS() = False
+            VisualizzaAttesa() = False
             If Template <> "" Then
                 CTestone7.TestoInserito = NT.TR("DBSTANDARD")
                 CTestone10.TestoInserito = NT.TR("DBSTANDARD")
                 If CreaDBDaTemplate(Template, Errore) = False Then
                     VisualizzaErrore(Errore.MessaggioErrore)
                     WebBrowser1.Enabled = True
-                    PROGRESS() = False
+                    VisualizzaAttesa() = False
                     Exit Sub
                 End If
             Else
@@ -206,7 +206,7 @@ Partial Class FStart
                 Exit Sub
             End If
         Else
-            PROGRESS() = False
+            VisualizzaAttesa() = False
             Titolo = NT.TR("SELECTTYPEDB")
             NavIndietro.Visible = False
             XtraTabControl1.SelectedTabPage = XtraTabPage8
@@ -215,9 +215,9 @@ Partial Class FStart
     Private Function CaricaTemplateOnLine() As Boolean
         Try
             Dim MR As New CSincro
-            PROGRESS(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
+            VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
             Dim Dati As Dictionary(Of String, Object) = MR.RecuperaTemplate(Errore, "")
-            PROGRESS() = False
+            VisualizzaAttesa() = False
             If IsNothing(Dati) Then
                 VisualizzaErrore(Errore.MessaggioErrore)
                 Return False
@@ -396,7 +396,7 @@ Partial Class FStart
                     End If
                 End If
             ElseIf XtraTabControl1.SelectedTabPage.Equals(XtraTabPage2) Then
-                PROGRESS() = False
+                VisualizzaAttesa() = False
                 Titolo = NT.TR("SELECTTYPEDB")
                 NavIndietro.Visible = False
                 XtraTabControl1.SelectedTabPage = XtraTabPage8
