@@ -271,7 +271,7 @@ End Class
 <MoonSharpUserData>
 Friend Class ViewRow
 	Public RigaStile As DevExpress.XtraGrid.Views.Grid.RowCellStyleEventArgs = Nothing
-	Public RigaDati As DataRow = Nothing
+	Public RigaDati As System.Data.DataRow = Nothing
 	Public Function getcellvalue(fieldname As String) As Object
 		' DateTime values come back as seconds since 1970-01-01, matching sistemadizionario, and
 		' DBNull becomes Nothing. Other types are returned as stored, including DBNull.

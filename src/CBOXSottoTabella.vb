@@ -7,8 +7,8 @@ Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
-Imports CDati
-Imports CPocketSell
+Imports Zenrerex.CDati
+Imports Zenrerex.CPocketSell
 
 ''' <summary>
 ''' Drop-down picker hosted in Contenitore. Page 1 lists the main table, page 2 the sub-table rows
@@ -942,7 +942,7 @@ Friend Class CBOXSottoTabella
                 ' Each queued field's picker selects the remembered row with the same CampiFatti
                 ' list, without closing the box and without recalculating expressions. The
                 ' caller's final recalculation covers them all.
-                For Each OB() In ListaCampiRiordinati
+                For Each OB As Object() In ListaCampiRiordinati
                     Dim C As CCampoControllo = OB(0)
                     Dim BE As RepositoryItemButtonEdit = _TabellaPadre.VistaGriglia.Columns(C.NomeCampo).ColumnEdit
                     If IsNothing(BE) = False Then
@@ -1131,7 +1131,7 @@ Friend Class CBOXSottoTabella
                 ' The field's picker is found by its control key, or else by matching table name
                 ' in DB.SottoTabelle. When there is none, a new picker is built, and setting its
                 ' Campo loads its rows.
-                For Each OB() In ListaCampiRiordinati
+                For Each OB As Object() In ListaCampiRiordinati
                     Dim C As CCampoControllo = OB(0)
                     Dim SottoTabella As CBOXSottoTabella = Nothing
 

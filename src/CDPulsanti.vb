@@ -215,7 +215,7 @@ Friend Class CDPulsanti
                             P.Appearance.BackColor = NT.COLORE(CType(J("CDS"), Integer))
                             ' An IMAGE of 0 means the button has no icon.
                             If CType(J("IMAGE"), Integer) <> 0 Then
-                                P.Image = DB.TipiIconeMenu(CStr(CType(J("IMAGE"), Integer))).Item(4)
+                                P.Image = DB.TipiIconeMenu(CStr(CType(J("IMAGE"), Integer)))(4)
                             End If
                             AddHandler P.Click, AddressOf PremutoBottone
                             Panel1.Controls.Add(P)

@@ -270,7 +270,7 @@ Partial Friend Class CDati
     ''' Same rules as AggiornaPromemoriaTabella, but field values come from the detail instead of a
     ''' DataRow.
     ''' </summary>
-    Public Function AggiornaPromemoriaDettaglio(Sistema As CSistema, Dettaglio As CDati.IDettaglio, ByRef PromemoriaCambiati As Boolean, ByRef errore As CPocketSell.CErrore) As Boolean
+    Public Function AggiornaPromemoriaDettaglio(Sistema As CSistema, Dettaglio As IDettaglio, ByRef PromemoriaCambiati As Boolean, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
             Dim Modificato As Boolean = False

@@ -1,3 +1,4 @@
+Imports Zenrerex.CPocketSell
 Imports System.Data.OleDb
 Imports System.Collections.Generic
 Imports System.Drawing

@@ -1,3 +1,4 @@
+Imports Zenrerex.CDati
 Imports DevExpress.XtraReports.UI
 Imports DevExpress.Utils
 Imports TXTextControl

@@ -1,3 +1,4 @@
+Imports Zenrerex.CPocketSell
 Imports DevExpress.XtraBars.Docking2010
 Imports DevExpress.XtraEditors.Repository
 Imports Zenrerex.CDati

@@ -59,7 +59,7 @@ Friend Class CEditorSettaggiLANVEBEX
 
         If FileOperazione.ShowDialog = System.Windows.Forms.DialogResult.OK And FileOperazione.FileName <> "" Then
             Dim bytesImmagine() As Byte = My.Computer.FileSystem.ReadAllBytes(FileOperazione.FileName)
-            Dim img As Image = Image.FromStream(New IO.MemoryStream(bytesImmagine))
+            Dim img As Image = Image.FromStream(New System.IO.MemoryStream(bytesImmagine))
             Dim candidato As Integer = VGridControl2.FocusedRow.Tag(0)
             'le immagini in fase di upload possono essere solo quelle nuove (e quelle esistenti già riapplicate)
             Dim percorso As CPocketSell.DatPercorsoFile = NT.SmontaPercorso(FileOperazione.FileName)
@@ -154,7 +154,7 @@ Friend Class CEditorSettaggiLANVEBEX
 
         If FileOperazione.ShowDialog = System.Windows.Forms.DialogResult.OK And FileOperazione.FileName <> "" Then
             Dim bytesImmagine() As Byte = My.Computer.FileSystem.ReadAllBytes(FileOperazione.FileName)
-            Dim img As Image = Image.FromStream(New IO.MemoryStream(bytesImmagine))
+            Dim img As Image = Image.FromStream(New System.IO.MemoryStream(bytesImmagine))
             ' modifico il file esistente o ne creo uno nuovo. devo sempre creare un file con gguidrif "welcome"
             Dim percorso As CPocketSell.DatPercorsoFile = NT.SmontaPercorso(FileOperazione.FileName)
             If Not DB.InserisciFile(NT.Sistema, "*welcome*", "welcome", "welcome" & "." & percorso.EstensioneFile, img, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID, Errore) = True Then
@@ -1102,7 +1102,7 @@ Friend Class CEditorSettaggiLANVEBEX
 
         If FileOperazione.ShowDialog = System.Windows.Forms.DialogResult.OK And FileOperazione.FileName <> "" Then
             Dim bytesImmagine() As Byte = My.Computer.FileSystem.ReadAllBytes(FileOperazione.FileName)
-            Dim img As Image = Image.FromStream(New IO.MemoryStream(bytesImmagine))
+            Dim img As Image = Image.FromStream(New System.IO.MemoryStream(bytesImmagine))
             'le immagini in fase di upload possono essere solo quelle nuove (e quelle esistenti già riapplicate)
             Dim percorso As CPocketSell.DatPercorsoFile = NT.SmontaPercorso(FileOperazione.FileName)
             If Not DB.InserisciFile(NT.Sistema, "*logo*", "logo1", "logo1" & "." & percorso.EstensioneFile, img, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID, Errore) = True Then

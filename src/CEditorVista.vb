@@ -5,7 +5,7 @@ Imports DevExpress.XtraEditors
 
 Imports DevExpress.XtraEditors.ButtonPanel
 Imports DevExpress.XtraBars.Docking2010
-Imports CDati
+Imports Zenrerex.CDati
 Imports DevExpress.Utils
 Imports DevExpress.XtraBars.Docking
 Imports DevExpress.XtraEditors.Controls

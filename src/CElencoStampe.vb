@@ -1,3 +1,4 @@
+Imports Zenrerex.CPocketSell
 Imports DevExpress.XtraReports
 Imports DevExpress.XtraPrinting
 Imports System.IO
@@ -89,7 +90,7 @@ Friend Class CElencoStampe
 
         Dim Primo As Boolean = True
 
-        For Each Sql In StampaIniziale.StringheSQL
+        For Each Sql As Dictionary(Of String, Object) In StampaIniziale.StringheSQL
             If Primo = True Then
                 Dim RS As New Dictionary(Of String, Object)
                 RS.Add("id", 1)

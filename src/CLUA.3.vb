@@ -80,7 +80,7 @@ Partial Class CLUA
             VistaGriglia.Columns.Clear()
             ' Tabella is replaced, not emptied. A DataTable reference taken before this call keeps
             ' the old columns and rows.
-            Tabella = New DataTable
+            Tabella = New System.Data.DataTable
             VistaGriglia.GridControl.DataSource = Tabella
         End Sub
 
@@ -144,7 +144,7 @@ Partial Class CLUA
 
         Public VistaGriglia As DevExpress.XtraGrid.Views.Grid.GridView
 
-        Public Tabella As DataTable
+        Public Tabella As System.Data.DataTable
 
     End Class
 
@@ -164,7 +164,7 @@ Partial Class CLUA
                     Dim er As EditorRow = row(1)
                     If row(2) = 1 Then
                         Dim cbs As CBoxSTReport = row(3)
-                        Dim dt As DataTable = cbs.Griglia.DataSource
+                        Dim dt As System.Data.DataTable = cbs.Griglia.DataSource
                         For Each r As System.Data.DataRow In dt.Rows
                             If r.RowState <> DataRowState.Deleted Then
                                 For Each c As DataColumn In dt.Columns
@@ -441,7 +441,7 @@ Partial Class CLUA
     <MoonSharp.Interpreter.MoonSharpUserData>
     Partial Friend Class FormTable
         Private f As FSceltaSuTabella = Nothing
-        Public Tabella As DataTable = Nothing
+        Public Tabella As System.Data.DataTable = Nothing
         Private _height = 200
         Private _width = 200
         Public closewithx As Boolean = True
@@ -450,7 +450,7 @@ Partial Class CLUA
         ''' The form and its empty table are built here, so columns can be added before show.
         ''' </summary>
         Public Sub New()
-            Tabella = New DataTable
+            Tabella = New System.Data.DataTable
             f = New FSceltaSuTabella
             f.FormBorderStyle = FormBorderStyle.SizableToolWindow
             f.CTabella1.VisualizzaBottoni = False

@@ -169,7 +169,7 @@ Partial Class CLUA
             f.CTabella1.VistaGriglia.Columns.Clear()
             ' The old DataTable is replaced rather than emptied, so any reference a caller still
             ' holds to the previous Tabella no longer matches the grid.
-            Tabella = New DataTable
+            Tabella = New System.Data.DataTable
             f.CTabella1.VistaGriglia.GridControl.DataSource = Tabella
         End Sub
         Public Function adddatarow() As DataRow

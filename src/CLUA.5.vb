@@ -465,7 +465,7 @@ Partial Class CLUA
                 myfile.Multiselect = True
                 If myfile.ShowDialog() = DialogResult.OK Then
                     For Each s As String In myfile.FileNames
-                        Dim r As DataRow = table.Tabella.AggiungiRiga(True)
+                        Dim r As System.Data.DataRow = table.Tabella.AggiungiRiga(True)
                         Dim cp As Image = New Bitmap(s)
                         ' The thumbnail fits a square of DimensioneThumb on each side.
                         Dim ct As Image = NT.ScalaImmagine(New Bitmap(s), NT.Sistema.DimensioneThumb, NT.Sistema.DimensioneThumb, False)

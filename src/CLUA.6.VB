@@ -56,9 +56,9 @@ Partial Friend Class CLUA
         Function print(printname As String) As Print
             Dim stampa As New Print
             Dim idstampa As String = ""
-            Dim tabellastampa As DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM so_print WHERE tablename='" & Replace(Dettaglio.NomeTabella, "'", "''") & "'")
+            Dim tabellastampa As System.Data.DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM so_print WHERE tablename='" & Replace(Dettaglio.NomeTabella, "'", "''") & "'")
             If tabellastampa.Rows.Count = 0 Then Return Nothing
-            For Each rigastampa As DataRow In tabellastampa.Rows
+            For Each rigastampa As System.Data.DataRow In tabellastampa.Rows
                 If idstampa = "" Then
                     idstampa = rigastampa("GGUID")
                 End If

@@ -8,7 +8,7 @@ Partial Friend Class CLUA
     Partial Friend Class DataBase
 
         Public Function savefieldimage(tablename As String, fieldname As String, gguidrecord As String, savepath As String, rootname As String) As Boolean
-            Dim dt As DataTable
+            Dim dt As System.Data.DataTable
             Dim dr As System.Data.DataRow
             Dim valore As Dictionary(Of String, Object)
             Dim gguidfile As String
@@ -129,7 +129,7 @@ Partial Friend Class CLUA
                 If cbase.Campi.ContainsKey(fieldname) = False Then Return False
                 If Not cbase.Campi.Item(fieldname).TipoCampo = CDati.TipoCampo.Immagine And Not cbase.Campi.Item(fieldname).TipoCampo = CDati.TipoCampo.File Then Return False
 
-                Dim dt As DataTable
+                Dim dt As System.Data.DataTable
                 Dim dr As System.Data.DataRow
 
                 dt = NT.Sistema.Tabella("SELECT * FROM " & tablename & " WHERE gguid='" & Replace(gguidrecord, "'", "''") & "'")
@@ -270,7 +270,7 @@ Partial Friend Class CLUA
         End Sub
 
         Public Function date_format(tablename As String, fieldname As String, format As Integer) As Boolean
-            Dim dt As DataTable
+            Dim dt As System.Data.DataTable
             Dim param As Dictionary(Of String, Object)
             Dim param_str As String
             Dim sql As String
@@ -299,7 +299,7 @@ Partial Friend Class CLUA
             Return True
         End Function
         Public Function list_getvalues(listname As String) As List(Of String)
-            Dim dt As DataTable
+            Dim dt As System.Data.DataTable
             Dim val As List(Of String)
             Dim jsonval As JArray
             Dim trovato As Boolean
@@ -321,7 +321,7 @@ Partial Friend Class CLUA
             End Try
         End Function
         Public Sub list_addvalue(listname As String, value As String)
-            Dim dt As DataTable
+            Dim dt As System.Data.DataTable
             Dim jsonval As JArray
             Dim obj As JObject
             Dim trovato As Boolean
@@ -352,7 +352,7 @@ Partial Friend Class CLUA
             Next
         End Sub
         Public Function subtable_addpairing(tablename As String, fieldname As String, fromvalue As String, tovalue As String) As Boolean
-            Dim dt As DataTable
+            Dim dt As System.Data.DataTable
             Dim param As Dictionary(Of String, Object)
             Dim param_str As String
             Dim sql As String
@@ -388,7 +388,7 @@ Partial Friend Class CLUA
             Return True
         End Function
         Public Function subtable_tablename(tablename As String, fieldname As String, totablename As String) As Boolean
-            Dim dt As DataTable
+            Dim dt As System.Data.DataTable
             Dim param As Dictionary(Of String, Object)
             Dim param_str As String
             Dim sql As String

@@ -264,7 +264,7 @@ Partial Class CLUA
         ''' </summary>
         Public Sub savestringtofile(path As String, value As String)
             Try
-                IO.File.WriteAllText(path, value)
+                System.IO.File.WriteAllText(path, value)
 
             Catch
 
@@ -557,11 +557,11 @@ Partial Class CLUA
         ''' Returns full paths, one level only. A missing folder raises an exception.
         ''' </summary>
         Public Function listdirectory(path As String) As List(Of String)
-            Return IO.Directory.GetDirectories(path).ToList
+            Return System.IO.Directory.GetDirectories(path).ToList
         End Function
 
         Public Function listfiledirectory(path As String) As List(Of String)
-            Return IO.Directory.GetFiles(path).ToList
+            Return System.IO.Directory.GetFiles(path).ToList
         End Function
 
         Public Function openfolderdialog() As String

@@ -370,7 +370,7 @@ Partial Class CPocketSell
                     ' label.
                     If ElencoSchemi.Count = 0 Then
                         If NT.NPER(Dettaglio.TabellaDB.Editabile) Then
-                            PBB = FM.AggiungiVocePopMenu(Dettaglio.TabellaDB.EtichettaNuovo, {Dettaglio, "DUPLICA", {Dettaglio.TabellaDB.EtichettaNuovo, Dettaglio.NomeTabella}, ""}, My.Resources.Resources.cms32)
+                            PBB = FM.AggiungiVocePopMenu(Dettaglio.TabellaDB.EtichettaNuovo, {Dettaglio, "DUPLICA", New Object() {Dettaglio.TabellaDB.EtichettaNuovo, Dettaglio.NomeTabella}, ""}, My.Resources.Resources.cms32)
                             AddHandler PBB.ItemClick, AddressOf PremoBottonePOPDettaglio
                             ListaDup.Add(PBB)
                             ' Recording the new-record label stops a linked table whose label
@@ -380,7 +380,7 @@ Partial Class CPocketSell
                     Else
                         Dim Lista2 As New List(Of DevExpress.XtraBars.BarItem)
                         For Each Sch() As Object In ElencoSchemi
-                            PBB = FM.AggiungiVocePopMenu(Sch(1), {Dettaglio, "DUPLICA", {Dettaglio.TabellaDB.EtichettaNuovo, Dettaglio.NomeTabella}, Sch(0)}, My.Resources.Resources.cms32)
+                            PBB = FM.AggiungiVocePopMenu(Sch(1), {Dettaglio, "DUPLICA", New Object() {Dettaglio.TabellaDB.EtichettaNuovo, Dettaglio.NomeTabella}, Sch(0)}, My.Resources.Resources.cms32)
                             AddHandler PBB.ItemClick, AddressOf PremoBottonePOPDettaglio
                             Lista2.Add(PBB)
                         Next

@@ -1,5 +1,5 @@
 Imports System.Runtime.Remoting
-Imports CPocketSell.CErrore
+Imports Zenrerex.CPocketSell.CErrore
 Imports DevExpress.XtraReports.Parameters
 Imports DevExpress.XtraRichEdit.Model
 Imports Ionic.Zip

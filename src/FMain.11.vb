@@ -7,12 +7,12 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 Imports System.IO
 Imports MoonSharp.Interpreter
-Imports CDati
+Imports Zenrerex.CDati
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Runtime.CompilerServices
 Imports Zenrerex.DashBoard
-Imports CLUA
+Imports Zenrerex.CLUA
 Imports DevExpress.XtraBars.Navigation
 Imports DevExpress.XtraWaitForm
 Imports DevExpress.XtraEditors

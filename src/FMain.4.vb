@@ -164,7 +164,7 @@ Partial Friend Class FMain
             Dim ListaNomiTabella = New List(Of String)
             Dim NomeDLLSplash As String
             Dim TrovaDLLSplash As Boolean = False
-            For Each w In tbl.Rows
+            For Each w As DataRow In tbl.Rows
                ' Rows with form type 0 never produce a module.
                If w.RowState <> DataRowState.Deleted AndAlso w("formtype") <> 0 Then
                   Dim Parametri As Dictionary(Of String, Object) = MMain.NT.ConvertiInDizionario(w("param"))

@@ -388,7 +388,7 @@ Partial Friend Class FMain
     ''' thread, it marshals itself onto the form's thread; the return value of that call is
     ''' discarded and this path returns True.
     ''' </summary>
-    Public Function AggiornaAnagrafiche(ByVal NomeTabella As String, ByVal Riga As DataRow, ByRef errore As CPocketSell.CErrore) As Boolean
+    Public Function AggiornaAnagrafiche(ByVal NomeTabella As String, ByVal Riga As System.Data.DataRow, ByRef errore As CPocketSell.CErrore) As Boolean
 
         If FM.InvokeRequired Then
             Dim Aggiornamento As New CallBackAggiornaAnagrafiche(AddressOf AggiornaAnagrafiche)
@@ -451,12 +451,12 @@ Partial Friend Class FMain
                                 If TypeOf I Is CAnagrafica Then
 
                                     Dim Anagrafica As CAnagrafica = I
-                                    Dim Tabella As DataTable = Anagrafica.Tabella.Griglia.DataSource
+                                    Dim Tabella As System.Data.DataTable = Anagrafica.Tabella.Griglia.DataSource
                                     VistaSelezionata = Anagrafica.Tabella.VistaGriglia
 
                                     ' Rows are matched on gguid, so a row already shown is updated
                                     ' or removed rather than added twice.
-                                    Dim Righe() As DataRow = Tabella.Select("gguid='" + Riga("gguid").ToString + "'")
+                                    Dim Righe() As System.Data.DataRow = Tabella.Select("gguid='" + Riga("gguid").ToString + "'")
                                     If Righe.Count > 0 Then
 
                                         ' If the row's eli value still equals this list's Cestino,
@@ -466,7 +466,7 @@ Partial Friend Class FMain
                                         ' = 1 drops a row that comes back with eli = 0.
                                         If Riga("eli") = Anagrafica.Cestino Then
 
-                                            For Each R_ As DataRow In Righe
+                                            For Each R_ As System.Data.DataRow In Righe
                                                 ' The same DataRow instance is not copied onto
                                                 ' itself.
                                                 If R_.Equals(Riga) = False Then
@@ -481,7 +481,7 @@ Partial Friend Class FMain
 
                                             Anagrafica.Tabella.VistaGriglia.BeginDataUpdate()
 
-                                            For Each R_ As DataRow In Righe
+                                            For Each R_ As System.Data.DataRow In Righe
 
                                                 Anagrafica.Tabella.TabellaDati.Rows.Remove(R_)
                                             Next
@@ -501,7 +501,7 @@ Partial Friend Class FMain
                                             Anagrafica.Tabella.VistaGriglia.BeginDataUpdate()
 
 
-                                            Dim NuovoRecord As DataRow = Tabella.NewRow
+                                            Dim NuovoRecord As System.Data.DataRow = Tabella.NewRow
                                             NuovoRecord.ItemArray = Riga.ItemArray
                                             NuovoRecord("NN") = False
                                             NuovoRecord("CC") = 0
@@ -567,7 +567,7 @@ Partial Friend Class FMain
 
         Dim MostraDettaglio As Boolean = False
 
-        For Each riga As DataRow In Anagrafica.Tabella.TabellaDati.Rows
+        For Each riga As System.Data.DataRow In Anagrafica.Tabella.TabellaDati.Rows
             MostraDettaglio = True
             Exit For
         Next
@@ -615,7 +615,7 @@ Partial Friend Class FMain
         End If
 
         ' The auto-filter row is shown only when the grid's data source has rows.
-        If CType(Anagrafica.Tabella.Griglia.DataSource, DataTable).Rows.Count > 0 Then
+        If CType(Anagrafica.Tabella.Griglia.DataSource, System.Data.DataTable).Rows.Count > 0 Then
 
             Anagrafica.Tabella.VistaGriglia.OptionsView.ShowAutoFilterRow = True
 
@@ -633,7 +633,7 @@ Partial Friend Class FMain
     ''' Removes a deleted record from every open list and refreshes the views and web pages that use
     ''' NomeTabella. Unlike AggiornaAnagrafiche, it does not marshal to the UI thread.
     ''' </summary>
-    Public Function EliminaDaAnagrafiche(ByVal NomeTabella As String, ByVal Riga As DataRow, ByRef errore As CPocketSell.CErrore) As Boolean
+    Public Function EliminaDaAnagrafiche(ByVal NomeTabella As String, ByVal Riga As System.Data.DataRow, ByRef errore As CPocketSell.CErrore) As Boolean
 
 
         errore.Reset()
@@ -683,15 +683,15 @@ Partial Friend Class FMain
 
                             Dim Anagrafica As CAnagrafica = I
 
-                            Dim Tabella As DataTable = Anagrafica.Tabella.Griglia.DataSource
+                            Dim Tabella As System.Data.DataTable = Anagrafica.Tabella.Griglia.DataSource
 
-                            Dim Righe() As DataRow = Tabella.Select("gguid='" + gguid + "'")
+                            Dim Righe() As System.Data.DataRow = Tabella.Select("gguid='" + gguid + "'")
                             If Righe.Count > 0 Then
 
 
                                 Anagrafica.Tabella.VistaGriglia.BeginDataUpdate()
 
-                                For Each R_ As DataRow In Righe
+                                For Each R_ As System.Data.DataRow In Righe
                                     ' Each removal has its own Try, so one failing row does not
                                     ' stop the rest and EndDataUpdate is still reached.
                                     Try

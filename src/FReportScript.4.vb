@@ -3,7 +3,7 @@ Imports DevExpress.XtraBars.Navigation
 Imports DevExpress.XtraEditors
 Imports Newtonsoft.Json.Linq
 Imports Newtonsoft.Json
-Imports FEditorScriptLUA
+Imports Zenrerex.FEditorScriptLUA
 
 Partial Friend Class FReportScript
     Inherits DevExpress.XtraEditors.XtraForm

@@ -1,3 +1,4 @@
+Imports Zenrerex.CDati
 Imports DevExpress.XtraVerticalGrid.Rows
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraEditors.Controls

@@ -1,4 +1,4 @@
-Imports CDati
+Imports Zenrerex.CDati
 Imports CDocumenti
 Imports CTabelle
 Imports DevExpress.Utils

@@ -4,7 +4,7 @@ Partial Class CLUA
 <MoonSharpUserData>
 Partial Friend Class ReportTable
 	Public Sub New()
-		Tabella = New DataTable
+		Tabella = New System.Data.DataTable
 	End Sub
 	''' <summary>
 	''' Adds a DateTime column shown with the "g" format (short date plus short time). A fieldname

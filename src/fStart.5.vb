@@ -10,7 +10,7 @@ Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Net.Mail
 Imports System.ComponentModel
-Imports CPocketSell
+Imports Zenrerex.CPocketSell
 
 
 Partial Class FStart
