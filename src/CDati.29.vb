@@ -160,16 +160,16 @@ Partial Class CDati
             ' error. The flag is read only after both kinds of script have run.
             Dettaglio.BloccaSalvataggioPerScript = False
             ' Script keys are the table name, a dash and the integer value of the event.
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALVATAGGIO)) Then
-                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALVATAGGIO))
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PreSalvataggioScheda)) Then
+                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PreSalvataggioScheda))
                     If .Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, errore) = False Then
                         Return False
                     End If
                 End With
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALVATAGGIO)) Then
-                For Each S In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALVATAGGIO))
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PreSalvataggioScheda)) Then
+                For Each S In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PreSalvataggioScheda))
                     ' The dataview global is pointed at this record before each Lua script runs.
                     CType(S.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                     If Not MMain.LUA.Esegui(S, errore, True) Then
@@ -772,15 +772,15 @@ Partial Class CDati
 
             ' These scripts run after every write, so a failure here returns False for a record
             ' that is already stored.
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALTELL_SALVATAGGIO)) Then
-                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALTELL_SALVATAGGIO))
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PostSalvataggioScheda)) Then
+                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PostSalvataggioScheda))
                     If .Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, errore) = False Then
                         Return False
                     End If
                 End With
             End If
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALTELL_SALVATAGGIO)) Then
-                For Each S In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CInt(MBase.CCore.Eventi.ProprietàIndiceEventiScript.IndiceAzioneScript.SALTELL_SALVATAGGIO))
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PostSalvataggioScheda)) Then
+                For Each S In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CInt(CPocketSell.TipoScript.PostSalvataggioScheda))
                     CType(S.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                     If Not MMain.LUA.Esegui(S, errore, True) Then
                         Return False

@@ -13,14 +13,14 @@ Partial Class CDati
         errore.Reset()
         Try
             'eseguo gli script assegnati all'evento PreArchive
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreArchive) Then
-                With MMain.NT.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreArchive)
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreArchiviazioneScheda) Then
+                With MMain.NT.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreArchiviazioneScheda)
                     If .Execute(MMain.FM, MMain.NT, MMain.DB, Me, errore) = False Then Return False
                 End With
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreArchive) Then
-                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreArchive)
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreArchiviazioneScheda) Then
+                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreArchiviazioneScheda)
                     ' Each Lua script reads the current record through its "dataview" global,
                     ' so the global is pointed at this Dettaglio before every run.
                     CType(ScriptLUA.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
@@ -41,14 +41,14 @@ Partial Class CDati
             Next
 
             'eseguo gli script assegnati all'evento OnArchive
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Archive) Then
-                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Archive)
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostArchiviazioneScheda) Then
+                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostArchiviazioneScheda)
                     If .Execute(MMain.FM, MMain.NT, MMain.DB, Me, errore) = False Then Return False
                 End With
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Archive) Then
-                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Archive)
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostArchiviazioneScheda) Then
+                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostArchiviazioneScheda)
                     CType(ScriptLUA.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                     If MMain.LUA.Esegui(ScriptLUA, errore, False) = False Then Return False
                 Next
@@ -173,14 +173,14 @@ Partial Class CDati
         errore.Reset()
         Try
             'eseguo gli script assegnati all'evento PreDelete
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreDelete) Then
-                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreDelete)
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreCestinoScheda) Then
+                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreCestinoScheda)
                     If .Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, errore) = False Then Return False
                 End With
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreDelete) Then
-                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.PreDelete)
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreCestinoScheda) Then
+                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PreCestinoScheda)
                     CType(ScriptLUA.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                     If MMain.LUA.Esegui(ScriptLUA, errore, False) = False Then Return False
                 Next
@@ -238,14 +238,14 @@ Partial Class CDati
 
             'Aggiungo la gestione degli scriptLUA
             'eseguo gli script assegnati all'evento onDelete
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Delete) Then
-                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Delete)
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostCestinoScheda) Then
+                With Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostCestinoScheda)
                     If .Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, errore) = False Then Return False
                 End With
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Delete) Then
-                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CScript.TipoEvento.Delete)
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostCestinoScheda) Then
+                For Each ScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & CPocketSell.TipoScript.PostCestinoScheda)
                     CType(ScriptLUA.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                     If MMain.LUA.Esegui(ScriptLUA, errore, False) = False Then Return False
                 Next

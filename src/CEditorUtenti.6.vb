@@ -201,8 +201,8 @@ Partial Friend Class CEditorUtenti
                         ' Each update script gets the saved user's data in its datauser global
                         ' before it runs. A failing script shows its error but does not stop the
                         ' save.
-                        If NT.Sistema.IndiceScriptLUA.ContainsKey("**" & NomeProgramma & "-" & CLUA.TipoProcedura.AggiornamentoUtente) Then
-                            For Each sc As CLUA.CScriptLUA In NT.Sistema.IndiceScriptLUA("**" & NomeProgramma & "-" & CLUA.TipoProcedura.AggiornamentoUtente)
+                        If NT.Sistema.IndiceScriptLUA.ContainsKey("**" & NomeProgramma & "-" & CPocketSell.TipoScript.ModificaUtenti) Then
+                            For Each sc As CLUA.CScriptLUA In NT.Sistema.IndiceScriptLUA("**" & NomeProgramma & "-" & CPocketSell.TipoScript.ModificaUtenti)
                                 CType(sc.Script.Globals("datauser"), CLUA.DataUser)._iduser = dr!id
                                 CType(sc.Script.Globals("datauser"), CLUA.DataUser)._username = dr!username
                                 CType(sc.Script.Globals("datauser"), CLUA.DataUser)._usercategory = dr!categories

@@ -287,17 +287,17 @@ Partial Class CPocketSell
     Public Function ChiusuraDettaglio(ByVal Dettaglio As IDettaglio, ByRef errore As CErrore) As Boolean
         errore.Reset()
         Try
-            If MMain.NT.Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ChiusuraDettaglio) Then
-                Dim SC As Zenrerex.IScript = MMain.NT.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.ChiusuraDettaglio)
+            If MMain.NT.Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ChiudiScheda) Then
+                Dim SC As Zenrerex.IScript = MMain.NT.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.ChiudiScheda)
                 ' This script receives this object, not the view being closed.
                 Dim RIS As Boolean = SC.Execute(MMain.FM, MMain.NT, MMain.DB, Me, errore)
                 If RIS = False Then
                     If MsgBox(errore.MessaggioErrore & vbNewLine & MMain.NT.TR("CLOSE") & "?", MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo, MMain.NomeProgramma) = MsgBoxResult.No Then Return False
                 End If
             End If
-            If MMain.NT.Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ChiusuraDettaglio) Then
+            If MMain.NT.Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ChiudiScheda) Then
                 'Cerco fra gli script
-                For Each SC As CLUA.CScriptLUA In MMain.NT.Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & TipoScript.ChiusuraDettaglio)
+                For Each SC As CLUA.CScriptLUA In MMain.NT.Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & TipoScript.ChiudiScheda)
                     ' Each script must have a dataview global of type CLUA.DataView, or the cast
                     ' throws and the close ends with E136.
                     DirectCast(SC.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
@@ -370,8 +370,8 @@ Partial Class CPocketSell
                 End If
 
                 If Esegui Then
-                    If Me.Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.Conferma) Then
-                        Dim SC As Zenrerex.IScript = Me.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.Conferma)
+                    If Me.Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda) Then
+                        Dim SC As Zenrerex.IScript = Me.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda)
                         Dim RIS As Boolean = SC.Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, Campo, MMain.Errore)
                         ' A failing compiled script stops here, so the Lua scripts do not run.
                         ' Likewise, the first failing Lua script skips the rest.
@@ -381,9 +381,9 @@ Partial Class CPocketSell
                         End If
                     End If
 
-                    If Me.Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.Conferma) Then
+                    If Me.Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda) Then
                         'Cerco fra gli script
-                        For Each SC As CLUA.CScriptLUA In Me.Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & TipoScript.Conferma)
+                        For Each SC As CLUA.CScriptLUA In Me.Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda)
                             DirectCast(SC.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                             ' Both globals are set before each run so that each script sees the
                             ' current view and field.

@@ -26,14 +26,14 @@ Partial Friend Class CPocketSell
             ' Scripts are indexed by table name, "-" and the event. The compiled script runs
             ' first, then the Lua scripts in list order. The first Lua failure stops the scripts
             ' that follow it.
-            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & EventoCG.OnExit) Then
-                If Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & EventoCG.OnExit).Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, Campo, MMain.Errore) = False Then
+            If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ValoreInModificaScheda) Then
+                If Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.ValoreInModificaScheda).Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, Campo, MMain.Errore) = False Then
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                 End If
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & EventoCG.OnExit) Then
-                For Each Script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & EventoCG.OnExit)
+            If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ValoreInModificaScheda) Then
+                For Each Script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & TipoScript.ValoreInModificaScheda)
                     ' The globals belong to the script object, so the current record and field are
                     ' set again before every run.
                     DirectCast(Script.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
@@ -77,16 +77,16 @@ Partial Friend Class CPocketSell
     Public Sub CambioValoreCampoDettaglio(ByVal Dettaglio As IDettaglio, ByVal Campo As CDati.CCampoControllo)
         If Dettaglio.BLOCCAMODATT Then Exit Sub
         If IsNothing(MMain.NT.Sistema) = True Then Exit Sub
-        If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & EventoCG.OnChange) Then
-            If Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & EventoCG.OnChange).Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, Campo, MMain.Errore) = False Then
+        If Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda) Then
+            If Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda).Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, Campo, MMain.Errore) = False Then
                 MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                 Exit Sub
             End If
         End If
 
-        If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & EventoCG.OnChange) Then
+        If Sistema.IndiceScriptLUA.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda) Then
             Try
-                For Each Script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & EventoCG.OnChange)
+                For Each Script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(Dettaglio.NomeTabella & "-" & TipoScript.ValoreCambiatoScheda)
                     DirectCast(Script.Script.Globals("dataview"), CLUA.DataView).Dettaglio = Dettaglio
                     DirectCast(Script.Script.Globals("datafield"), CLUA.DataField).Campo = Campo
                     If MMain.LUA.Esegui(Script, MMain.Errore, True) = False Then

@@ -151,8 +151,8 @@ Partial Friend Class CTabella
             'Script
             'controllo se la tabella ha un evento
             Dim Res As Object
-            If MMain.NT.Sistema.IndiceScript.ContainsKey(_NomeTabella & "-" & CScript.Eventi.ScriptValoriCambiati) Then
-                Res = MMain.NT.Sistema.IndiceScript(_NomeTabella & "-" & CScript.Eventi.ScriptValoriCambiati).Execute(MMain.FM,
+            If MMain.NT.Sistema.IndiceScript.ContainsKey(_NomeTabella & "-" & CPocketSell.TipoScript.ValoreCambiatoRigaTabella) Then
+                Res = MMain.NT.Sistema.IndiceScript(_NomeTabella & "-" & CPocketSell.TipoScript.ValoreCambiatoRigaTabella).Execute(MMain.FM,
                                                                                   MMain.NT,
                                                                                   MMain.DB,
                                                                                   Me,
@@ -165,8 +165,8 @@ Partial Friend Class CTabella
                 End If
             End If
             'Script LUA
-            If MMain.NT.Sistema.IndiceScriptLUA.ContainsKey(_NomeTabella & "-" & CScript.Eventi.ScriptValoriCambiati) Then
-                For Each Script In MMain.NT.Sistema.IndiceScriptLUA(_NomeTabella & "-" & CScript.Eventi.ScriptValoriCambiati)
+            If MMain.NT.Sistema.IndiceScriptLUA.ContainsKey(_NomeTabella & "-" & CPocketSell.TipoScript.ValoreCambiatoRigaTabella) Then
+                For Each Script In MMain.NT.Sistema.IndiceScriptLUA(_NomeTabella & "-" & CPocketSell.TipoScript.ValoreCambiatoRigaTabella)
                     ' The globals are set before each run so the script works on this table, row
                     ' and field.
                     DirectCast(Script.Script.Globals("tableview"), CLUA.TableView).Tabella = Me

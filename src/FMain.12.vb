@@ -236,8 +236,8 @@ Partial Friend Class FMain
                 MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
             End If
             MMain.FM.CNotifiche1.Aggiorna(MMain.Errore)
-            If MMain.NT.Sistema.IndiceScript.ContainsKey("**" + MMain.NomeProgramma + "-" + CStr(Evento.OnActivate)) = True Then
-                Dim SC As IScript = MMain.NT.Sistema.IndiceScript("**" + MMain.NomeProgramma + "-" + CStr(Evento.OnActivate))
+            If MMain.NT.Sistema.IndiceScript.ContainsKey("**" + MMain.NomeProgramma + "-" + CStr(CPocketSell.TipoScript.AperturaDataBase)) = True Then
+                Dim SC As IScript = MMain.NT.Sistema.IndiceScript("**" + MMain.NomeProgramma + "-" + CStr(CPocketSell.TipoScript.AperturaDataBase))
                 If SC.Execute(MMain.FM, MMain.NT, MMain.DB, MMain.Errore) = False Then
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                 End If
