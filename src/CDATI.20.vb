@@ -365,7 +365,7 @@ Partial Friend Class CDati
                         Return False
                     End If
 
-                    If SalvaCampo(New CCampo("dbversion", "so_dbversion", TipoCampo.Testo), Sistema, errore, , False) = False Then
+                    If SalvaCampo(New CCampo("dbversion", "so_dbversion", TipoCampo.Testo), Sistema, errore, False, False, False) = False Then
                         Return False
                     End If
 

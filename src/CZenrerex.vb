@@ -428,7 +428,7 @@ Public Class CZenrerex
 
                 ' Queues all so_constant rows for the key in the sync box, found again by a query
                 ' because the inserted gguid is not kept.
-                DB.SalvaMultiInSyncBox(NT.Sistema, "so_constant", "SELECT gguid FROM  so_constant  WHERE constantkey='" & NT.CONVAP(key) & "'")
+                DB.SalvaMultiInSyncBox(NT.Sistema, "so_constant", "SELECT gguid FROM  so_constant  WHERE constantkey='" & NT.CONVAP(key) & "'", 0)
 
                 ' The constants editor is reloaded only when the options page exists, so an open
                 ' editor shows the new value.

@@ -112,11 +112,11 @@ Partial Friend Class FMain
                 If MMain.NT.CBOX(MMain.NT.TR("DBSYNC"), FMessaggio.TipoPulsanti.OKAnnulla, FMessaggio.TipoIcona.Info) = FMessaggio.TipoMessaggio.Annulla Then Exit Sub
             End If
             If Sist.StringaDataBase = "" Then
-                If MMain.DB.CreaDataBaseBase(Sist, MMain.NT.Sistema.NomeUtente, MMain.NT.Sistema.PassWordUtente, , MMain.Errore) = False Then
+                If MMain.DB.CreaDataBaseBase(Sist, MMain.NT.Sistema.NomeUtente, MMain.NT.Sistema.PassWordUtente, False, MMain.Errore) = False Then
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                 End If
                 If Sist.Cloud = False Then
-                    If MMain.DB.CreaDataBaseBase(Sist, MMain.NT.Sistema.NomeUtente, MMain.NT.Sistema.PassWordUtente, , MMain.Errore) = False Then
+                    If MMain.DB.CreaDataBaseBase(Sist, MMain.NT.Sistema.NomeUtente, MMain.NT.Sistema.PassWordUtente, False, MMain.Errore) = False Then
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                     End If
                 End If
@@ -141,7 +141,7 @@ Partial Friend Class FMain
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                     Exit Sub
                 End If
-                If MMain.DB.CreaDataBaseBase(Sist, , , True, MMain.Errore, True) = False Then
+                If MMain.DB.CreaDataBaseBase(Sist, Sist.NomeUtente, Sist.PassWordUtente, True, MMain.Errore, True) = False Then
                     MMain.FM("", "") = False
                     VisualizzaErrore(MMain.Errore.MessaggioErrore)
                 End If
@@ -232,7 +232,7 @@ Partial Friend Class FMain
             MMain.NT.AccountAttuale = Account
             MMain.DB.CaricaTabelleBase(MMain.NT.Sistema, MMain.Errore)
             MMain.FM.AggiornaTitoloForm()
-            If MMain.FM.GeneraMenu(, MMain.Errore) = False Then
+            If MMain.FM.GeneraMenu(False, MMain.Errore) = False Then
                 MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
             End If
             MMain.FM.CNotifiche1.Aggiorna(MMain.Errore)
@@ -268,7 +268,7 @@ Partial Friend Class FMain
             If MMain.NT.SalvaSettaggiMCP(MMain.NT.AccountMCP, MMain.NT.CNMCP, errore) = False Then
                 Return False
             End If
-            If MMain.FM.GeneraMenu(, errore) = False Then
+            If MMain.FM.GeneraMenu(False, errore) = False Then
                 Return False
             End If
         Catch ex As Exception
@@ -307,7 +307,7 @@ Partial Friend Class FMain
                 Dim percorso As String
                 stringaCN = Sistema.CN.ConnectionString
                 percorso = Sistema.PercorsoDataBase
-                If S.AggiornaAccount(MMain.NT.AccountMCP(MMain.NT.AccountAttuale), , errore) = False Then
+                If S.AggiornaAccount(MMain.NT.AccountMCP(MMain.NT.AccountAttuale), MMain.NT.Sistema, errore) = False Then
                     MMain.FM("", "") = False
                     MMain.FM.VisualizzaErrore(errore.MessaggioErrore)
                     Return False
@@ -322,13 +322,13 @@ Partial Friend Class FMain
                     Return False
                 End If
                 MMain.FM.AggiornaTitoloForm()
-                If MMain.FM.GeneraMenu(, errore) = False Then
+                If MMain.FM.GeneraMenu(False, errore) = False Then
                     MMain.FM("", "") = False
                     MMain.FM.VisualizzaErrore(errore.MessaggioErrore)
                     Return False
                 End If
                 MMain.FM("", "") = False
-                MMain.NT.CBOX(Replace(MMain.NT.TR("CONFIRMCONVERTCLOUD"), "*U*", MMain.NT.AccountMCP(MMain.NT.AccountAttuale).NomeAccount), , , "OK")
+                MMain.NT.CBOX(Replace(MMain.NT.TR("CONFIRMCONVERTCLOUD"), "*U*", MMain.NT.AccountMCP(MMain.NT.AccountAttuale).NomeAccount), FMessaggio.TipoPulsanti.OK, FMessaggio.TipoIcona.Info, "OK")
             Else
                 Dim NS As CSistema = S.CreaNuovoCloudZero(MMain.NT.AccountMCP(MMain.NT.AccountAttuale), Seme, Etichetta, errore)
                 If IsNothing(NS) Then

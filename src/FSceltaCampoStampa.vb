@@ -33,10 +33,10 @@ Friend Class FSceltaCampoStampa
                         .AggiungiRiga(
                             RigMask("tablename"),
                             RigCampo("fieldname"),
-                            "[" & RigCampo("fieldname") & "]",
+                            New Object() {"[" & RigCampo("fieldname") & "]",
                             0,
                             MMain.DB.CreaCCampo(RigCampo),
-                            RigMask("id"))
+                            RigMask("id")})
                     Next
                 Next
                 CSelettoreCampo1.ApplicaTabella()
