@@ -164,7 +164,7 @@ Partial Friend Class FMain
             Dim ListaNomiTabella = New List(Of String)
             Dim NomeDLLSplash As String
             Dim TrovaDLLSplash As Boolean = False
-            For Each w In tbl.Rows
+            For Each w As DataRow In tbl.Rows
                ' Rows with form type 0 never produce a module.
                If w.RowState <> DataRowState.Deleted AndAlso w("formtype") <> 0 Then
                   Dim Parametri As Dictionary(Of String, Object) = MMain.NT.ConvertiInDizionario(w("param"))
@@ -382,7 +382,7 @@ Partial Friend Class FMain
                   px.Dock = DockStyle.Fill
                   AccordionControl1.EndUpdate()
                Else
-                  If MMain.DistributoreDOne Then
+                  If MMain.DistributoreLanveBex Then
                      Dim Px As New CDBVuoto
                      NP.Controls.Add(Px)
                      Px.Dock = DockStyle.Fill
