@@ -319,6 +319,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public ReadOnly Property AppearanceDisabled As New DevExpress.Utils.AppearanceObject
         Public ReadOnly Property AppearanceReadOnly As New DevExpress.Utils.AppearanceObject
         Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel
+        Public ReadOnly Property DisplayFormat As New DevExpress.XtraGrid.Columns.GridColumnFormatInfo
 
         ''' <summary>The editor control this item is the Properties of, if any.</summary>
         Public Property OwnerEdit As Control
