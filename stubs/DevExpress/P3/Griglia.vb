@@ -104,6 +104,7 @@ Namespace DevExpress.XtraGrid
             ExportToXlsx(file)
         End Sub
         Public Sub ExportToPdf(file As String)
+            If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New CaratterePdf
             Dim doc As New PdfSharp.Pdf.PdfDocument()
             Dim fnt As New PdfSharp.Drawing.XFont("Arial", 8)
             Dim righe = Contenuto()
@@ -122,6 +123,23 @@ Namespace DevExpress.XtraGrid
             If g IsNot Nothing Then g.Dispose()
             doc.Save(file)
         End Sub
+    End Class
+
+    ''' <summary>Gives PDFsharp the first system font found (one face for every name).</summary>
+    Friend Class CaratterePdf
+        Implements PdfSharp.Fonts.IFontResolver
+        Public Function ResolveTypeface(familyName As String, bold As Boolean, italic As Boolean) As PdfSharp.Fonts.FontResolverInfo Implements PdfSharp.Fonts.IFontResolver.ResolveTypeface
+            Return New PdfSharp.Fonts.FontResolverInfo("unico")
+        End Function
+        Public Function GetFont(faceName As String) As Byte() Implements PdfSharp.Fonts.IFontResolver.GetFont
+            For Each d In {Environment.GetFolderPath(Environment.SpecialFolder.Fonts), "/usr/share/fonts"}
+                If d <> "" AndAlso IO.Directory.Exists(d) Then
+                    Dim f = IO.Directory.GetFiles(d, "*.ttf", IO.SearchOption.AllDirectories).OrderBy(Function(x) If(x.ToLower().Contains("arial") OrElse x.Contains("DejaVuSans.ttf"), 0, 1)).FirstOrDefault()
+                    If f IsNot Nothing Then Return IO.File.ReadAllBytes(f)
+                End If
+            Next
+            Return Nothing
+        End Function
     End Class
 
     Public Class GridColumnSummaryItem
@@ -185,8 +203,8 @@ Namespace DevExpress.XtraGrid
                 Aggancia(f, tasto)
             Next
         End Sub
-        Public Sub Imposta(valore As Object)
-            Scrivi(Controllo, valore)
+        Public Sub Imposta(v As Object)
+            Scrivi(Controllo, v)
             Originale = Valore()
         End Sub
         Public Function Valore() As Object
