@@ -195,9 +195,10 @@ Namespace DevExpress.XtraBars
     ''' <summary>A text row (not clickable).</summary>
     Public Class BarStaticItem
         Inherits BarItem
-        Public Property TextAlignment As ContentAlignment = ContentAlignment.MiddleLeft
+        Public Property TextAlignment As StringAlignment = StringAlignment.Near
         Friend Overrides Function CreaVoce(inMenu As Boolean, stile As BarItemPaintStyle) As ToolStripItem
-            Return Registra(New ToolStripLabel With {.TextAlign = TextAlignment, .ImageAlign = ContentAlignment.MiddleLeft}, inMenu, stile)
+            Dim a = {ContentAlignment.MiddleLeft, ContentAlignment.MiddleCenter, ContentAlignment.MiddleRight}(TextAlignment)
+            Return Registra(New ToolStripLabel With {.TextAlign = a, .ImageAlign = ContentAlignment.MiddleLeft}, inMenu, stile)
         End Function
     End Class
 
@@ -438,11 +439,13 @@ Namespace DevExpress.XtraBars
             ImageScalingSize = New Size(24, 24)
         End Sub
 
-        ''' <summary>Links the items; links to items that left the manager are dropped.</summary>
+        ''' <summary>Links the items (they join the manager); links to items that left the manager are dropped.</summary>
         Public Sub AddItems(items As BarItem())
             If Manager IsNot Nothing Then _Link.RemoveAll(Function(i) Not Manager.Items.Contains(i))
             For Each i In items
-                If i IsNot Nothing AndAlso Not _Link.Contains(i) Then _Link.Add(i)
+                If i Is Nothing OrElse _Link.Contains(i) Then Continue For
+                If Manager IsNot Nothing AndAlso i.Manager Is Nothing Then Manager.Items.Add(i)
+                _Link.Add(i)
             Next
         End Sub
 

@@ -703,7 +703,7 @@ Namespace DevExpress.XtraBars.Navigation
             Return If(aSchermo, RectangleToScreen(r), r)
         End Function
 
-        Private Function Stato(el As AccordionControlElement, comune As StateAppearances, leggi As Func(Of AppearanceObject, Boolean)) As AppearanceObject
+        Private Function Stato(el As AccordionControlElement, comune As StateAppearances, leggi As Func(Of AppearanceObject, Boolean), Optional conControllo As Boolean = True) As AppearanceObject
             Dim scelte As New List(Of AppearanceObject)
             If Not el.Enabled Then
                 scelte.Add(el.Appearance.Disabled) : scelte.Add(comune.Disabled)
@@ -712,7 +712,7 @@ Namespace DevExpress.XtraBars.Navigation
             ElseIf el Is _Sopra Then
                 scelte.Add(el.Appearance.Hovered) : scelte.Add(comune.Hovered)
             End If
-            scelte.Add(el.Appearance.Normal) : scelte.Add(comune.Normal) : scelte.Add(Appearance.AccordionControl)
+            scelte.Add(el.Appearance.Normal) : scelte.Add(comune.Normal) : If conControllo Then scelte.Add(Appearance.AccordionControl)
             Return scelte.FirstOrDefault(leggi)
         End Function
 
@@ -725,7 +725,7 @@ Namespace DevExpress.XtraBars.Navigation
                 Dim comune = If(el.Style = ElementStyle.Group, Appearance.Group, If(el.ContentContainer IsNot Nothing, Appearance.ItemWithContainer, Appearance.Item))
                 Dim b = Schermo(r.Bounds, False)
                 If Not e.ClipRectangle.IntersectsWith(b) Then Continue For
-                Dim ab = Stato(el, comune, Function(a) a.Options.UseBackColor AndAlso Not a.BackColor.IsEmpty)
+                Dim ab = Stato(el, comune, Function(a) a.Options.UseBackColor AndAlso Not a.BackColor.IsEmpty, False)
                 Dim bc = If(ab Is Nothing, fondo, Color.FromArgb(255, ab.BackColor))
                 If ab Is Nothing AndAlso (el Is _Sopra OrElse (el Is _Selezionato AndAlso el.Style = ElementStyle.Item)) Then bc = Schiarisci(fondo)
                 Using br As New SolidBrush(bc)
