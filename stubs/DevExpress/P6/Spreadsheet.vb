@@ -1,0 +1,136 @@
+' Stand-in for DevExpress Spreadsheet (XtraSpreadsheet control and the Spreadsheet API): reads an xlsx
+' file through ClosedXML, as far as the program reads cells. Covers only what Zenrerex calls.
+Imports ClosedXML.Excel
+
+Namespace DevExpress.Spreadsheet
+    Public Class CellValue
+        Private ReadOnly V As XLCellValue
+        Friend Sub New(v As XLCellValue)
+            Me.V = v
+        End Sub
+        Public ReadOnly Property IsEmpty As Boolean
+            Get
+                Return V.IsBlank
+            End Get
+        End Property
+        Public ReadOnly Property IsNumeric As Boolean
+            Get
+                Return V.IsNumber
+            End Get
+        End Property
+        Public ReadOnly Property IsText As Boolean
+            Get
+                Return V.IsText
+            End Get
+        End Property
+        Public ReadOnly Property IsBoolean As Boolean
+            Get
+                Return V.IsBoolean
+            End Get
+        End Property
+        Public ReadOnly Property IsDateTime As Boolean
+            Get
+                Return V.IsDateTime
+            End Get
+        End Property
+        ''' <summary>The number; a boolean gives 1/0, a date its OLE date.</summary>
+        Public ReadOnly Property NumericValue As Double
+            Get
+                If V.IsNumber Then Return V.GetNumber()
+                If V.IsBoolean Then Return If(V.GetBoolean(), 1, 0)
+                If V.IsDateTime Then Return V.GetDateTime().ToOADate()
+                Return 0
+            End Get
+        End Property
+        Public ReadOnly Property TextValue As String
+            Get
+                Return If(V.IsText, V.GetText(), Nothing)
+            End Get
+        End Property
+        Public ReadOnly Property BooleanValue As Boolean
+            Get
+                Return V.IsBoolean AndAlso V.GetBoolean()
+            End Get
+        End Property
+        Public ReadOnly Property DateTimeValue As Date
+            Get
+                Return If(V.IsDateTime, V.GetDateTime(), Date.MinValue)
+            End Get
+        End Property
+        Public Overrides Function ToString() As String
+            If V.IsBlank Then Return ""
+            If V.IsNumber Then Return V.GetNumber().ToString()
+            If V.IsDateTime Then Return V.GetDateTime().ToString()
+            Return V.ToString()
+        End Function
+    End Class
+
+    Public Class Cell
+        Public ReadOnly Property RowIndex As Integer
+        Public ReadOnly Property ColumnIndex As Integer
+        Friend Sub New(r As Integer, c As Integer)
+            RowIndex = r : ColumnIndex = c
+        End Sub
+    End Class
+
+    Public Class Range
+        Public ReadOnly Property RowCount As Integer
+        Public ReadOnly Property ColumnCount As Integer
+        Friend Sub New(r As Integer, c As Integer)
+            RowCount = r : ColumnCount = c
+        End Sub
+    End Class
+
+    Public Class Worksheet
+        Friend ReadOnly Foglio As IXLWorksheet
+        Friend Sub New(f As IXLWorksheet)
+            Foglio = f
+        End Sub
+        ''' <summary>From A1 to the last used row and column.</summary>
+        Public Function GetDataRange() As Range
+            If Foglio Is Nothing Then Return New Range(0, 0)
+            Dim u = Foglio.LastCellUsed()
+            If u Is Nothing Then Return New Range(0, 0)
+            Return New Range(u.Address.RowNumber, Foglio.LastColumnUsed().ColumnNumber())
+        End Function
+        ''' <summary>0-based column and row.</summary>
+        Public Function GetCellValue(column As Integer, row As Integer) As CellValue
+            If Foglio Is Nothing Then Return New CellValue(Blank.Value)
+            Return New CellValue(Foglio.Cell(row + 1, column + 1).Value)
+        End Function
+    End Class
+
+    Public Class Workbook
+        Friend Cartella As XLWorkbook
+        ''' <summary>Cells of all sheets whose text equals the searched one (case-insensitive).</summary>
+        Public Function Search(testo As String) As IEnumerable(Of Cell)
+            If Cartella Is Nothing Then Return New List(Of Cell)
+            Return Cartella.Worksheets.First().CellsUsed().Where(Function(c) String.Equals(c.GetFormattedString(), testo, StringComparison.CurrentCultureIgnoreCase)).
+                Select(Function(c) New Cell(c.Address.RowNumber - 1, c.Address.ColumnNumber - 1)).ToList()
+        End Function
+    End Class
+End Namespace
+
+Namespace DevExpress.XtraSpreadsheet
+    ''' <summary>Holds the loaded workbook (not drawn: the program reads it and shows its own grid).</summary>
+    Public Class SpreadsheetControl
+        Inherits Control
+        Public ReadOnly Property Document As New DevExpress.Spreadsheet.Workbook
+        Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel
+        Public Property MenuManager As Object
+        Public Sub LoadDocument(path As String)
+            Dim wb As New XLWorkbook(path)
+            If Document.Cartella IsNot Nothing Then Document.Cartella.Dispose()
+            Document.Cartella = wb
+        End Sub
+        Public ReadOnly Property ActiveWorksheet As DevExpress.Spreadsheet.Worksheet
+            Get
+                Return New DevExpress.Spreadsheet.Worksheet(Document.Cartella?.Worksheets.FirstOrDefault())
+            End Get
+        End Property
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing AndAlso Document.Cartella IsNot Nothing Then Document.Cartella.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+    End Class
+End Namespace
