@@ -166,7 +166,13 @@ Namespace TXTextControl
                 Return New Size(_img.Width * 15, _img.Height * 15)
             End Get
         End Property
-        ' In files importing TXTextControl, Image.FromStream binds here.
+        ' In files importing TXTextControl, Image names this class: it converts to and from System.Drawing.Image.
+        Public Shared Widening Operator CType(i As System.Drawing.Image) As Image
+            Return If(i Is Nothing, Nothing, New Image(i))
+        End Operator
+        Public Shared Widening Operator CType(i As Image) As System.Drawing.Image
+            Return If(i Is Nothing, Nothing, i.Immagine)
+        End Operator
         Public Shared Function FromStream(s As Stream, Optional useEmbeddedColorManagement As Boolean = False) As System.Drawing.Image
             Return System.Drawing.Image.FromStream(s, useEmbeddedColorManagement)
         End Function
@@ -399,6 +405,7 @@ Namespace TXTextControl
     Public Class Table
         Friend NRighe, NColonne, Inizio As Integer
         Friend ReadOnly Celle As New List(Of TableCell)
+        Friend ReadOnly Colonne As New List(Of TableColumn)
         Public Property ID As Integer
         Public ReadOnly Property Cells As TableCellCollection
         Public ReadOnly Property Rows As TableRowCollection
@@ -410,6 +417,9 @@ Namespace TXTextControl
         End Sub
         Friend Sub Ricostruisci()
             Celle.Clear()
+            Do While Colonne.Count < NColonne : Colonne.Add(New TableColumn) : Loop
+            If Colonne.Count > NColonne Then Colonne.RemoveRange(NColonne, Colonne.Count - NColonne)
+            For i = 0 To Colonne.Count - 1 : Colonne(i).Position = i + 1 : Next
             For i = 1 To NRighe
                 For j = 1 To NColonne
                     Celle.Add(New TableCell With {.Row = i, .Start = Inizio + 1})
@@ -451,6 +461,11 @@ Namespace TXTextControl
                 Return T.Celle.Count
             End Get
         End Property
+        Default Public ReadOnly Property Item(i As Integer) As TableCell
+            Get
+                Return T.Celle(i)
+            End Get
+        End Property
         Public Function GetItem() As TableCell
             Return T.Celle.FirstOrDefault()
         End Function
@@ -486,7 +501,10 @@ Namespace TXTextControl
             T.NColonne += 1 : T.Ricostruisci() : Return True
         End Function
         Public Function GetItem() As TableColumn
-            Return New TableColumn With {.Position = 1}
+            Return T.Colonne.FirstOrDefault()
+        End Function
+        Public Function GetEnumerator() As IEnumerator
+            Return T.Colonne.GetEnumerator()
         End Function
         Public Function Remove() As Boolean
             If T.NColonne <= 1 Then Return False
@@ -516,6 +534,11 @@ Namespace TXTextControl
             Owner.SelectedText = String.Join(vbLf, Enumerable.Repeat(riga, rows)) & vbLf
             Return True
         End Function
+        Default Public ReadOnly Property Item(i As Integer) As Table
+            Get
+                Return Lista(i)
+            End Get
+        End Property
         Public Function GetItem() As Table
             Dim p = Owner.SelectionStart
             Return Lista.LastOrDefault(Function(t) p >= t.Inizio AndAlso p <= t.Inizio + t.NRighe * t.NColonne + t.NRighe)

@@ -54,6 +54,9 @@ Namespace DevExpress.XtraRichEdit.API.Native
         Friend Sub New(p As Integer)
             ToInt = p
         End Sub
+        Public Shared Widening Operator CType(p As DocumentPosition) As Integer
+            Return p.ToInt
+        End Operator
     End Class
     Public Class DocumentRange
         Public ReadOnly Property Start As DocumentPosition
