@@ -212,7 +212,7 @@ Namespace TXTextControl
                     w.Write(im.Name) : w.Write(b.Length) : w.Write(b) : w.Write(im.TextPosition) : w.Write(im.Location.X) : w.Write(im.Location.Y)
                     w.Write(im.HorizontalScaling) : w.Write(im.VerticalScaling) : w.Write(CInt(im.InsertionMode))
                 Next
-                w.Write(Rtf)
+                w.Write(Rtf) : w.Write(TextLength)
                 w.Flush()
                 Return ms.ToArray()
             End Using
@@ -236,6 +236,7 @@ Namespace TXTextControl
                     imm.Add(im)
                 Next
                 ImpostaTesto(r.ReadString(), True)
+                If r.BaseStream.Position < r.BaseStream.Length Then TogliCodaRtf(r.ReadInt32())
                 TextFields.Lista.AddRange(campi) : Images.Lista.AddRange(imm)
             End Using
             Return True
@@ -259,6 +260,13 @@ Namespace TXTextControl
             End Try
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
+        ''' <summary>Reading RTF may add a final line break: text beyond the saved length is dropped.</summary>
+        Private Sub TogliCodaRtf(lunghezza As Integer)
+            If TextLength <= lunghezza OrElse Text.Substring(lunghezza).Trim(ChrW(10), ChrW(13)) <> "" Then Return
+            _sospendi = True
+            MyBase.Select(lunghezza, TextLength - lunghezza) : SelectedText = ""
+            _snap = Text : _sospendi = False
+        End Sub
         Private Sub Svuota()
             _sospendi = True
             MyBase.Clear()
@@ -267,6 +275,7 @@ Namespace TXTextControl
         End Sub
         Private Shared Function DaHtml(h As String) As String
             h = RegularExpressions.Regex.Replace(h, "(?is)<(head|style|script)[^>]*>.*?</\1>", "")
+            h = RegularExpressions.Regex.Replace(h, "\r?\n", " ")
             h = RegularExpressions.Regex.Replace(h, "(?i)<br\s*/?>|</p>|</div>|</tr>|</h\d>", vbLf)
             h = RegularExpressions.Regex.Replace(h, "<[^>]*>", "")
             Return Net.WebUtility.HtmlDecode(RegularExpressions.Regex.Replace(h, "\r?\n\s*\r?\n\s*$", vbLf))
@@ -274,7 +283,7 @@ Namespace TXTextControl
         Private Function InHtml() As String
             Dim sb As New StringBuilder("<html><head><meta charset=""utf-8""></head><body style=""font-family:" & Font.Name & ";font-size:" & Font.SizeInPoints & "pt"">")
             For Each r In Text.Split(ChrW(10))
-                sb.Append("<p style=""margin:0"">").Append(If(r = "", "&nbsp;", Net.WebUtility.HtmlEncode(r))).Append("</p>")
+                sb.Append("<p style=""margin:0"">").Append(If(r = "", "<br>", Net.WebUtility.HtmlEncode(r) & "</p>"))
             Next
             Return sb.Append("</body></html>").ToString()
         End Function
@@ -336,6 +345,9 @@ Namespace TXTextControl
                     SelectedText = tmp.Text
                 End Try
                 Dim messi = TextLength - prima
+                If messi > tmp.TextLength AndAlso Text.Substring(pos + tmp.TextLength, messi - tmp.TextLength).Trim(ChrW(10), ChrW(13)) = "" Then
+                    MyBase.Select(pos + tmp.TextLength, messi - tmp.TextLength) : SelectedText = "" : messi = tmp.TextLength
+                End If
                 Sposta(pos, 0, messi, Nothing)
                 _snap = Text
             Finally
