@@ -9,7 +9,7 @@ Namespace TXTextControl
             Return (mm * 72 / 25.4).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
         End Function
         Friend Function Crea(tc As TextControl) As Byte()
-            Dim lat = Encoding.GetEncoding(28591)
+            Dim lat = Encoding.GetEncoding(1252)
             Dim pagine = tc.Impagina()
             Dim oggetti As New List(Of Byte())
             Dim corpo = tc.Font.SizeInPoints, interl = corpo * 1.2

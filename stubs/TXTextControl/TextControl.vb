@@ -39,7 +39,7 @@ Namespace TXTextControl
             TextFields = New TextFieldCollection(Me) : Tables = New TableCollection(Me) : TextFrames = New TextFrameCollection(Me)
             Selection = New Selection(Me) : InputPosition = New InputPosition(Me)
             PageSize = New PageDimensions(Me, 210, 297) : PageMargins = New PageDimensions(Me, 25.4, 25.4, 25.4, 25.4)
-            HideSelection = False
+            HideSelection = False : BackColor = Color.White
         End Sub
 
         Public Property EditMode As EditMode
@@ -195,6 +195,14 @@ Namespace TXTextControl
         End Property
 
         ' ---- load / save ----
+        ''' <summary>The RTF, with the characters above 255 written as \u (Mono writes them as a broken \'hex).</summary>
+        Friend Function RtfCorretto() As String
+            Dim r = Rtf
+            For Each c In Text.Where(Function(x) AscW(x) > 255).Distinct()
+                r = r.Replace("\'" & Hex(AscW(c)), "\u" & CShort(AscW(c) - If(AscW(c) > 32767, 65536, 0)) & "?")
+            Next
+            Return r
+        End Function
         Private Function Serializza() As Byte()
             Using ms As New MemoryStream, w As New BinaryWriter(ms, Encoding.UTF8)
                 w.Write(Magia) : w.Write(Landscape)
@@ -212,7 +220,7 @@ Namespace TXTextControl
                     w.Write(im.Name) : w.Write(b.Length) : w.Write(b) : w.Write(im.TextPosition) : w.Write(im.Location.X) : w.Write(im.Location.Y)
                     w.Write(im.HorizontalScaling) : w.Write(im.VerticalScaling) : w.Write(CInt(im.InsertionMode))
                 Next
-                w.Write(Rtf) : w.Write(TextLength)
+                w.Write(RtfCorretto()) : w.Write(TextLength)
                 w.Flush()
                 Return ms.ToArray()
             End Using
@@ -309,7 +317,7 @@ Namespace TXTextControl
         End Sub
         Public Overloads Sub Save(ByRef data As Byte(), type As BinaryStreamType)
             Select Case type
-                Case BinaryStreamType.RichTextFormat, BinaryStreamType.RTF : data = Encoding.UTF8.GetBytes(Rtf)
+                Case BinaryStreamType.RichTextFormat, BinaryStreamType.RTF : data = Encoding.UTF8.GetBytes(RtfCorretto())
                 Case BinaryStreamType.HTMLFormat : data = Encoding.UTF8.GetBytes(InHtml())
                 Case Else : data = Serializza()
             End Select
@@ -317,7 +325,7 @@ Namespace TXTextControl
         Public Overloads Sub Save(ByRef data As String, type As StringStreamType)
             Select Case type
                 Case StringStreamType.HTMLFormat : data = InHtml()
-                Case StringStreamType.RichTextFormat : data = Rtf
+                Case StringStreamType.RichTextFormat : data = RtfCorretto()
                 Case Else : data = Text
             End Select
         End Sub
@@ -325,7 +333,7 @@ Namespace TXTextControl
             Select Case type
                 Case StreamType.AdobePDF : File.WriteAllBytes(path, PdfSemplice.Crea(Me))
                 Case StreamType.HTMLFormat : File.WriteAllText(path, InHtml(), Encoding.UTF8)
-                Case StreamType.RichTextFormat, StreamType.MSWord : File.WriteAllText(path, Rtf, Encoding.ASCII)
+                Case StreamType.RichTextFormat, StreamType.MSWord : File.WriteAllText(path, RtfCorretto(), Encoding.ASCII)
                 Case StreamType.PlainText : File.WriteAllText(path, Text, Encoding.UTF8)
                 Case Else : File.WriteAllBytes(path, Serializza())
             End Select
@@ -340,7 +348,7 @@ Namespace TXTextControl
             Try
                 MyBase.Select(pos, 0)
                 Try
-                    SelectedRtf = tmp.Rtf
+                    SelectedRtf = tmp.RtfCorretto()
                 Catch ex As Exception
                     SelectedText = tmp.Text
                 End Try
