@@ -7,12 +7,12 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 Imports System.IO
 Imports MoonSharp.Interpreter
-Imports CDati
+Imports Zenrerex.CDati
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Runtime.CompilerServices
 Imports Zenrerex.DashBoard
-Imports CLUA
+Imports Zenrerex.CLUA
 Imports DevExpress.XtraBars.Navigation
 Imports DevExpress.XtraWaitForm
 Imports DevExpress.XtraEditors
@@ -144,7 +144,7 @@ Partial Class FMain
                 AddHandler BottonePoP.ItemClick, AddressOf PremoBottonePOP
             End If
             Dim listagbb As New List(Of Object())
-            If MMain.DistributoreDOne = True Then
+            If MMain.DistributoreLanveBex = True Then
                 BottonePoP = MMain.FM.AggiungiVocePopMenu(MMain.NT.TR("GUIDEAI"), {"GUIDAAI"}, My.Resources.chatbot32, True)
                 AddHandler BottonePoP.ItemClick, AddressOf PremoBottonePOP
             End If

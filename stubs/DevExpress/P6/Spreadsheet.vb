@@ -4,64 +4,64 @@ Imports ClosedXML.Excel
 
 Namespace DevExpress.Spreadsheet
     Public Class CellValue
-        Private ReadOnly V As XLCellValue
-        Friend Sub New(v As XLCellValue)
-            Me.V = v
+        Private ReadOnly V As Object
+        Private ReadOnly T As XLDataType
+        Private ReadOnly Vuota As Boolean
+        Friend Sub New(c As IXLCell)
+            If c Is Nothing OrElse c.IsEmpty() Then Vuota = True : V = "" : Return
+            V = c.Value : T = c.DataType
         End Sub
         Public ReadOnly Property IsEmpty As Boolean
             Get
-                Return V.IsBlank
+                Return Vuota
             End Get
         End Property
         Public ReadOnly Property IsNumeric As Boolean
             Get
-                Return V.IsNumber
+                Return Not Vuota AndAlso T = XLDataType.Number
             End Get
         End Property
         Public ReadOnly Property IsText As Boolean
             Get
-                Return V.IsText
+                Return Not Vuota AndAlso T = XLDataType.Text
             End Get
         End Property
         Public ReadOnly Property IsBoolean As Boolean
             Get
-                Return V.IsBoolean
+                Return Not Vuota AndAlso T = XLDataType.Boolean
             End Get
         End Property
         Public ReadOnly Property IsDateTime As Boolean
             Get
-                Return V.IsDateTime
+                Return Not Vuota AndAlso T = XLDataType.DateTime
             End Get
         End Property
         ''' <summary>The number; a boolean gives 1/0, a date its OLE date.</summary>
         Public ReadOnly Property NumericValue As Double
             Get
-                If V.IsNumber Then Return V.GetNumber()
-                If V.IsBoolean Then Return If(V.GetBoolean(), 1, 0)
-                If V.IsDateTime Then Return V.GetDateTime().ToOADate()
+                If IsNumeric Then Return Convert.ToDouble(V)
+                If IsBoolean Then Return If(CBool(V), 1, 0)
+                If IsDateTime Then Return CDate(V).ToOADate()
                 Return 0
             End Get
         End Property
         Public ReadOnly Property TextValue As String
             Get
-                Return If(V.IsText, V.GetText(), Nothing)
+                Return If(IsText, CStr(V), Nothing)
             End Get
         End Property
         Public ReadOnly Property BooleanValue As Boolean
             Get
-                Return V.IsBoolean AndAlso V.GetBoolean()
+                Return IsBoolean AndAlso CBool(V)
             End Get
         End Property
         Public ReadOnly Property DateTimeValue As Date
             Get
-                Return If(V.IsDateTime, V.GetDateTime(), Date.MinValue)
+                Return If(IsDateTime, CDate(V), Date.MinValue)
             End Get
         End Property
         Public Overrides Function ToString() As String
-            If V.IsBlank Then Return ""
-            If V.IsNumber Then Return V.GetNumber().ToString()
-            If V.IsDateTime Then Return V.GetDateTime().ToString()
-            Return V.ToString()
+            Return Convert.ToString(V)
         End Function
     End Class
 
@@ -95,8 +95,8 @@ Namespace DevExpress.Spreadsheet
         End Function
         ''' <summary>0-based column and row.</summary>
         Public Function GetCellValue(column As Integer, row As Integer) As CellValue
-            If Foglio Is Nothing Then Return New CellValue(Blank.Value)
-            Return New CellValue(Foglio.Cell(row + 1, column + 1).Value)
+            If Foglio Is Nothing Then Return New CellValue(Nothing)
+            Return New CellValue(Foglio.Cell(row + 1, column + 1))
         End Function
     End Class
 
