@@ -16,7 +16,7 @@ Namespace TXTextControl
         Private _editMode As EditMode
         Private _scroll As ScrollBars = ScrollBars.Both
         Public ReadOnly Property TextFields As TextFieldCollection
-        Public ReadOnly Property Images As New ImageCollection
+        Public ReadOnly Property Images As New TXImageCollection
         Public ReadOnly Property Tables As TableCollection
         Public ReadOnly Property TextFrames As TextFrameCollection
         Public ReadOnly Property Selection As Selection

@@ -178,7 +178,7 @@ Namespace TXTextControl
         End Function
     End Class
 
-    Public Class ImageCollection
+    Public Class TXImageCollection
         Implements IEnumerable
         Friend Lista As New List(Of Image)
         Public ReadOnly Property Count As Integer
@@ -484,6 +484,11 @@ Namespace TXTextControl
         Public Function Add(p As TableAddPosition, n As Integer) As Boolean
             T.NRighe += n : T.Ricostruisci() : Return True
         End Function
+        Default Public ReadOnly Property Item(i As Integer) As TableRow
+            Get
+                Return New TableRow
+            End Get
+        End Property
         Public Function GetItem() As TableRow
             Return New TableRow
         End Function
