@@ -5,5 +5,9 @@ cd "$(dirname "$0")"
 if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v import >/dev/null; then
     apt-get update -qq && apt-get install -y -qq mono-complete xvfb imagemagick >/dev/null
 fi
+# The Visual Basic compiler that Mono's VBCodeProvider calls (stubs/VBCompiler/vbnc hands on to Roslyn's vbc.exe).
+dotnet restore -v q stubs/VBCompiler/VBCompiler.proj
+VBC="$HOME/.nuget/packages/microsoft.net.compilers.toolset/4.0.1/tasks/net472/vbc.exe"
+sed "s#@VBC@#$VBC#" stubs/VBCompiler/vbnc > /usr/local/bin/vbnc && chmod +x /usr/local/bin/vbnc
 export MONO_IOMAP=all
 xvfb-run -a dotnet test tests/Zenrerex.Tests/Zenrerex.Tests.vbproj
