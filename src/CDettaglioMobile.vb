@@ -356,6 +356,10 @@ Partial Class CDettaglioMobile
         Dim Trovate As New Dictionary(Of String, CSezioneMobile)
         ContenitoreTAB.SuspendLayout()
         TABPrincipale.Controls.Clear()
+        Sezioni.Clear() : TabelleAggiuntive.Clear() : LayoutDocumento = Nothing
+        While ContenitoreTAB.TabPages.Count > 1
+            ContenitoreTAB.TabPages.Remove(ContenitoreTAB.TabPages(1))
+        End While
         If _TabellaDB.TipoTabella = CDati.TipoModulo.Documento AndAlso DB.EsisteTabella(_NomeTabella & NT.SuffissoRighe, S) Then
             'Testata "-2", righe, piede "-4" su tre colonne
             Dim L As New TableLayoutPanel With {.Dock = DockStyle.Fill, .Margin = New Padding(0), .ColumnCount = 3, .RowCount = 3}
@@ -376,6 +380,9 @@ Partial Class CDettaglioMobile
                 L.Controls.Add(Trovate("-4|" & i), i, 2)
             Next
             LayoutDocumento = L
+            For i As Integer = 0 To 3
+                AddHandler Sezioni(i).RidimensionatoSchema, AddressOf AltezzeDocumento
+            Next
             TABPrincipale.Controls.Add(L)
         Else
             Trovate.Add("|0", NuovaSezione(TABPrincipale, Nothing))
@@ -444,10 +451,14 @@ Partial Class CDettaglioMobile
         For Each Pagina As XtraTabPage In ContenitoreTAB.TabPages
             If Pagina.Controls.Count > 0 AndAlso TypeOf Pagina.Controls(0) Is CSezioneTabella Then CType(Pagina.Controls(0), CSezioneTabella).AllineaSezioni()
         Next
-        If Not IsNothing(LayoutDocumento) Then
-            LayoutDocumento.RowStyles(0).Height = Sezioni(0).AltezzaMassima
-            LayoutDocumento.RowStyles(2).Height = Math.Max(Math.Max(Sezioni(1).AltezzaMassima, Sezioni(2).AltezzaMassima), Sezioni(3).AltezzaMassima)
-        End If
+        AltezzeDocumento(Nothing)
+    End Sub
+
+    'Documento: testata e piede alti quanto i loro campi
+    Private Sub AltezzeDocumento(Sezione As CSezioneMobile)
+        If IsNothing(LayoutDocumento) Then Exit Sub
+        LayoutDocumento.RowStyles(0).Height = Sezioni(0).AltezzaMassima
+        LayoutDocumento.RowStyles(2).Height = Math.Max(Math.Max(Sezioni(1).AltezzaMassima, Sezioni(2).AltezzaMassima), Sezioni(3).AltezzaMassima)
     End Sub
 
     Private Sub ContenitoreTAB_SelectedPageChanged(sender As Object, e As TabPageChangedEventArgs) Handles ContenitoreTAB.SelectedPageChanged
@@ -478,6 +489,7 @@ Partial Class CDettaglioMobile
     End Function
     Public Function MODATTTabelleAggiuntive() As Boolean Implements IDettaglio.MODATTTabelleAggiuntive
         For Each T As CTabella In TabelleAggiuntive.Values
+            If IsNothing(T.TabellaDati) OrElse Not T.TabellaDati.Columns.Contains("NN") Then Continue For
             For Each R As DataRow In T.TabellaDati.Rows
                 If R.RowState <> DataRowState.Deleted AndAlso R("NN") = True Then Return True
             Next
