@@ -67,9 +67,32 @@ Namespace DevExpress.XtraTab
     End Class
 
     ''' <summary>A TabControl with the callers' settings: hidden headers, header place, page events.</summary>
+    ''' <summary>The pages of an XtraTabControl; Add(text) makes the page and returns it.</summary>
+    Public Class XtraTabPageCollection
+        Inherits TabControl.TabPageCollection
+        Public Sub New(owner As TabControl)
+            MyBase.New(owner)
+        End Sub
+        Public Shadows Function Add(text As String) As XtraTabPage
+            Dim pagina As New XtraTabPage With {.Text = text}
+            MyBase.Add(pagina)
+            Return pagina
+        End Function
+        Public Shadows Sub Add(pagina As TabPage)
+            MyBase.Add(pagina)
+        End Sub
+    End Class
+
     Public Class XtraTabControl
         Inherits TabControl
         Implements ISupportInitialize
+        Private _Pagine As XtraTabPageCollection
+        Public Shadows ReadOnly Property TabPages As XtraTabPageCollection
+            Get
+                If _Pagine Is Nothing Then _Pagine = New XtraTabPageCollection(Me)
+                Return _Pagine
+            End Get
+        End Property
         Public Shadows ReadOnly Property Appearance As New AppearanceObject
         Public ReadOnly Property AppearancePage As New PageAppearance
         Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel
