@@ -40,7 +40,7 @@ Partial Class CAnagrafica : Inherits UserControl : Implements IPagina
     ''' all of that. CaricaDati runs before _VoceMenu is replaced, so during that call _VoceMenu
     ''' still refers to the previous item.
     ''' </summary>
-    Property VoceMenu As FMain.CVoceMenu
+    Property VoceMenu As FMain.CVoceMenu Implements IPagina.VoceMenu
         Get
             Return _VoceMenu
         End Get
@@ -94,7 +94,7 @@ Partial Class CAnagrafica : Inherits UserControl : Implements IPagina
     ''' gallery). It must run after _VoceMenu is set, since every step reads it. Any exception is
     ''' reported under code E382.
     ''' </summary>
-    Public Sub Inizializza() Implements IPagina.Inizializza
+    Public Sub Inizializza()
         Dim Colonna As DevExpress.XtraGrid.Columns.GridColumn
         Dim i As Integer
 

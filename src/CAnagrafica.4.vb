@@ -279,7 +279,7 @@ Partial Friend Class CAnagrafica
     ''' thread through a blocking Invoke. It returns True on every path, so callers learn of failure
     ''' only through errore (code E217 and the exception message).
     ''' </summary>
-    Public Function CaricaDati(StringaSQL As String, ByRef errore As CPocketSell.CErrore) As Boolean
+    Public Function CaricaDati(StringaSQL As String, ByRef errore As CPocketSell.CErrore) As Boolean Implements IPagina.CaricaDati
         errore.Reset()
         Try
             If CTabella1.InvokeRequired Then

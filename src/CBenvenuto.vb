@@ -21,13 +21,13 @@ Friend Class CBenvenuto
     End Sub
 
     Private _VisualizzaTabella As Boolean = True
-    Public ReadOnly Property Tabella() As CTabella
+    Public ReadOnly Property Tabella() As CTabella Implements IPagina.Tabella
         Get
             Return Nothing
         End Get
     End Property
 
-    Public Property VisualizzaTabella() As Boolean
+    Public Property VisualizzaTabella() As Boolean Implements IPagina.VisualizzaTabella
         Get
             Return _VisualizzaTabella
         End Get
@@ -36,7 +36,7 @@ Friend Class CBenvenuto
         End Set
     End Property
 
-    Public Property Cestino() As Integer
+    Public Property Cestino() As Integer Implements IPagina.Cestino
         Get
             Return 0
         End Get
@@ -45,7 +45,7 @@ Friend Class CBenvenuto
         End Set
     End Property
 
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IPagina.Editabile
         Get
             Return True
         End Get
@@ -54,7 +54,7 @@ Friend Class CBenvenuto
         End Set
     End Property
 
-    Public Property NumeroArchivio() As Integer
+    Public Property NumeroArchivio() As Integer Implements IPagina.NumeroArchivio
         Get
             Return 0
         End Get
@@ -62,11 +62,11 @@ Friend Class CBenvenuto
 
         End Set
     End Property
-    Public Property PaginaTAB() As DevExpress.XtraTab.XtraTabPage = Nothing
+    Public Property PaginaTAB() As DevExpress.XtraTab.XtraTabPage = Nothing Implements IPagina.PaginaTAB
 
-    Public Property TipoModulo() As CDati.TipoModulo = CDati.TipoModulo.Nessuno
+    Public Property TipoModulo() As CDati.TipoModulo = CDati.TipoModulo.Nessuno Implements IPagina.TipoModulo
 
-    Public Property VoceMenu() As FMain.CVoceMenu = Nothing
+    Public Property VoceMenu() As FMain.CVoceMenu = Nothing Implements IPagina.VoceMenu
 
     Public Sub PremoBottonePOP(ByVal sender As System.Object, ByVal e As ItemClickEventArgs) Implements IPagina.PremoBottonePOP
     End Sub

@@ -446,13 +446,13 @@ Friend Class CDashBoard
         End Set
     End Property
 
-    Public ReadOnly Property Tabella As CTabella
+    Public ReadOnly Property Tabella As CTabella Implements IPagina.Tabella
         Get
             Return Nothing
         End Get
     End Property
 
-    Public Property VisualizzaTabella As Boolean
+    Public Property VisualizzaTabella As Boolean Implements IPagina.VisualizzaTabella
         Set(value As Boolean)
             _VisualizzaTabella = value
         End Set
@@ -461,7 +461,7 @@ Friend Class CDashBoard
         End Get
     End Property
 
-    Public Property Cestino As Integer
+    Public Property Cestino As Integer Implements IPagina.Cestino
         Get
             Return 0
         End Get
@@ -470,7 +470,7 @@ Friend Class CDashBoard
         End Set
     End Property
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IPagina.Editabile
         Set(value As Boolean)
 
         End Set
@@ -479,7 +479,7 @@ Friend Class CDashBoard
         End Get
     End Property
 
-    Public Property NumeroArchivio As Integer
+    Public Property NumeroArchivio As Integer Implements IPagina.NumeroArchivio
         Set(value As Integer)
 
         End Set
@@ -488,7 +488,7 @@ Friend Class CDashBoard
         End Get
     End Property
 
-    Public Property PaginaTAB As DevExpress.XtraTab.XtraTabPage
+    Public Property PaginaTAB As DevExpress.XtraTab.XtraTabPage Implements IPagina.PaginaTAB
         Set(value As DevExpress.XtraTab.XtraTabPage)
             _PaginaTAB = value
         End Set
@@ -497,7 +497,7 @@ Friend Class CDashBoard
         End Get
     End Property
 
-    Public Property TipoModulo As CDati.TipoModulo
+    Public Property TipoModulo As CDati.TipoModulo Implements IPagina.TipoModulo
         Set(value As CDati.TipoModulo)
             _TipoModulo = value
         End Set
@@ -646,7 +646,7 @@ Friend Class CDashBoard
     ''' USERS in the module parameters, and a user missing from USERS gets one copied from another
     ''' user or the default. value must not be Nothing, since Modulo is read immediately.
     ''' </summary>
-    Public Property VoceMenu As FMain.CVoceMenu
+    Public Property VoceMenu As FMain.CVoceMenu Implements IPagina.VoceMenu
         Set(value As FMain.CVoceMenu)
             _VoceMenu = value
 

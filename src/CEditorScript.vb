@@ -322,12 +322,12 @@ Partial Class CEditorScript
             Case ValoreInModificaScheda : Return My.Resources.Script_FieldCard
             Case ValoreCambiatoScheda : Return My.Resources.Script_FieldCard
 
-            Case PreArchiviazioneScheda : Return My.Resources.Script_FieldCard
-            Case PostArchiviazioneScheda : Return My.Resources.Script_FieldCard
+            Case PreArchiviazioneScheda : Return My.Resources.Script_Card
+            Case PostArchiviazioneScheda : Return My.Resources.Script_Card
 
             Case AggiuntaRigaTabella : Return My.Resources.Script_Row
             Case PreSalvataggioRigaTabella : Return My.Resources.Script_Row
-            Case AcquisizioneContatoreRiga : Return My.Resources.Script_Card
+            Case AcquisizioneContatoreRiga : Return My.Resources.Script_Row
             Case PostSalvataggioRigaTabella : Return My.Resources.Script_Row
             Case PreCestinoRitaTabella : Return My.Resources.Script_Row
             Case PostCestinoRigaTabella : Return My.Resources.Script_Row
@@ -347,7 +347,7 @@ Partial Class CEditorScript
             Case AzioneProgramma : Return My.Resources.Script_Program
             Case RicezioneNuoviDatiSync : Return My.Resources.Script_DataSync
             Case RicezioneAggiornamentiDatiSync : Return My.Resources.Script_DataSync
-            Case RicezioneEliminazioneDatiSync : Return My.Resources.Script_DataSync
+            Case RicezioneEliminazioneDatiSync : Return My.Resources.Script_DeleteSync
             Case InizioSincronizzazione : Return My.Resources.Script_Program
             Case FineSincronizzazione : Return My.Resources.Script_Program
             Case ImportazioneDati : Return My.Resources.Script_Program

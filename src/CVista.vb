@@ -17,13 +17,13 @@ Friend Class CVista
             End If
         Next
     End Sub
-    Friend ReadOnly Property Tabella As CTabella
+    Friend ReadOnly Property Tabella As CTabella Implements IPagina.Tabella
         Get
 
             Return Nothing
         End Get
     End Property
-    Friend Property Cestino As Integer
+    Friend Property Cestino As Integer Implements IPagina.Cestino
         Get
             Return 0
         End Get
@@ -31,7 +31,7 @@ Friend Class CVista
 
         End Set
     End Property
-    Friend Property NumeroArchivio As Integer
+    Friend Property NumeroArchivio As Integer Implements IPagina.NumeroArchivio
         Get
             Return 0
         End Get
@@ -123,9 +123,9 @@ Friend Class CVista
 
     End Sub
     Private Viste As New List(Of CEditorVista)
-    Friend Property TipoModulo As CDati.TipoModulo = CDati.TipoModulo.Nessuno
+    Friend Property TipoModulo As CDati.TipoModulo = CDati.TipoModulo.Nessuno Implements IPagina.TipoModulo
     Private _PaginaTAB As DevExpress.XtraTab.XtraTabPage = Nothing
-    Friend Property PaginaTAB As DevExpress.XtraTab.XtraTabPage
+    Friend Property PaginaTAB As DevExpress.XtraTab.XtraTabPage Implements IPagina.PaginaTAB
         Get
             Return _PaginaTAB
         End Get
@@ -151,7 +151,7 @@ Friend Class CVista
 
     Private _VoceMenu As FMain.CVoceMenu = Nothing
 
-    Friend Property VoceMenu As FMain.CVoceMenu
+    Friend Property VoceMenu As FMain.CVoceMenu Implements IPagina.VoceMenu
 
         Get
             Return _VoceMenu
@@ -170,7 +170,7 @@ Friend Class CVista
         End Set
     End Property
 
-    Friend Property Editabile As Boolean
+    Friend Property Editabile As Boolean Implements IPagina.Editabile
         Get
             Return False
         End Get
@@ -178,7 +178,7 @@ Friend Class CVista
 
         End Set
     End Property
-    Friend Property VisualizzaTabella As Boolean
+    Friend Property VisualizzaTabella As Boolean Implements IPagina.VisualizzaTabella
 
         Get
             Return False

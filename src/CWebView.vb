@@ -15,11 +15,11 @@ Friend Class CWebView
         End Try
     End Sub
 
-    Friend ReadOnly Property Tabella As CTabella
+    Friend ReadOnly Property Tabella As CTabella Implements IPagina.Tabella
 
-    Friend Property Cestino As Integer
+    Friend Property Cestino As Integer Implements IPagina.Cestino
 
-    Friend Property NumeroArchivio As Integer
+    Friend Property NumeroArchivio As Integer Implements IPagina.NumeroArchivio
 
     Public Sub Inizializza()
         Try
@@ -66,7 +66,7 @@ Friend Class CWebView
         CBoxWebView1.InizializzaWeb()
     End Sub
 
-    Friend Property TipoModulo As CDati.TipoModulo = CDati.TipoModulo.Nessuno
+    Friend Property TipoModulo As CDati.TipoModulo = CDati.TipoModulo.Nessuno Implements IPagina.TipoModulo
 
     Public Sub New()
 
@@ -76,9 +76,9 @@ Friend Class CWebView
     End Sub
 
 
-    Friend Property PaginaTAB As XtraTabPage = Nothing
+    Friend Property PaginaTAB As XtraTabPage = Nothing Implements IPagina.PaginaTAB
 
-    Friend Property VoceMenu As FMain.CVoceMenu
+    Friend Property VoceMenu As FMain.CVoceMenu Implements IPagina.VoceMenu
         Set(value As FMain.CVoceMenu)
             ' Only the first non-Nothing value is stored and triggers Inizializza. Nothing and any
             ' later value leave the stored item unchanged.
@@ -96,9 +96,9 @@ Friend Class CWebView
         End Get
     End Property
 
-    Friend Property Editabile As Boolean
+    Friend Property Editabile As Boolean Implements IPagina.Editabile
 
-    Friend Property VisualizzaTabella As Boolean
+    Friend Property VisualizzaTabella As Boolean Implements IPagina.VisualizzaTabella
 
     ''' <summary>
     ''' Nothing is loaded here and the result is always True.

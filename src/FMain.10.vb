@@ -84,7 +84,7 @@ Partial Friend Class FMain
     ''' Setting True repeatedly keeps a single wait form open and only updates its texts. Setting
     ''' False when nothing is shown does nothing. Exceptions are discarded.
     ''' </summary>
-    WriteOnly Property VisualizzaAttesa(Titolo As String, Descrizione As String)
+    Default WriteOnly Property VisualizzaAttesa(Titolo As String, Descrizione As String)
 
         Set(value)
             Try

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Card hook that does no work: it only resets the error and reports success.
 ''' </summary>
-Class CScript_card : Implements IScript
+Class CScript_card : Inherits CScriptBase : Implements IScript
     Private _TableName As String = ""
     Private _FM As FMain
     Private _NT As CPocketSell
@@ -42,7 +42,7 @@ Class CScript_card : Implements IScript
     ''' <summary>
     ''' As in every hook here, the FM, NT and DB arguments shadow the properties of the same name.
     ''' </summary>
-    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Dettaglio As IDettaglio, ByRef GERROR As CPocketSell.CErrore) As Boolean
+    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Dettaglio As IDettaglio, ByRef GERROR As CPocketSell.CErrore) As Boolean Implements IScript.Execute
         GERROR.Reset()
 
 
@@ -53,7 +53,7 @@ End Class
 ''' <summary>
 ''' Card field hook that only resets the error and returns True.
 ''' </summary>
-Class CScript_FieldCard : Implements IScript
+Class CScript_FieldCard : Inherits CScriptBase : Implements IScript
     Private _TableName As String = ""
     Private _FM As FMain
     Private _NT As CPocketSell
@@ -91,7 +91,7 @@ Class CScript_FieldCard : Implements IScript
             _DB = value
         End Set
     End Property
-    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Dettaglio As IDettaglio, ByVal Campo As CDati.CCampoControllo, ByRef GERROR As CPocketSell.CErrore) As Boolean
+    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Dettaglio As IDettaglio, ByVal Campo As CDati.CCampoControllo, ByRef GERROR As CPocketSell.CErrore) As Boolean Implements IScript.Execute
         GERROR.Reset()
 
         Return True
@@ -101,7 +101,7 @@ End Class
 ''' <summary>
 ''' Row field hook that only resets the error and returns True.
 ''' </summary>
-Class CScript_FieldRow : Implements IScript
+Class CScript_FieldRow : Inherits CScriptBase : Implements IScript
     Private _TableName As String = ""
     Private _FM As FMain
     Private _NT As CPocketSell
@@ -139,7 +139,7 @@ Class CScript_FieldRow : Implements IScript
             _DB = value
         End Set
     End Property
-    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Tabella As CTabella, ByVal Riga As DataRow, ByRef GERROR As CPocketSell.CErrore) As Boolean
+    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Tabella As CTabella, ByVal Riga As DataRow, ByRef GERROR As CPocketSell.CErrore) As Boolean Implements IScript.Execute
         GERROR.Reset()
 
 
@@ -150,7 +150,7 @@ End Class
 ''' <summary>
 ''' Program-wide hook that only resets the error and returns True.
 ''' </summary>
-Class CScript_Program : Implements IScript
+Class CScript_Program : Inherits CScriptBase : Implements IScript
     Private _TableName As String = ""
     Private _FM As FMain
     Private _NT As CPocketSell
@@ -189,7 +189,7 @@ Class CScript_Program : Implements IScript
         End Set
     End Property
 
-    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByRef GERROR As CPocketSell.CErrore) As Boolean
+    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByRef GERROR As CPocketSell.CErrore) As Boolean Implements IScript.Execute
         GERROR.Reset()
 
         Return True
@@ -200,7 +200,7 @@ End Class
 ''' Row hook that overwrites the descrizione column of every row in the given table with one fixed
 ''' text, not only the row passed in.
 ''' </summary>
-Class CScript_Row : Implements IScript
+Class CScript_Row : Inherits CScriptBase : Implements IScript
     Private _TableName As String = ""
     Private _FM As FMain
     Private _NT As CPocketSell
@@ -244,7 +244,7 @@ Class CScript_Row : Implements IScript
     ''' The parameters FM, NT and DB have the same names as the properties, so inside Execute those
     ''' names refer to the arguments and not to the stored fields.
     ''' </summary>
-    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Tabella As CTabella, ByVal Riga As DataRow, ByRef GERROR As CPocketSell.CErrore) As Boolean
+    Public Function Execute(ByVal FM As FMain, ByVal NT As CPocketSell, ByVal DB As CDati, ByVal Tabella As CTabella, ByVal Riga As DataRow, ByRef GERROR As CPocketSell.CErrore) As Boolean Implements IScript.Execute
         ' GERROR is passed ByRef and reset first, so an error left by an earlier call is not
         ' returned with this result.
         GERROR.Reset()
