@@ -92,11 +92,11 @@ Partial Friend Class CTabella
     Private _EvidenziaSelezione As Boolean
     Private _VisualizzaBottoni As Boolean
 
-    Public BottoniSpeciali As Dictionary(Of String, WindowsUIButton)
+    Public BottoniSpeciali As New Dictionary(Of String, WindowsUIButton)
 
 
 #Region "Gestione bottoni estesi"
-    Private EventiEsterni As List(Of TipoBottone)
+    Private EventiEsterni As New List(Of TipoBottone)
 #End Region
 
 
