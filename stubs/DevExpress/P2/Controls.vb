@@ -121,14 +121,11 @@ Namespace DevExpress.XtraEditors.Controls
             End Get
         End Property
 
-        ''' <summary>The text shown on the button when it has no image.</summary>
+        ''' <summary>The text shown on the button when it has no image (arrows are drawn: Freccia).</summary>
         Friend Function Simbolo() As String
             If _Caption <> "" Then Return _Caption
             Select Case _Kind
                 Case ButtonPredefines.Close, ButtonPredefines.Delete : Return "×"
-                Case ButtonPredefines.Left : Return "◂"
-                Case ButtonPredefines.Up : Return "▴"
-                Case ButtonPredefines.Down, ButtonPredefines.Combo : Return "▾"
                 Case ButtonPredefines.Plus : Return "+"
                 Case ButtonPredefines.Redo : Return "↻"
                 Case ButtonPredefines.OK : Return "✓"
@@ -136,6 +133,22 @@ Namespace DevExpress.XtraEditors.Controls
                 Case Else : Return ""
             End Select
         End Function
+
+        ''' <summary>Draws the arrow of an arrow kind (Combo, Down, Up, Left) without caption or image.</summary>
+        Friend Sub Freccia(g As Graphics, r As Rectangle, colore As Color)
+            If _Caption <> "" OrElse _Image IsNot Nothing Then Return
+            Dim cx As Integer = r.X + r.Width \ 2, cy As Integer = r.Y + r.Height \ 2
+            Dim p As Point()
+            Select Case _Kind
+                Case ButtonPredefines.Combo, ButtonPredefines.Down : p = {New Point(cx - 4, cy - 2), New Point(cx + 4, cy - 2), New Point(cx, cy + 2)}
+                Case ButtonPredefines.Up : p = {New Point(cx - 4, cy + 2), New Point(cx + 4, cy + 2), New Point(cx, cy - 2)}
+                Case ButtonPredefines.Left : p = {New Point(cx + 2, cy - 4), New Point(cx + 2, cy + 4), New Point(cx - 2, cy)}
+                Case Else : Return
+            End Select
+            Using b As New SolidBrush(colore)
+                g.FillPolygon(b, p)
+            End Using
+        End Sub
     End Class
 
     Public Class EditorButtonCollection

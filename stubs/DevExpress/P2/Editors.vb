@@ -261,7 +261,7 @@ Namespace DevExpress.XtraEditors
             MyBase.OnEnabledChanged(e) : Colora(Focused)
         End Sub
         Protected Overrides Sub OnCreateControl()
-            MyBase.OnCreateControl() : Aggiorna()
+            MyBase.OnCreateControl() : Aggiorna() : PerformLayout()
         End Sub
     End Class
 
@@ -275,7 +275,7 @@ Namespace DevExpress.XtraEditors
             MyBase.New(p)
         End Sub
         Protected Overrides Function CreaCasella() As Control
-            Return New TextBox With {.Multiline = True, .AcceptsReturn = True, .WordWrap = True, .ScrollBars = ScrollBars.Vertical, .BorderStyle = BorderStyle.FixedSingle}
+            Return New TextBox With {.AutoSize = False, .Multiline = True, .AcceptsReturn = True, .WordWrap = True, .ScrollBars = ScrollBars.Vertical, .BorderStyle = BorderStyle.FixedSingle}
         End Function
         Public Shadows ReadOnly Property Properties As RepositoryItemMemoEdit
             Get
@@ -346,6 +346,7 @@ Namespace DevExpress.XtraEditors
                 c.FlatAppearance.BorderColor = SystemColors.ControlDark
                 AddHandler c.MouseDown, Sub(s, e) If e.Button = MouseButtons.Left Then PremiBottone(eb)
                 AddHandler c.Click, Sub(s, e) CliccaBottone(eb)
+                AddHandler c.Paint, Sub(s, e) eb.Freccia(e.Graphics, c.ClientRectangle, If(c.Enabled, c.ForeColor, SystemColors.GrayText))
                 _Pulsanti.Controls.Add(c)
                 larghezza += w
             Next
@@ -573,17 +574,20 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    ''' <summary>A list of rows from Properties.DataSource: shows DisplayMember, EditValue is ValueMember.</summary>
+    ''' <summary>A list of rows from Properties.DataSource: shows DisplayMember (Columns in the list), EditValue is ValueMember.</summary>
     Public Class LookUpEdit
         Inherits PopupBaseEdit
-        Private _Righe As New List(Of KeyValuePair(Of Object, String))
-        Private _Testi As New List(Of String)
+        Private _Oggetti As List(Of Object)
+        Private _Righe As List(Of KeyValuePair(Of Object, String))
+        Private _Testi As List(Of String)
         Public Sub New()
             Me.New(New RepositoryItemLookUpEdit)
         End Sub
         Protected Friend Sub New(p As RepositoryItemLookUpEdit)
             MyBase.New(p)
-            Tendina.DropDownStyle = ComboBoxStyle.DropDownList
+            Tendina.DrawMode = DrawMode.OwnerDrawFixed
+            AddHandler Tendina.DrawItem, AddressOf DisegnaRiga
+            AddHandler Tendina.DropDown, Sub(s, e) Tendina.DropDownWidth = Math.Max(Width, Properties.Columns.Sum(Function(c) If(c.Width > 0, c.Width, 100)) + 8)
         End Sub
         Public Shadows ReadOnly Property Properties As RepositoryItemLookUpEdit
             Get
@@ -596,31 +600,46 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Function ValoreDi(indice As Integer) As Object
             Return _Righe(indice).Key
         End Function
+        Protected Overrides Function TestoBloccato() As Boolean
+            Return True
+        End Function
+        Protected Overrides Function ValoreDaCasella() As Object
+            Dim i As Integer = Tendina.SelectedIndex
+            Return If(_Righe IsNot Nothing AndAlso i >= 0 AndAlso i < _Righe.Count, _Righe(i).Key, Nothing)
+        End Function
         Protected Overrides Sub Aggiorna()
-            If _Righe Is Nothing Then _Righe = New List(Of KeyValuePair(Of Object, String)) : _Testi = New List(Of String)
+            _Oggetti = Properties.Oggetti()
             _Righe = Properties.Righe()
-            If Not _Righe.Select(Function(r) r.Value).SequenceEqual(_Testi) Then _Testi = _Righe.Select(Function(r) r.Value).ToList()
+            Dim testi As List(Of String) = _Righe.Select(Function(r) r.Value).ToList()
+            If _Testi Is Nothing OrElse Not testi.SequenceEqual(_Testi) Then _Testi = testi
             MyBase.Aggiorna()
         End Sub
         Protected Overrides Sub MostraValore()
-            If _Righe Is Nothing Then Return
-            Dim cb As ComboBox = Tendina
-            Dim i As Integer = IndiceDi(EditValue)
-            Muto = True
-            Try
-                If i < cb.Items.Count AndAlso cb.SelectedIndex <> i Then cb.SelectedIndex = i
-            Finally
-                Muto = False
-            End Try
-            OnTextChanged(EventArgs.Empty)
+            If _Righe IsNot Nothing Then MyBase.MostraValore()
+        End Sub
+        Private Sub DisegnaRiga(sender As Object, e As DrawItemEventArgs)
+            e.DrawBackground()
+            If e.Index < 0 OrElse _Oggetti Is Nothing OrElse e.Index >= _Oggetti.Count Then Return
+            If Properties.Columns.Count = 0 Then
+                TextRenderer.DrawText(e.Graphics, _Testi(e.Index), e.Font, e.Bounds, e.ForeColor, TextFormatFlags.Left Or TextFormatFlags.VerticalCenter)
+                Return
+            End If
+            Dim x As Integer = e.Bounds.X
+            For Each c As LookUpColumnInfo In Properties.Columns
+                Dim w As Integer = If(c.Width > 0, c.Width, 100)
+                Dim t As String = RepositoryItemLookUpEdit.TestoCampo(RepositoryItemLookUpEdit.Campo(_Oggetti(e.Index), c.FieldName))
+                TextRenderer.DrawText(e.Graphics, t, e.Font, New Rectangle(x + 2, e.Bounds.Y, w - 4, e.Bounds.Height), e.ForeColor, TextFormatFlags.Left Or TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+                x += w
+            Next
         End Sub
         Public Overrides Property Text As String
             Get
-                Return If(IndiceDi(EditValue) >= 0, MyBase.Text, Properties.NullText)
+                Return MyBase.Text
             End Get
             Set(value As String)
+                If _Testi Is Nothing Then Return
                 Dim i As Integer = _Testi.IndexOf(value)
-                If i >= 0 Then EditValue = ValoreDi(i)
+                EditValue = If(i >= 0, ValoreDi(i), Nothing)
             End Set
         End Property
         ''' <summary>Reads DataSource again and shows EditValue.</summary>

@@ -289,24 +289,25 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        ''' <summary>The listed rows as (value, text) pairs.</summary>
-        Public Function Righe() As List(Of KeyValuePair(Of Object, String))
-            Dim r As New List(Of KeyValuePair(Of Object, String))
+        ''' <summary>The listed rows (DataRowView for a table) from DataSource.</summary>
+        Public Function Oggetti() As List(Of Object)
             Dim sorgente As Object = _DataSource
             If TypeOf sorgente Is DataTable Then sorgente = CType(sorgente, DataTable).DefaultView
             If TypeOf sorgente Is ComponentModel.IListSource Then sorgente = CType(sorgente, ComponentModel.IListSource).GetList()
-            If Not TypeOf sorgente Is IEnumerable Then Return r
-            For Each o In CType(sorgente, IEnumerable)
-                r.Add(New KeyValuePair(Of Object, String)(Campo(o, _ValueMember), TestoCampo(Campo(o, _DisplayMember))))
-            Next
-            Return r
+            If Not TypeOf sorgente Is IEnumerable Then Return New List(Of Object)
+            Return CType(sorgente, IEnumerable).Cast(Of Object).ToList()
         End Function
-        Private Shared Function Campo(o As Object, nome As String) As Object
-            If nome = "" Then Return o
+        ''' <summary>The listed rows as (value, text) pairs.</summary>
+        Public Function Righe() As List(Of KeyValuePair(Of Object, String))
+            Return Oggetti().Select(Function(o) New KeyValuePair(Of Object, String)(Campo(o, _ValueMember), TestoCampo(Campo(o, _DisplayMember)))).ToList()
+        End Function
+        ''' <summary>A field of a listed row (the row itself when nome is empty).</summary>
+        Public Shared Function Campo(o As Object, nome As String) As Object
+            If nome = "" OrElse o Is Nothing Then Return o
             Dim p As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(o).Find(nome, True)
             Return If(p Is Nothing, Nothing, p.GetValue(o))
         End Function
-        Private Shared Function TestoCampo(v As Object) As String
+        Friend Shared Function TestoCampo(v As Object) As String
             Return If(v Is Nothing OrElse IsDBNull(v), "", v.ToString())
         End Function
         Public Overrides Function TestoDaValore(valore As Object) As String
