@@ -48,8 +48,20 @@ Namespace DevExpress.XtraEditors
             AddHandler Casella.Leave, Sub(s, e)
                                           Colora(False) : MostraValore()
                                       End Sub
-            AddHandler p.Cambiato, Sub(s, e) Aggiorna()
-            AddHandler p.AppearanceFocused.Changed, Sub(s, e) Colora(Casella.Focused)
+            _Gestore = Sub(s, e) Aggiorna()
+            AddHandler p.Cambiato, _Gestore
+            AddHandler p.AppearanceFocused.Changed, _Gestore
+        End Sub
+        Private ReadOnly _Gestore As EventHandler
+
+        ''' <summary>Stops following Properties (a grid's cell editor shares them with the others).</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then
+                RemoveHandler _Prop.Cambiato, _Gestore
+                RemoveHandler _Prop.AppearanceFocused.Changed, _Gestore
+                _Suggerimento.Dispose()
+            End If
+            MyBase.Dispose(disposing)
         End Sub
 
         ''' <summary>The inner control that takes the typing.</summary>
@@ -587,7 +599,6 @@ Namespace DevExpress.XtraEditors
             MyBase.New(p)
             Tendina.DrawMode = DrawMode.OwnerDrawFixed
             AddHandler Tendina.DrawItem, AddressOf DisegnaRiga
-            AddHandler Tendina.DropDown, Sub(s, e) Tendina.DropDownWidth = Math.Max(Width, Properties.Columns.Sum(Function(c) If(c.Width > 0, c.Width, 100)) + 8)
         End Sub
         Public Shadows ReadOnly Property Properties As RepositoryItemLookUpEdit
             Get
@@ -612,6 +623,7 @@ Namespace DevExpress.XtraEditors
             _Righe = Properties.Righe()
             Dim testi As List(Of String) = _Righe.Select(Function(r) r.Value).ToList()
             If _Testi Is Nothing OrElse Not testi.SequenceEqual(_Testi) Then _Testi = testi
+            Tendina.DropDownWidth = Math.Max(Math.Max(1, Width), Properties.Columns.Sum(Function(c) If(c.Width > 0, c.Width, 100)) + 8)
             MyBase.Aggiorna()
         End Sub
         Protected Overrides Sub MostraValore()
