@@ -342,10 +342,10 @@ Partial Friend Class CDati
                     For Each elemento As JObject In conf 'CICLO IN CONF
                         If elemento("NC").ToString = campoinfo.NomeCampo Then
                             campoinfo.IndiceColonna = elemento("IN")
-                            campoinfo.VisualizzaColonna = MMain.NT.CONVBO(elemento("VS"))
+                            campoinfo.VisualizzaColonna = MMain.NT.CONVBO(CInt(elemento("VS")))
                             campoinfo.LarghezzaColonna = elemento("WD")
                             If elemento.TryGetValue("SO", Nothing) = True Then
-                                campoinfo.Ordinamento = elemento("SO")
+                                campoinfo.Ordinamento = CInt(elemento("SO"))
                             End If
                             Exit For
                         End If

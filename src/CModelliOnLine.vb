@@ -298,7 +298,7 @@ Class CModelliOnLine
                             ' A package matches a product only if its type is 8, its used flag is
                             ' 0 and its seed is the same. Exit For keeps just the first matching
                             ' package, so a product bought twice still gives one card.
-                            If k("type") = 8 And k("used") = 0 And k("seed").ToString = x("seed").ToString Then
+                            If CInt(k("type")) = 8 And CInt(k("used")) = 0 And k("seed").ToString = x("seed").ToString Then
                                 ' Purchased cards never get a group, so they always show directly
                                 ' on the first screen. They also have no shop link, so no world
                                 ' icon is drawn.

@@ -134,7 +134,7 @@ Partial Friend Class CMyNios
 
             For Each Pack As JObject In packs
                 agg = True
-                If Pack("type") = 8 Or Pack("type") = 9 Then
+                If CInt(Pack("type")) = 8 Or CInt(Pack("type")) = 9 Then
                     If CBool(Pack("used")) = True Then
                         agg = False
                     End If

@@ -176,7 +176,7 @@ Partial Class CPocketSell
                             If sis.TryGetValue("VSTD", Nothing) Then Sistema.VersioneStandard = MMain.NT.CONVBO(sis("VSTD").ToObject(Of Integer))
                             If sis.TryGetValue("CLOUD", Nothing) Then Sistema.Cloud = MMain.NT.CONVBO(sis("CLOUD").ToObject(Of Integer))
                             If sis.TryGetValue("TCLOUD", Nothing) Then Sistema.TaglioCloud = sis("TCLOUD").ToString
-                            If sis.TryGetValue("PRUSER", Nothing) Then Sistema.Prezzo_Per_Utenti = MMain.NT.CONVBO(sis("PRUSER"))
+                            If sis.TryGetValue("PRUSER", Nothing) Then Sistema.Prezzo_Per_Utenti = MMain.NT.CONVBO(CInt(sis("PRUSER")))
                             If sis.TryGetValue("QTUSER", Nothing) Then Sistema.Quota_Utenti = sis("QTUSER")
                             If sis.TryGetValue("USEROWNER", Nothing) Then Sistema.MailPropietario = sis("USEROWNER")
                             If sis.TryGetValue("IDOWNER", Nothing) Then Sistema.IDPropietario = sis("IDOWNER")

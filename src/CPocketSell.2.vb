@@ -58,7 +58,7 @@ Partial Friend Class CPocketSell
                         Catch ex As Exception
                         End Try
                         If Not IsNothing(Immagine) Then
-                            MMain.DB.InserisciFile(Sistema, elemento("tablename").ToString, elemento("gguidrif").ToString, elemento("filename").ToString, Immagine, elemento("type"), NTID, errore)
+                            MMain.DB.InserisciFile(Sistema, elemento("tablename").ToString, elemento("gguidrif").ToString, elemento("filename").ToString, Immagine, CInt(elemento("type")), NTID, errore)
                             If Not listatabelle.Contains(elemento("tablename").ToString) Then listatabelle.Add(elemento("tablename").ToString)
                             listaguid.Add(elemento("gguidrif").ToString)
                         End If
@@ -66,7 +66,7 @@ Partial Friend Class CPocketSell
                     Else
                         ' Unlike images, a failed insert of any other file type stops the whole
                         ' load.
-                        If Not MMain.DB.InserisciFile(Sistema, elemento("tablename").ToString, elemento("gguidrif").ToString, elemento("filename").ToString, listabyte, elemento("type"), NTID, errore) Then
+                        If Not MMain.DB.InserisciFile(Sistema, elemento("tablename").ToString, elemento("gguidrif").ToString, elemento("filename").ToString, listabyte, CInt(elemento("type")), NTID, errore) Then
                             Return False
                         End If
                     End If

@@ -963,7 +963,7 @@ Friend Class CSistema
                                     If PannelliEsterni.ContainsKey(O11.GGUID) = False Then
                                         VersioneAgg = True
                                     Else
-                                        If PannelliEsterni.Item(O11.GGUID) < O11.Version Then
+                                        If CInt(PannelliEsterni.Item(O11.GGUID)) < O11.Version Then
                                             VersioneAgg = True
                                             PannelliEsterni.Remove(O11.GGUID)
                                         End If
@@ -1296,7 +1296,7 @@ Friend Class CSistema
                     If IsNothing(LimitiDati) = False Then LimitiDati.RemoveAll()
                     ParametriSOOLD = Settings.ToString
                     If Settings.ContainsKey("SEED") = True Then _Seme = Settings.Item("SEED").ToString
-                    If Settings.ContainsKey("DKLUA") = True Then DarkModeLUA = NT.CONVBO(Settings.Item("DKLUA"))
+                    If Settings.ContainsKey("DKLUA") = True Then DarkModeLUA = NT.CONVBO(CInt(Settings.Item("DKLUA")))
                     If Settings.ContainsKey("FONTLUA") = True Then FontLUA = NT.CARATTERE(Settings.Item("FONTLUA"))
                     If Settings.ContainsKey("LIM") = True AndAlso Settings.Item("LIM").ToString <> "" Then
                         LimitiDati = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(NT.DECRIPTA(Settings.Item("LIM").ToString))
@@ -1332,16 +1332,16 @@ Friend Class CSistema
                     If Settings.ContainsKey("BFCWE") = True Then ColoreTestoPulsanteBenvenuto = NT.COLORE(Settings.Item("BFCWE"))
                     If Settings.ContainsKey("BFCWE2") = True Then ColoreTestoPulsanteBenvenuto2 = NT.COLORE(Settings.Item("BFCWE2"))
                     If Settings.ContainsKey("IMWE") = True Then IndiceImmagineBenvenuto = Settings.Item("IMWE").ToObject(Of Integer)
-                    If Settings.ContainsKey("WELCOME") = True Then VediBenvenuto = NT.CONVBO(Settings.Item("WELCOME"))
-                    If Settings.ContainsKey("LWELCOME") = True Then BloccaVediBenvenuto = NT.CONVBO(Settings.Item("LWELCOME"))
+                    If Settings.ContainsKey("WELCOME") = True Then VediBenvenuto = NT.CONVBO(CInt(Settings.Item("WELCOME")))
+                    If Settings.ContainsKey("LWELCOME") = True Then BloccaVediBenvenuto = NT.CONVBO(CInt(Settings.Item("LWELCOME")))
 
                     If Settings.ContainsKey("TCLOUD") = True Then TaglioCloud = Settings.Item("TCLOUD").ToString
-                    If Settings.ContainsKey("DCLOUD") = True Then DemoCloud = NT.CONVBO(Settings.Item("DCLOUD"))
+                    If Settings.ContainsKey("DCLOUD") = True Then DemoCloud = NT.CONVBO(CInt(Settings.Item("DCLOUD")))
                     If Settings.ContainsKey("VSYNC") = True Then VerSync = Settings.Item("VSYNC")
                     If Settings.ContainsKey("CSCAD") = True Then ScadenzaTid = Settings.Item("CSCAD").ToObject(Of Double)
                     If Settings.ContainsKey("CSDB") = True Then ColoreSfondoFasciaDB = NT.COLORE(Settings.Item("CSDB"))
                     If Settings.ContainsKey("CTDB") = True Then ColoreTestoFasciaDB = NT.COLORE(Settings.Item("CTDB"))
-                    If Settings.ContainsKey("PRUSER") = True Then Prezzo_Per_Utenti = NT.CONVBO(Settings.Item("PRUSER"))
+                    If Settings.ContainsKey("PRUSER") = True Then Prezzo_Per_Utenti = NT.CONVBO(CInt(Settings.Item("PRUSER")))
                     If Settings.ContainsKey("QTUSER") = True Then Quota_Utenti = Settings.Item("QTUSER")
 
                     If Settings.ContainsKey("KEYAI") = True Then ChiaveAI = Settings.Item("KEYAI")

@@ -336,11 +336,11 @@ Partial Class CTabella
                                     ' set above; a sort order is applied only when the grid allows
                                     ' sorting.
                                     ColonnaIND.VisibleIndex = Informazioni_Colonna("IN")
-                                    ColonnaIND.Visible = MMain.NT.CONVBO(Informazioni_Colonna("VS"))
+                                    ColonnaIND.Visible = MMain.NT.CONVBO(CInt(Informazioni_Colonna("VS")))
                                     ColonnaIND.Width = Informazioni_Colonna("WD")
                                     If Informazioni_Colonna.TryGetValue("SO", Nothing) Then
                                         If VistaGriglia.OptionsCustomization.AllowSort Then
-                                            If Not DisattivaOrdinamentoColonne Then ColonnaIND.SortOrder = Informazioni_Colonna("SO") Else ColonnaIND.SortOrder = DevExpress.Data.ColumnSortOrder.None
+                                            If Not DisattivaOrdinamentoColonne Then ColonnaIND.SortOrder = CInt(Informazioni_Colonna("SO")) Else ColonnaIND.SortOrder = DevExpress.Data.ColumnSortOrder.None
                                         End If
                                     End If
                                     Exit For
@@ -366,10 +366,10 @@ Partial Class CTabella
                             For Each Informazioni_Colonna As JObject In LayoutColonne
                                 If Informazioni_Colonna("NC").ToString = Campo.NomeCampo Then
                                     Campo.IndiceColonna = Informazioni_Colonna("IN")
-                                    Campo.VisualizzaColonna = MMain.NT.CONVBO(Informazioni_Colonna("VS"))
+                                    Campo.VisualizzaColonna = MMain.NT.CONVBO(CInt(Informazioni_Colonna("VS")))
                                     Campo.LarghezzaColonna = Informazioni_Colonna("WD")
                                     If Informazioni_Colonna.TryGetValue("SO", Nothing) Then
-                                        Campo.Ordinamento = Informazioni_Colonna("SO")
+                                        Campo.Ordinamento = CInt(Informazioni_Colonna("SO"))
                                     End If
                                 End If
                             Next

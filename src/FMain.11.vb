@@ -182,7 +182,7 @@ Partial Class FMain
                 Dim ElencoV As New List(Of DevExpress.XtraBars.BarItem)
 
                 For Each Q As JObject In liquery
-                    BottonePoP = MMain.FM.AggiungiVocePopMenu(Q("description"), {"GUIDA", "https://video.example/video-player/?code=" & Q("key") & "&system=" & LCase(SiglaProgramma)}, My.Resources.videot32, False)
+                    BottonePoP = MMain.FM.AggiungiVocePopMenu(Q("description"), {"GUIDA", "https://video.example/video-player/?code=" & Q("key").ToString & "&system=" & LCase(SiglaProgramma)}, My.Resources.videot32, False)
                     AddHandler BottonePoP.ItemClick, AddressOf PremoBottonePOP
                     ElencoV.Add(BottonePoP)
                 Next

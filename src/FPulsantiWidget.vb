@@ -60,7 +60,7 @@ Friend Class FPulsantiWidget
                                 riga("imposta") = NT.TR("IMPOST")
                                 ' The value is stored as "table|gguid". The OK button splits it
                                 ' back on "|" into tablename and gguidrecord.
-                                riga("parametri") = m("tablename") & "|" & m("gguidrecord")
+                                riga("parametri") = m("tablename").ToString & "|" & m("gguidrecord").ToString
                             End If
                             If CInt(m("type")) = 5 Then
                                 riga("text") = CStr(m("description"))

@@ -173,9 +173,9 @@ Partial Friend Class FStart
                     Next
 
                     Label27.Text = A1S
-                    Label7.Text = validexts + BB("prices_users").Item("user_1") + " / " + NT.TR("USER")
-                    Label10.Text = validexts + BB("prices_users").Item("user_3") + " / " + NT.TR("USER")
-                    Label12.Text = validexts + BB("prices_users").Item("user_5") + " / " + NT.TR("USER")
+                    Label7.Text = validexts + BB("prices_users").Item("user_1").ToString + " / " + NT.TR("USER")
+                    Label10.Text = validexts + BB("prices_users").Item("user_3").ToString + " / " + NT.TR("USER")
+                    Label12.Text = validexts + BB("prices_users").Item("user_5").ToString + " / " + NT.TR("USER")
                     Label13.Text = "1 + " + NT.TR("USERS")
                     Label14.Text = "3 + " + NT.TR("USERS")
                     Label15.Text = "5 + " + NT.TR("USERS")
@@ -205,20 +205,20 @@ Partial Friend Class FStart
                     Label27.Text = A1S
                     If BB("prices_cloud").Item("discount_cloud_s").ToString = "" Then
 
-                        Label7.Text = validexts + BB("prices_cloud").Item("cloud_s")
+                        Label7.Text = validexts + BB("prices_cloud").Item("cloud_s").ToString
                     Else
-                        Label7.Text = validexts + BB("prices_cloud").Item("discount_cloud_s")
+                        Label7.Text = validexts + BB("prices_cloud").Item("discount_cloud_s").ToString
                     End If
                     If BB("prices_cloud").Item("discount_cloud_m").ToString = "" Then
-                        Label10.Text = validexts + BB("prices_cloud").Item("cloud_m")
+                        Label10.Text = validexts + BB("prices_cloud").Item("cloud_m").ToString
                     Else
-                        Label10.Text = validexts + BB("prices_cloud").Item("discount_cloud_m")
+                        Label10.Text = validexts + BB("prices_cloud").Item("discount_cloud_m").ToString
                     End If
                     If BB("prices_cloud").Item("discount_cloud_l").ToString = "" Then
 
-                        Label12.Text = validexts + BB("prices_cloud").Item("cloud_l")
+                        Label12.Text = validexts + BB("prices_cloud").Item("cloud_l").ToString
                     Else
-                        Label12.Text = validexts + BB("prices_cloud").Item("discount_cloud_l")
+                        Label12.Text = validexts + BB("prices_cloud").Item("discount_cloud_l").ToString
                     End If
                     XtraTabControl1.SelectedTabPage = XtraTabPage18
 

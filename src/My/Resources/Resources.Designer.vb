@@ -3442,5 +3442,47 @@ Namespace My.Resources
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
+        Friend ReadOnly Property book32() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("book32", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property chat32() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("chat32", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property discount32() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("discount32", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property discount32b() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("discount32b", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property power_button32() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("power_button32", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property the_sum_of32() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("the_sum_of32", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        Friend ReadOnly Property zero32() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("zero32", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace
