@@ -186,7 +186,7 @@ Friend Class CAlbero
     End Property
 
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -240,7 +240,7 @@ Friend Class CAlbero
     End Property
 
     Private _ValoreCampo As Object
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -289,7 +289,7 @@ Friend Class CAlbero
 
     End Sub
 
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
             Return Me.TextEdit1.Enabled
         End Get

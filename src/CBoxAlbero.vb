@@ -207,10 +207,10 @@ Friend Class CBoxAlbero
     ''' </summary>
     Private Sub SimpleButton1_Click(sender As Object, e As EventArgs) Handles SimpleButton1.Click
         If Not IsNothing(_ControlloPadre) Then
-            _ControlloPadre.ElencoCampi("gguid_" & _Campo.NomeCampo).Valore = ""
-            _ControlloPadre.ElencoCampi(_Campo.NomeCampo).Valore = ""
+            _ControlloPadre.ElencoCampi("gguid_" & _Campo.NomeCampo).ValoreCampo = ""
+            _ControlloPadre.ElencoCampi(_Campo.NomeCampo).ValoreCampo = ""
             If Not IsNothing(_ControlloPadre.ElencoCampi(_Campo.NomeCampo).Controllo) Then
-                _ControlloPadre.ElencoCampi(_Campo.NomeCampo).Controllo.valore = ""
+                _ControlloPadre.ElencoCampi(_Campo.NomeCampo).Controllo.ValoreCampo(False) = ""
             End If
         End If
 
@@ -235,10 +235,10 @@ Friend Class CBoxAlbero
         End If
 
         If Not IsNothing(_ControlloPadre) Then
-            _ControlloPadre.ElencoCampi("gguid_" & _Campo.NomeCampo).Valore = NodoAttuale.Tag(0)
-            _ControlloPadre.ElencoCampi(_Campo.NomeCampo).Valore = NodoAttuale.GetValue(0).valore
+            _ControlloPadre.ElencoCampi("gguid_" & _Campo.NomeCampo).ValoreCampo = NodoAttuale.Tag(0)
+            _ControlloPadre.ElencoCampi(_Campo.NomeCampo).ValoreCampo = NodoAttuale.GetValue(0).valore
             If Not IsNothing(_ControlloPadre.ElencoCampi(_Campo.NomeCampo).Controllo) Then
-                _ControlloPadre.ElencoCampi(_Campo.NomeCampo).Controllo.valore = NodoAttuale.GetValue(0)
+                _ControlloPadre.ElencoCampi(_Campo.NomeCampo).Controllo.ValoreCampo(False) = NodoAttuale.GetValue(0)
             End If
         End If
 

@@ -200,7 +200,7 @@ Friend Class CCheck
             Me.TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -244,7 +244,7 @@ Friend Class CCheck
             _Obbligatorio = value
         End Set
     End Property
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             ' The parameter is ignored when reading. Before the first assignment _ValoreCampo is
             ' Nothing, and CInt turns that into 0.
@@ -278,7 +278,7 @@ Friend Class CCheck
         Me.Campo(False) = _ValoreCampo
         RaiseEvent CambioValore(Campo)
     End Sub
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return Me.TextEdit1.Enabled
         End Get

@@ -150,7 +150,7 @@ Friend Class CColore : Implements IControlloCampo
         End Set
     End Property
 
-    Public Property Dettaglio As IDettaglio = Nothing
+    Public Property Dettaglio As IDettaglio = Nothing Implements IControlloCampo.Dettaglio
 
     Public Property ColoreSfondoCampo As System.Drawing.Color Implements IControlloCampo.ColoreSfondoCampo
         Get
@@ -172,7 +172,7 @@ Friend Class CColore : Implements IControlloCampo
     Public Property Obbligatorio As Boolean = False Implements IControlloCampo.Obbligatorio
 
     Private _ValoreCampo As Object
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
 
         Get
             Return _ValoreCampo
@@ -211,7 +211,7 @@ Friend Class CColore : Implements IControlloCampo
         End If
     End Sub
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

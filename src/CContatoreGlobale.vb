@@ -149,7 +149,7 @@ Partial Class CContatoreGlobale
     End Property
 
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
 
     Public Property ColoreSfondoCampo As Color Implements IControlloCampo.ColoreSfondoCampo
         Get
@@ -173,7 +173,7 @@ Partial Class CContatoreGlobale
 #Region "PROPRIETÀ"
 
     Private _ValoreCampo As Object
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
 
         Get
 
@@ -198,7 +198,7 @@ Partial Class CContatoreGlobale
     End Property
 
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
 
             Return TextEdit1.Enabled

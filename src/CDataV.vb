@@ -175,7 +175,7 @@ Class CDataV
     End Property
 
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -232,7 +232,7 @@ Class CDataV
 
     Private _ValoreCampo As Object
 
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -269,7 +269,7 @@ Class CDataV
         End If
     End Sub
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -120,8 +120,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "gguid"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = ""
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = ""
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -130,8 +130,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "tid"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.NumeroVirgola
-        CampoComune.NuovoValore = 0
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = 0
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -140,8 +140,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "eli"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.NumeroIntero
-        CampoComune.NuovoValore = 0
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = 0
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -151,8 +151,8 @@ Partial Friend Class CDati
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
         ' uta holds the user ID as text, while ut below holds the user name.
-        CampoComune.NuovoValore = Sistema.IDUtente.ToString
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = Sistema.IDUtente.ToString
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -161,8 +161,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "ut"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = Sistema.NomeUtente
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = Sistema.NomeUtente
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -171,8 +171,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "exp"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = ""
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = ""
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -181,8 +181,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "gguidp"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = ""
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = ""
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -191,8 +191,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "ind"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.NumeroIntero
-        CampoComune.NuovoValore = 0
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = 0
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -201,8 +201,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "arc"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.NumeroIntero
-        CampoComune.NuovoValore = 0
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = 0
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -211,8 +211,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "tap"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = ""
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = ""
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -221,8 +221,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "dsp"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = ""
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = ""
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -231,8 +231,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "dsc"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.Testo
-        CampoComune.NuovoValore = ""
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = ""
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -241,8 +241,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "dsq1"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.NumeroVirgola
-        CampoComune.NuovoValore = 0
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = 0
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         CampoComune = New CCampoControllo
@@ -251,8 +251,8 @@ Partial Friend Class CDati
         CampoComune.NomeCampo = "dsq2"
         CampoComune.NomeTabella = TabellaDB.NomeTabella
         CampoComune.TipoCampo = TipoCampo.NumeroVirgola
-        CampoComune.NuovoValore = 0
-        CampoComune.ValoreCampoOLD = CampoComune.NuovoValore
+        CampoComune.ValoreCampo = 0
+        CampoComune.ValoreCampoOLD = CampoComune.ValoreCampo
         ListaCampi.Add(CampoComune.NomeCampo, CampoComune)
 
         Return ListaCampi

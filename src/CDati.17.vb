@@ -17,9 +17,9 @@ Partial Friend Class CDati
             Case TipoCampo.Testo, TipoCampo.Nota, TipoCampo.Elenco, TipoCampo.Email, TipoCampo.ContatoreGlobale, TipoCampo.SottoTabella,
              TipoCampo.StatoDocumento, TipoCampo.Albero, TipoCampo.PosizioneGeografica, TipoCampo.Link, TipoCampo.Telefono,
              TipoCampo.ElencoStati, TipoCampo.File, TipoCampo.RipartitoreValore, TipoCampo.Immagine, TipoCampo.Firma, TipoCampo.ElencoCheck, TipoCampo.ElencoUtenti, TipoCampo.Html
-                If IsDBNull(Campo.Valore(False)) Then
+                If IsDBNull(Campo.ValoreCampo(False)) Then
                     Return False
-                ElseIf Campo.Valore(False) = "" Then
+                ElseIf Campo.ValoreCampo(False) = "" Then
                     Return False
                 Else
                 End If
@@ -29,16 +29,16 @@ Partial Friend Class CDati
             ' For numbers and colour, zero counts as empty, so a required numeric field cannot be
             ' saved as 0.
             Case TipoCampo.Percentuale, TipoCampo.Valuta, TipoCampo.NumeroIntero, TipoCampo.NumeroVirgola, TipoCampo.NumeroInteroBIG, TipoCampo.Colore
-                If IsDBNull(Campo.Valore(False)) Then
+                If IsDBNull(Campo.ValoreCampo(False)) Then
                     Return False
-                ElseIf Campo.Valore(False).ToString = "0" Or Campo.Valore(False).ToString = "" Then
+                ElseIf Campo.ValoreCampo(False).ToString = "0" Or Campo.ValoreCampo(False).ToString = "" Then
                     Return False
                 Else
                 End If
             Case TipoCampo.Data
-                If IsNothing(Campo.Valore(False)) Then
+                If IsNothing(Campo.ValoreCampo(False)) Then
                     Return False
-                ElseIf IsDBNull(Campo.Valore(False)) Then
+                ElseIf IsDBNull(Campo.ValoreCampo(False)) Then
                     Return False
                 Else
                     Return True
@@ -149,14 +149,14 @@ Partial Friend Class CDati
                     If Dettaglio.TabellaDB.ListaCampi.Contains(npar) Then
                         If Dettaglio.ElencoCampi.ContainsKey(npar) Then
                             ' An empty value becomes "-" so the title shows a gap marker.
-                            If IsDBNull(Dettaglio.ElencoCampi(npar).Valore(False)) Then
+                            If IsDBNull(Dettaglio.ElencoCampi(npar).ValoreCampo(False)) Then
                                 titolo = Replace(titolo, c, "-")
                             Else
                                 If Dettaglio.ElencoCampi(npar).TipoCampo = CDati.TipoCampo.Data Then
                                     ' Dates use the current culture's short date format.
-                                    titolo = Replace(titolo, c, CDate(Dettaglio.ElencoCampi(npar).Valore(False)).ToShortDateString)
+                                    titolo = Replace(titolo, c, CDate(Dettaglio.ElencoCampi(npar).ValoreCampo(False)).ToShortDateString)
                                 Else
-                                    titolo = Replace(titolo, c, Dettaglio.ElencoCampi(npar).Valore(False))
+                                    titolo = Replace(titolo, c, Dettaglio.ElencoCampi(npar).ValoreCampo(False))
                                 End If
                             End If
                         End If

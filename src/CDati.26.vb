@@ -1081,7 +1081,7 @@ Partial Class CDati
 
                             Next
                             RigaCampo.Properties.Value = statodefault
-                            Campo.Valore = statodefault
+                            Campo.ValoreCampo = statodefault
                         End If
                     End If
                 Case TipoCampo.Valuta

@@ -68,20 +68,20 @@ Partial Friend Class CDati
                     If CC.TipoCampo = TipoCampo.Immagine Or CC.TipoCampo = TipoCampo.Firma Then
 
                         'imposto il nuovo valore del campo
-                        CC.Valore(False) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
-                        CC.ValoreCampoOLD = CC.Valore(False)
+                        CC.ValoreCampo(False) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
+                        CC.ValoreCampoOLD = CC.ValoreCampo(False)
 
                         'se il controllo è collegato mostro i dati
                         If Not IsNothing(CC.Controllo) Then
 
                             'aggiorno il controllo
-                            CC.Controllo.Valore(True) = CC.Valore(False)
+                            CC.Controllo.ValoreCampo(True) = CC.ValoreCampo(False)
 
                             'controllo se json o meno
-                            If CC.Valore(False) <> "" Then
+                            If CC.ValoreCampo(False) <> "" Then
 
                                 'deserializzo
-                                Dim DATI_JSON = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(CC.Valore(False))
+                                Dim DATI_JSON = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(CC.ValoreCampo(False))
 
                                 'carico immagine file
                                 Dim BITM = RecuperaFile(Sistema, Dettaglio.TabellaDB.NomeTabella, DATI_JSON("gguidfile").ToString)
@@ -136,14 +136,14 @@ Partial Friend Class CDati
                     ElseIf CC.TipoCampo = TipoCampo.File Then
 
                         'imposto il nuovo valore del campo
-                        CC.Valore(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
-                        CC.ValoreCampoOLD = CC.Valore(False)
+                        CC.ValoreCampo(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
+                        CC.ValoreCampoOLD = CC.ValoreCampo(False)
 
                         'se il controlli è collegato mostro i dati
                         If Not IsNothing(CC.Controllo) Then
 
                             'aggiorno il controllo
-                            CC.Controllo.Valore(True) = CC.Valore(False)
+                            CC.Controllo.ValoreCampo(True) = CC.ValoreCampo(False)
 
                             'avendo gia gguidfile posso caricare non mostro nome file
                             If Not IsDBNull(RigaRecord("file_" & CC.NomeCampo)) Then
@@ -158,42 +158,42 @@ Partial Friend Class CDati
 
 
                         'leggo anche i dati non modificabili del file
-                        Dettaglio.ElencoCampi("file_" & CC.NomeCampo).Valore(False) = ControllaNull(TipoCampo.Testo, RigaRecord("file_" & CC.NomeCampo))
-                        Dettaglio.ElencoCampi("file_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("file_" & CC.NomeCampo).Valore(False)
+                        Dettaglio.ElencoCampi("file_" & CC.NomeCampo).ValoreCampo(False) = ControllaNull(TipoCampo.Testo, RigaRecord("file_" & CC.NomeCampo))
+                        Dettaglio.ElencoCampi("file_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("file_" & CC.NomeCampo).ValoreCampo(False)
 
                     ElseIf CC.TipoCampo = TipoCampo.PosizioneGeografica Then
 
                         'leggo il valore principale
-                        CC.Valore(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
-                        CC.ValoreCampoOLD = CC.Valore(False)
+                        CC.ValoreCampo(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
+                        CC.ValoreCampoOLD = CC.ValoreCampo(False)
 
                         'se il controllo è collegato mostro i dati
                         If Not IsNothing(CC.Controllo) Then
                             'aggiorno il controllo
-                            CC.Controllo.Valore(True) = CC.Valore(False)
+                            CC.Controllo.ValoreCampo(True) = CC.ValoreCampo(False)
                         End If
 
                         'leggo anche i dati non modificabili del file
-                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).Valore(False) = ControllaNull(TipoCampo.Testo, RigaRecord("dat_" & CC.NomeCampo))
+                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampo(False) = ControllaNull(TipoCampo.Testo, RigaRecord("dat_" & CC.NomeCampo))
                         ' A geographic position needs the companion fields dat_, lat_ and lng_.
                         ' Latitude and longitude are read as decimal numbers.
-                        Dettaglio.ElencoCampi("lat_" & CC.NomeCampo).Valore(False) = ControllaNull(TipoCampo.NumeroVirgola, RigaRecord("lat_" & CC.NomeCampo))
-                        Dettaglio.ElencoCampi("lng_" & CC.NomeCampo).Valore(False) = ControllaNull(TipoCampo.NumeroVirgola, RigaRecord("lng_" & CC.NomeCampo))
+                        Dettaglio.ElencoCampi("lat_" & CC.NomeCampo).ValoreCampo(False) = ControllaNull(TipoCampo.NumeroVirgola, RigaRecord("lat_" & CC.NomeCampo))
+                        Dettaglio.ElencoCampi("lng_" & CC.NomeCampo).ValoreCampo(False) = ControllaNull(TipoCampo.NumeroVirgola, RigaRecord("lng_" & CC.NomeCampo))
 
-                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).Valore(False)
-                        Dettaglio.ElencoCampi("lat_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("lat_" & CC.NomeCampo).Valore(False)
-                        Dettaglio.ElencoCampi("lng_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("lng_" & CC.NomeCampo).Valore(False)
+                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampo(False)
+                        Dettaglio.ElencoCampi("lat_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("lat_" & CC.NomeCampo).ValoreCampo(False)
+                        Dettaglio.ElencoCampi("lng_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("lng_" & CC.NomeCampo).ValoreCampo(False)
                     ElseIf CC.TipoCampo = TipoCampo.StatoDocumento Then
 
                         'leggo il valore principale
-                        CC.Valore(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
-                        CC.ValoreCampoOLD = CC.Valore(False)
+                        CC.ValoreCampo(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
+                        CC.ValoreCampoOLD = CC.ValoreCampo(False)
 
                         'se il controllo è collegato mostro i dati
                         If Not IsNothing(CC.Controllo) Then
 
                             'aggiorno il controllo
-                            CC.Controllo.Valore(True) = CC.Valore(False)
+                            CC.Controllo.ValoreCampo(True) = CC.ValoreCampo(False)
 
                             'aggiorno la combobox
                             If Not IsDBNull(RigaRecord("dat_" & CC.NomeCampo)) Then
@@ -209,40 +209,40 @@ Partial Friend Class CDati
                         End If
 
                         'leggo anche i dati non modificabili del file
-                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).Valore(False) = ControllaNull(TipoCampo.Testo, RigaRecord("dat_" & CC.NomeCampo))
-                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).Valore(False)
+                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampo(False) = ControllaNull(TipoCampo.Testo, RigaRecord("dat_" & CC.NomeCampo))
+                        Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampoOLD = Dettaglio.ElencoCampi("dat_" & CC.NomeCampo).ValoreCampo(False)
 
                     ElseIf CC.TipoCampo = TipoCampo.ElencoUtenti Then
 
                         'leggo il valore principale
-                        CC.Valore(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
-                        CC.ValoreCampoOLD = CC.Valore(False)
+                        CC.ValoreCampo(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
+                        CC.ValoreCampoOLD = CC.ValoreCampo(False)
 
                         'se il controllo è collegato mostro i dati
                         If Not IsNothing(CC.Controllo) Then
 
                             'leggo il valore del controllo e lo metto nella variabile che verrò poi modificata
-                            CC.Controllo.Valore(True) = CC.Valore(False)
+                            CC.Controllo.ValoreCampo(True) = CC.ValoreCampo(False)
                             ' The control may hand back a different value than the one it was
                             ' given. In that case its value is adopted, while ValoreCampoOLD keeps
                             ' the value read from the record.
-                            If CC.Controllo.Valore(True) <> CC.Valore(False) Then
-                                CC.Valore(False) = CC.Controllo.Valore(True)
-                                Dettaglio.ElencoCampi(CC.NomeCampo).Valore(False) = CC.Valore(False)
+                            If CC.Controllo.ValoreCampo(True) <> CC.ValoreCampo(False) Then
+                                CC.ValoreCampo(False) = CC.Controllo.ValoreCampo(True)
+                                Dettaglio.ElencoCampi(CC.NomeCampo).ValoreCampo(False) = CC.ValoreCampo(False)
                             End If
 
                         End If
 
                     Else
                         'imposto il nuovo valore del campo
-                        CC.Valore(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
-                        CC.ValoreCampoOLD = CC.Valore(False)
+                        CC.ValoreCampo(True) = ControllaNull(CC.TipoCampo, RigaRecord(CC.NomeCampo))
+                        CC.ValoreCampoOLD = CC.ValoreCampo(False)
 
                         'se il controlli è collegato mostro i dati
                         If Not IsNothing(CC.Controllo) Then
 
                             'aggiorno il controllo
-                            CC.Controllo.Valore(True) = CC.Valore(False)
+                            CC.Controllo.ValoreCampo(True) = CC.ValoreCampo(False)
 
                         End If
 
@@ -257,8 +257,8 @@ Partial Friend Class CDati
 
                 'imposto il gguid
                 ANT_UTI = "3"
-                Dettaglio.ElencoCampi("gguid").Valore(False) = Dettaglio.GGUID
-                Dettaglio.ElencoCampi("gguid").ValoreCampoOLD = Dettaglio.ElencoCampi("gguid").Valore(False)
+                Dettaglio.ElencoCampi("gguid").ValoreCampo(False) = Dettaglio.GGUID
+                Dettaglio.ElencoCampi("gguid").ValoreCampoOLD = Dettaglio.ElencoCampi("gguid").ValoreCampo(False)
 
                 'al termine imposto anche il campo uta
                 ANT_UTI = "4"
@@ -278,7 +278,7 @@ Partial Friend Class CDati
                         ' Every field gets its stored value pushed again, now that the title,
                         ' gguid and UTA are set. User-list fields are skipped, so a value adopted
                         ' from the control above is not overwritten.
-                        Dettaglio.ElencoCampi(CMP).Valore(True) = Dettaglio.ElencoCampi(CMP).ValoreCampoOLD
+                        Dettaglio.ElencoCampi(CMP).ValoreCampo(True) = Dettaglio.ElencoCampi(CMP).ValoreCampoOLD
                     End If
 
                 Next
@@ -292,7 +292,7 @@ Partial Friend Class CDati
                     ' Only rows whose gguidp is this record's GGUID and whose eli matches are
                     ' read, ordered by ind. Quotes in the GGUID are doubled, so O'X becomes
                     ' 'O''X'. The eli value is inserted as it stands.
-                    Dim TA As DataTable = Sistema.Tabella("SELECT * FROM " & Dettaglio.TabelleAggiuntive(KEY).NomeTabella & " WHERE gguidp='" & Replace(Dettaglio.GGUID, "'", "''") & "' AND eli=" & Dettaglio.ElencoCampi("eli").Valore(False).ToString & " ORDER BY ind")
+                    Dim TA As DataTable = Sistema.Tabella("SELECT * FROM " & Dettaglio.TabelleAggiuntive(KEY).NomeTabella & " WHERE gguidp='" & Replace(Dettaglio.GGUID, "'", "''") & "' AND eli=" & Dettaglio.ElencoCampi("eli").ValoreCampo(False).ToString & " ORDER BY ind")
 
                     'creo in automatico le colonne base
                     MMain.DB.CreaColonneBase(TA)
@@ -321,7 +321,7 @@ Partial Friend Class CDati
                 ANT_UTI = "7"
                 For Each RI In Dettaglio.Ripartitori
                     TROVAC = False
-                    Dim RP As DataTable = Sistema.Tabella("SELECT * FROM " & RI.CTabella1.NomeTabella & " WHERE gguidp='" & Replace(Dettaglio.GGUID, "'", "''") & "' AND eli=" & Dettaglio.ElencoCampi("eli").Valore(False).ToString & " ORDER BY ind")
+                    Dim RP As DataTable = Sistema.Tabella("SELECT * FROM " & RI.CTabella1.NomeTabella & " WHERE gguidp='" & Replace(Dettaglio.GGUID, "'", "''") & "' AND eli=" & Dettaglio.ElencoCampi("eli").ValoreCampo(False).ToString & " ORDER BY ind")
 
                     'creo in automatico le colonne base
                     MMain.DB.CreaColonneBase(RP)

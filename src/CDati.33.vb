@@ -339,7 +339,7 @@ Partial Friend Class CDati
                                 End If
                                 If Mid(C, 1, 1) = "{" And Not IsNothing(Tabella.Dettaglio) Then 'Cmp Dettaglio
                                     If Tabella.Dettaglio.ElencoCampi.ContainsKey(Campo) Then
-                                        Sql = Replace(Sql, C, PreparaCampoXSQL(Tabella.Dettaglio.ElencoCampi(Campo).TipoCampo, Sistema.TipoDB, Tabella.Dettaglio.ElencoCampi(Campo).Valore(False)))
+                                        Sql = Replace(Sql, C, PreparaCampoXSQL(Tabella.Dettaglio.ElencoCampi(Campo).TipoCampo, Sistema.TipoDB, Tabella.Dettaglio.ElencoCampi(Campo).ValoreCampo(False)))
                                     End If
                                 End If
                             Next

@@ -61,6 +61,16 @@ Partial Class CDati
       End Set
     End Property
 
+    ''' <summary>Valore del campo: ElencoCampi("x")(False)</summary>
+    Default Public Property ValoreCampoControllo(ByVal BloccoMODATT As Boolean) As Object
+      Get
+        Return Me.ValoreCampo(BloccoMODATT)
+      End Get
+      Set(ByVal value As Object)
+        Me.ValoreCampo(BloccoMODATT) = value
+      End Set
+    End Property
+
     Public Property TipoCampo() As CDati.TipoCampo
       Get
         Return Me._TipoCampo

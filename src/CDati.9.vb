@@ -31,7 +31,7 @@ Partial Class CDati
             ' The PreArchive scripts run before this point, so they still see the old arc and
             ' can stop before anything changes. The Archive scripts run after it and see the
             ' new number.
-            Dettaglio.ElencoCampi("arc").Campo = NumeroArchivio
+            Dettaglio.ElencoCampi("arc").ValoreCampo = NumeroArchivio
             For Each Chiave In Dettaglio.TabelleAggiuntive.Keys
                 Dettaglio.TabelleAggiuntive(Chiave).ValoreARC = NumeroArchivio
                 For Each rig As DataRow In Dettaglio.TabelleAggiuntive(Chiave).TabellaDati.Rows
@@ -72,7 +72,7 @@ Partial Class CDati
     Public Function RipristinaDaCestino(ByVal Dettaglio As IDettaglio, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
-            Dettaglio.ElencoCampi("eli").Campo = 0
+            Dettaglio.ElencoCampi("eli").ValoreCampo = 0
             For Each Chiave In Dettaglio.TabelleAggiuntive.Keys
                 Dettaglio.TabelleAggiuntive(Chiave).ValoreELI = 0
                 For Each rig As DataRow In Dettaglio.TabelleAggiuntive(Chiave).TabellaDati.Rows
@@ -187,7 +187,7 @@ Partial Class CDati
             End If
 
             'rendo il record eliminato
-            Dettaglio.ElencoCampi("eli").Campo = 1
+            Dettaglio.ElencoCampi("eli").ValoreCampo = 1
             For Each Chiave In Dettaglio.TabelleAggiuntive.Keys
                 Dettaglio.TabelleAggiuntive(Chiave).ValoreELI = 1
                 For Each rig As DataRow In Dettaglio.TabelleAggiuntive(Chiave).TabellaDati.Rows
@@ -204,16 +204,16 @@ Partial Class CDati
             Next
 
             'inserisco nel documenti in sospeso
-            If Dettaglio.ElencoCampi("gguid").Campo <> "" Then
+            If Dettaglio.ElencoCampi("gguid").ValoreCampo <> "" Then
                 ' The list is emptied before the database-side delete and checked right after
                 ' it.
                 MMain.DB.DocumentiInSospesoDaControllare.Clear()
-                If EliminaPerCestino(Sistema, Dettaglio.NomeTabella, Dettaglio.ElencoCampi("gguid").Campo, errore) = False Then Return False
+                If EliminaPerCestino(Sistema, Dettaglio.NomeTabella, Dettaglio.ElencoCampi("gguid").ValoreCampo, errore) = False Then Return False
                 If ControllaDocumentiInSospeso(Sistema, errore) = False Then Return False
             End If
 
             'notifiche
-            Dim tabellaNotifiche As DataTable = Sistema.Tabella("SELECT gguid FROM so_notifications WHERE gguidp='" & Replace(Convert.ToString(Dettaglio.ElencoCampi("gguid").Campo), "'", "''") & "'")
+            Dim tabellaNotifiche As DataTable = Sistema.Tabella("SELECT gguid FROM so_notifications WHERE gguidp='" & Replace(Convert.ToString(Dettaglio.ElencoCampi("gguid").ValoreCampo), "'", "''") & "'")
             Dim esistonoNotifiche As Boolean = True
             For Each rigaNotifica As DataRow In tabellaNotifiche.Rows
                 esistonoNotifiche = True

@@ -100,8 +100,8 @@ Class CDettaglio
         Set(value As Object)
             If ElencoCampi.ContainsKey(NomeCampo) Then
                 ElencoCampi(NomeCampo).ValoreCampoOLD = ElencoCampi(NomeCampo)(False)
-                ElencoCampi(NomeCampo).Valore(True) = value
-                If Not IsNothing(ElencoCampi(NomeCampo).Controllo) Then ElencoCampi(NomeCampo).Controllo.Valore(True) = ElencoCampi(NomeCampo)(False)
+                ElencoCampi(NomeCampo).ValoreCampo(True) = value
+                If Not IsNothing(ElencoCampi(NomeCampo).Controllo) Then ElencoCampi(NomeCampo).Controllo.ValoreCampo(True) = ElencoCampi(NomeCampo)(False)
                 CambioValoreCampo(ElencoCampi(NomeCampo))
             End If
         End Set
@@ -579,7 +579,7 @@ Class CDettaglio
         End Set
     End Property
     Private _CampiElenchiUtenti As New List(Of String)
-    Public Property CampiElenchiUtenti As List(Of String)
+    Public Property CampiElenchiUtenti As List(Of String) Implements IDettaglio.CampiElenchiUtenti
         Get
             Return _CampiElenchiUtenti
         End Get
@@ -900,7 +900,7 @@ Class CDettaglio
                                 ElencoCampi(Chiave)(False) = _TabellaDB.ValoriDefault.Item(Chiave)
                             End If
                         End If
-                        If Not IsNothing(ElencoCampi(Chiave).Controllo) Then ElencoCampi(Chiave).Controllo.Valore(False) = ElencoCampi(Chiave)(False)
+                        If Not IsNothing(ElencoCampi(Chiave).Controllo) Then ElencoCampi(Chiave).Controllo.ValoreCampo(False) = ElencoCampi(Chiave)(False)
                     End If
                 Next
                 MODATT = False

@@ -176,7 +176,7 @@ Partial Friend Class CElenco
     End Property
 
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -234,7 +234,7 @@ Partial Friend Class CElenco
     ''' TextEdit1.Text without the TextChanged handler raising CambioValore. The getter ignores the
     ''' argument.
     ''' </summary>
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -256,7 +256,7 @@ Partial Friend Class CElenco
         End Set
     End Property
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

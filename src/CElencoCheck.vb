@@ -189,7 +189,7 @@ Partial Class CElencoCheck
 
     Private _Dettaglio As IDettaglio = Nothing
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -250,7 +250,7 @@ Partial Class CElencoCheck
     ''' with "A" mapped to "Alpha", the value "A, B" shows "Alpha, B", because a code not in the
     ''' list is shown as it is.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -301,7 +301,7 @@ Partial Class CElencoCheck
     End Property
 
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -174,7 +174,7 @@ Friend Class CElencoStati
     End Property
 
     Dim _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -226,7 +226,7 @@ Friend Class CElencoStati
     End Property
 
     Dim _ValoreCampo As Object
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -250,7 +250,7 @@ Friend Class CElencoStati
         End If
     End Sub
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -225,7 +225,7 @@ Partial Friend Class CElencoUtenti
 
     End Property
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
 
     Public Property ColoreSfondoCampo As Color Implements IControlloCampo.ColoreSfondoCampo
         Get
@@ -249,7 +249,7 @@ Partial Friend Class CElencoUtenti
     Private _ValoreCampo As Object
 
 
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
 
         Get
             Return _ValoreCampo
@@ -282,7 +282,7 @@ Partial Friend Class CElencoUtenti
 
     End Property
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
 
         Get
             Return TextEdit1.Enabled

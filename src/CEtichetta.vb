@@ -213,7 +213,7 @@ Friend Class CEtichetta : Inherits System.Windows.Forms.UserControl : Implements
         End Set
     End Property
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return Nothing
         End Get
@@ -231,7 +231,7 @@ Friend Class CEtichetta : Inherits System.Windows.Forms.UserControl : Implements
         End Set
     End Property
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return False
         End Get
@@ -300,7 +300,7 @@ Friend Class CEtichetta : Inherits System.Windows.Forms.UserControl : Implements
     ''' <summary>
     ''' The BloccoMODATT argument is ignored. Reads always give Nothing.
     ''' </summary>
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return Nothing
         End Get

@@ -131,7 +131,7 @@ Friend Class CFile
             TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio As IDettaglio = Nothing
+    Public Property Dettaglio As IDettaglio = Nothing Implements IControlloCampo.Dettaglio
     Public Property ColoreSfondoCampo As Color Implements IControlloCampo.ColoreSfondoCampo
         Get
             Return TextEdit1.BackColor
@@ -146,7 +146,7 @@ Friend Class CFile
     Public Property Bloccato As Boolean = False Implements IControlloCampo.Bloccato
     Public Event CambioValore(ByVal Campo As CDati.CCampoControllo) Implements IControlloCampo.CambioValore
     Public Property Obbligatorio As Boolean = False Implements IControlloCampo.Obbligatorio
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -158,7 +158,7 @@ Friend Class CFile
             _Bloccato = False
         End Set
     End Property
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -198,7 +198,7 @@ Friend Class CFirma
         End Set
     End Property
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -248,7 +248,7 @@ Friend Class CFirma
     ''' BloccoMODATT is held in _Bloccato only while the value is assigned. _Bloccato is always
     ''' False once the setter returns.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -259,7 +259,7 @@ Friend Class CFirma
         End Set
     End Property
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -272,7 +272,7 @@ Class CHtml
             TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
 
             Return _Dettaglio
@@ -315,7 +315,7 @@ Class CHtml
             _Obbligatorio = value
         End Set
     End Property
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Dim ro As New DevExpress.XtraRichEdit.Export.HtmlDocumentExporterOptions
             ro.EmbedImages = False
@@ -338,7 +338,7 @@ Class CHtml
             _Bloccato = False
         End Set
     End Property
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
 
             Return Not TextEdit1.ReadOnly

@@ -168,7 +168,7 @@ Friend Class CImmagine
     End Property
 
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -216,7 +216,7 @@ Friend Class CImmagine
         End Set
     End Property
     Private _ValoreCampo As Object
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -228,7 +228,7 @@ Friend Class CImmagine
             _Bloccato = False
         End Set
     End Property
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

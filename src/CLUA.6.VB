@@ -227,19 +227,19 @@ Partial Friend Class CLUA
         ''' <remarks></remarks>
         Function getvalue(fieldname As String) As Object
             If Dettaglio.ElencoCampi.ContainsKey(fieldname) Then
-                If IsDBNull(Dettaglio.ElencoCampi(fieldname).Valore) Or IsNothing(Dettaglio.ElencoCampi(fieldname).Valore) Then
+                If IsDBNull(Dettaglio.ElencoCampi(fieldname).ValoreCampo) Or IsNothing(Dettaglio.ElencoCampi(fieldname).ValoreCampo) Then
                     Return Nothing
                 ElseIf Dettaglio.ElencoCampi(fieldname).TipoCampo = CDati.TipoCampo.Data Then
-                    Dim d As DateTime = CDate(Dettaglio.ElencoCampi(fieldname).Valore)
+                    Dim d As DateTime = CDate(Dettaglio.ElencoCampi(fieldname).ValoreCampo)
                     Dim t As Boolean = d.IsDaylightSavingTime
                     Return DateDiff(DateInterval.Second, New DateTime(1970, 1, 1), d)
                 ElseIf Dettaglio.ElencoCampi(fieldname).TipoCampo = CDati.TipoCampo.Html Then
                     If Not IsNothing(Dettaglio.ElencoCampi(fieldname).Controllo) Then
                         CType(Dettaglio.ElencoCampi(fieldname).Controllo, CHtml).ReloadHtml()
                     End If
-                    Return Dettaglio.ElencoCampi(fieldname).Valore
+                    Return Dettaglio.ElencoCampi(fieldname).ValoreCampo
                 Else
-                    Return Dettaglio.ElencoCampi(fieldname).Valore
+                    Return Dettaglio.ElencoCampi(fieldname).ValoreCampo
                 End If
 
             Else
@@ -260,10 +260,10 @@ Partial Friend Class CLUA
                         If TypeOf value Is String Then
                             If IsDate(value) Then
                                 Dim valoreold = Dettaglio.ElencoCampi(fieldname).ValoreCampoOLD
-                                Dettaglio.ElencoCampi(fieldname).Valore() = value
+                                Dettaglio.ElencoCampi(fieldname).ValoreCampo() = value
                                 Dettaglio.CambioValoreCampo(Dettaglio.ElencoCampi(fieldname))
                                 If Not IsNothing(Dettaglio.ElencoCampi(fieldname).Controllo) Then
-                                    Dettaglio.ElencoCampi(fieldname).Controllo.Valore() = value
+                                    Dettaglio.ElencoCampi(fieldname).Controllo.ValoreCampo(False) = value
                                 End If
                                 Dettaglio.ElencoCampi(fieldname).ValoreCampoOLD = valoreold
                             End If
@@ -273,25 +273,25 @@ Partial Friend Class CLUA
                             Dim oraMediorientale As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, 0)
                             Dim dataCalcolata = oraMediorientale.AddSeconds(d)
                             Dim valoreold = Dettaglio.ElencoCampi(fieldname).ValoreCampoOLD
-                            Dettaglio.ElencoCampi(fieldname).Valore() = dataCalcolata
+                            Dettaglio.ElencoCampi(fieldname).ValoreCampo() = dataCalcolata
                             Dettaglio.CambioValoreCampo(Dettaglio.ElencoCampi(fieldname))
                             If Not IsNothing(Dettaglio.ElencoCampi(fieldname).Controllo) Then
-                                Dettaglio.ElencoCampi(fieldname).Controllo.Valore() = dataCalcolata
+                                Dettaglio.ElencoCampi(fieldname).Controllo.ValoreCampo(False) = dataCalcolata
                             End If
                             Dettaglio.ElencoCampi(fieldname).ValoreCampoOLD = valoreold
 
                         End If
                     Else
-                        Dettaglio.ElencoCampi(fieldname).Controllo.Valore() = Nothing
+                        Dettaglio.ElencoCampi(fieldname).Controllo.ValoreCampo(False) = Nothing
 
                     End If
                 ElseIf Dettaglio.ElencoCampi(fieldname).TipoCampo <> CDati.TipoCampo.Firma Then
 
                     Dim valoreold = Dettaglio.ElencoCampi(fieldname).ValoreCampoOLD
-                    Dettaglio.ElencoCampi(fieldname).Valore() = value
+                    Dettaglio.ElencoCampi(fieldname).ValoreCampo() = value
                     Dettaglio.CambioValoreCampo(Dettaglio.ElencoCampi(fieldname))
                     If Not IsNothing(Dettaglio.ElencoCampi(fieldname).Controllo) Then
-                        Dettaglio.ElencoCampi(fieldname).Controllo.Valore() = value
+                        Dettaglio.ElencoCampi(fieldname).Controllo.ValoreCampo(False) = value
                         If Dettaglio.ElencoCampi(fieldname).TipoCampo = CDati.TipoCampo.Immagine AndAlso InStr(value, "gguidfile") > 0 Then
                             Try
                                 Dim dizio = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(value)

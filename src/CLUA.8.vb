@@ -650,15 +650,15 @@ Partial Class CLUA
         Public Function getvalue() As Object
             If IsNothing(Campo) Then Return ""
             If Campo.TipoCampo = CDati.TipoCampo.Data Then
-                If Not IsNothing(Campo.ValoreSQL) Then
-                    Dim ss As Date = CType(Campo.ValoreSQL, Date)
+                If Not IsNothing(Campo.ValoreCampo) Then
+                    Dim ss As Date = CType(Campo.ValoreCampo, Date)
                     Dim sdt As Boolean = ss.IsDaylightSavingTime
                     Return DateDiff(DateInterval.Second, New Date(1970, 1, 1), ss)
                 Else
                     Return Nothing
                 End If
             Else
-                Return Campo.ValoreSQL
+                Return Campo.ValoreCampo
             End If
 
         End Function
@@ -682,9 +682,9 @@ Partial Class CLUA
                     val = newdate
                 End If
             End If
-            Campo.ValoreSQL = val
+            Campo.ValoreCampo = val
             ' The control receives the value as passed, not the converted date.
-            If Not IsNothing(Campo.Controllo) Then Campo.Controllo.ValoreSQL = value
+            If Not IsNothing(Campo.Controllo) Then Campo.Controllo.ValoreCampo(False) = value
         End Sub
 
 

@@ -169,7 +169,7 @@ Friend Class CLink
         End Set
     End Property
     Dim _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -226,7 +226,7 @@ Friend Class CLink
     ''' is not updated and CambioValore is not raised. The flag always ends False, whatever Bloccato
     ''' held before the call.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -262,7 +262,7 @@ Friend Class CLink
     ''' <summary>
     ''' The getter reads Enabled, while the setter changes only ReadOnly.
     ''' </summary>
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -164,7 +164,7 @@ Friend Class CNota
     End Property
 
     'Proprietà dettaglio in cui si trova il controllo
-    Public Property Dettaglio As IDettaglio = Nothing
+    Public Property Dettaglio As IDettaglio = Nothing Implements IControlloCampo.Dettaglio
 
     Public Property ColoreSfondoCampo As Color Implements IControlloCampo.ColoreSfondoCampo
         Get
@@ -211,7 +211,7 @@ Friend Class CNota
     End Property
 
     Private _ValoreCampo As Object
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -239,7 +239,7 @@ Friend Class CNota
     End Sub
 
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -137,7 +137,7 @@ Friend Class CNumeroIntero
         End Set
     End Property
 
-    Public Property Dettaglio As IDettaglio = Nothing
+    Public Property Dettaglio As IDettaglio = Nothing Implements IControlloCampo.Dettaglio
 
     Public Property ColoreSfondoCampo As System.Drawing.Color Implements IControlloCampo.ColoreSfondoCampo
         Get
@@ -164,7 +164,7 @@ Friend Class CNumeroIntero
     ''' BloccoMODATT is used only by the setter. The getter returns the last stored value whatever
     ''' argument is passed.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -197,7 +197,7 @@ Friend Class CNumeroIntero
         End If
     End Sub
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

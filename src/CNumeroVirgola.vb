@@ -145,7 +145,7 @@ Friend Class CNumeroVirgola
             TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
 
     Public Property ColoreSfondoCampo() As System.Drawing.Color Implements IControlloCampo.ColoreSfondoCampo
         Get
@@ -196,7 +196,7 @@ Friend Class CNumeroVirgola
     ''' raises CambioValore. The flag is always reset to False afterwards, which also clears any
     ''' Bloccato set earlier from outside.
     ''' </summary>
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -226,13 +226,13 @@ Friend Class CNumeroVirgola
 
             ' Campo.Valore is updated before the event, so CambioValore handlers already read the
             ' new value.
-            Campo.Valore = _ValoreCampo
+            Campo.ValoreCampo = _ValoreCampo
             RaiseEvent CambioValore(Campo)
         End If
 
     End Sub
 
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

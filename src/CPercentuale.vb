@@ -164,7 +164,7 @@ Friend Class CPercentuale
         End Set
     End Property
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -213,7 +213,7 @@ Friend Class CPercentuale
         End Set
     End Property
     Private _ValoreCampo As Object
-    Public Overloads Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Overloads Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -244,7 +244,7 @@ Friend Class CPercentuale
             RaiseEvent CambioValore(Campo)
         End If
     End Sub
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -361,9 +361,9 @@ Partial Class CPocketSell
                     If Campo.TipoCampo = CDati.TipoCampo.Data Then
                         ' For dates, an old value of DBNull never triggers the scripts, so filling
                         ' an empty date field runs them only when forced.
-                        If Not IsDBNull(Campo.ValoreCampoOLD) AndAlso Campo.Value <> Campo.ValoreCampoOLD Then Esegui = True
+                        If Not IsDBNull(Campo.ValoreCampoOLD) AndAlso Campo.ValoreCampo <> Campo.ValoreCampoOLD Then Esegui = True
                     Else
-                        If Campo.Value <> Campo.ValoreCampoOLD Then Esegui = True
+                        If Campo.ValoreCampo <> Campo.ValoreCampoOLD Then Esegui = True
                     End If
                 Else
                     Esegui = True

@@ -191,7 +191,7 @@ Friend Class CPosizioneGeografica
     End Property
 
     Private _Dettaglio As IDettaglio = Nothing
-    Property Dettaglio As IDettaglio
+    Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Set(value As IDettaglio)
             _Dettaglio = value
         End Set
@@ -244,7 +244,7 @@ Friend Class CPosizioneGeografica
     End Property
 
     Private _ValoreCampo As Object
-    Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Set(value As Object)
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
@@ -271,7 +271,7 @@ Friend Class CPosizioneGeografica
     Private Sub TextEdit1_KeyUp(sender As Object, e As KeyEventArgs) Handles TextEdit1.KeyUp
         If e.KeyCode = Keys.Enter Then RaiseEvent CampoLasciato(_Campo)
     End Sub
-    Property Editabile As Boolean
+    Property Editabile As Boolean Implements IControlloCampo.Editabile
         Set(value As Boolean)
             TextEdit1.Enabled = value
             If value = False And Me.BackColor = NT.ColoreSfondoCampo Then

@@ -209,7 +209,7 @@ Class CPulsante
         End Set
     End Property
 
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -256,7 +256,7 @@ Class CPulsante
     ''' <summary>
     ''' The value is only stored for the form; nothing on the button displays it.
     ''' </summary>
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -266,7 +266,7 @@ Class CPulsante
     End Property
 
 
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
             Return False
         End Get

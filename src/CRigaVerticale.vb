@@ -165,7 +165,7 @@ Class CRigaVerticale
     End Property
 
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -183,7 +183,7 @@ Class CRigaVerticale
         End Set
     End Property
 
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
 
 
@@ -313,7 +313,7 @@ Class CRigaVerticale
         End Set
     End Property
 
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             ' For Elenco the row holds a CValoriElenco, and the getter returns its Valore,
             ' resolved late-bound at run time. Every other type, Albero included, returns the

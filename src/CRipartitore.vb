@@ -175,7 +175,7 @@ Friend Class CRipartitore
         End Set
     End Property
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -224,7 +224,7 @@ Friend Class CRipartitore
     End Property
 
     Private _ValoreCampo As Object
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -250,7 +250,7 @@ Friend Class CRipartitore
         End Set
     End Property
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -169,7 +169,7 @@ Friend Class CSeparatore
 
     Private _Dettaglio As IDettaglio = Nothing
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -224,7 +224,7 @@ Friend Class CSeparatore
     ''' <summary>
     ''' The value is only stored; BloccoMODATT is ignored and CambioValore is not raised here.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -236,7 +236,7 @@ Friend Class CSeparatore
     ''' <summary>
     ''' Always read-only; assignments are ignored.
     ''' </summary>
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return False
         End Get

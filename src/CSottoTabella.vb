@@ -187,7 +187,7 @@ Friend Class CSottoTabella
         End Set
     End Property
     Private _Dettaglio As IDettaglio = Nothing
-    Public Property Dettaglio() As IDettaglio
+    Public Property Dettaglio() As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -259,7 +259,7 @@ Friend Class CSottoTabella
     ''' even if it was True before this call. The text is written only when it differs from the new
     ''' value.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return (_ValoreCampo)
         End Get
@@ -310,7 +310,7 @@ Friend Class CSottoTabella
         End If
     End Sub
 
-    Public Property Editabile() As Boolean
+    Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

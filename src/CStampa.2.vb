@@ -121,7 +121,7 @@ Partial Friend Class CStampa
                         CAMBIAMENTI = True
                     Else
                         If Campo.TipoCampo = CDati.TipoCampo.Immagine Or Campo.TipoCampo = CDati.TipoCampo.Firma Then
-                            SQLTemp += "[" & Campo.NomeCampo & "]='" & MMain.NT.CONVAP(Campo.Item(False)) & "',"
+                            SQLTemp += "[" & Campo.NomeCampo & "]='" & MMain.NT.CONVAP(Campo.ValoreCampo(False)) & "',"
                             CAMBIAMENTI = True
                         Else
                             SQLTemp += "[" & Campo.NomeCampo & "]=" & MMain.DB.PreparaCampoXSQL(Campo.TipoCampo, MMain.NT.Sistema.TipoDB, Campo(False)) & ","

@@ -194,7 +194,7 @@ Friend Class CStatoDocumento
             TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get
@@ -241,7 +241,7 @@ Friend Class CStatoDocumento
             _Obbligatorio = value
         End Set
     End Property
-    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
 
             Return _ValoreCampo
@@ -282,7 +282,7 @@ Friend Class CStatoDocumento
             RaiseEvent CambioValore(Me.Campo)
         End If
     End Sub
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return TextEdit1.Enabled
         End Get

@@ -297,7 +297,7 @@ Partial Class CTabella
         Return True
     End Function
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return _Editabile
         End Get

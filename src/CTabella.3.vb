@@ -165,7 +165,7 @@ Partial Friend Class CTabella
 
 
 
-    Public Property Dettaglio As IDettaglio
+    Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
         Get
             Return _Dettaglio
         End Get

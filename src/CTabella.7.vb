@@ -13,7 +13,7 @@ Partial Class CTabella
     Inherits System.Windows.Forms.UserControl
     Implements IControlloCampo
 
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
 
         End Get

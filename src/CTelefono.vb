@@ -128,7 +128,7 @@ Partial Class CTelefono
             Me.TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio As IDettaglio = Nothing
+    Public Property Dettaglio As IDettaglio = Nothing Implements IControlloCampo.Dettaglio
     ''' <summary>
     ''' The control's own background is set too, so the area around the editor matches it.
     ''' </summary>
@@ -153,7 +153,7 @@ Partial Class CTelefono
     ''' keeps TextEdit1_EditValueChanged from copying the text back into Campo and raising
     ''' CambioValore.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -186,7 +186,7 @@ Partial Class CTelefono
             RaiseEvent CampoLasciato(_Campo)
         End If
     End Sub
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return Me.TextEdit1.Enabled
         End Get

@@ -177,7 +177,7 @@ Friend Class CTesto
   End Property
 
   Dim _Dettaglio As IDettaglio = Nothing
-  Public Property Dettaglio As IDettaglio
+  Public Property Dettaglio As IDettaglio Implements IControlloCampo.Dettaglio
     Get
       Return _Dettaglio
     End Get
@@ -231,7 +231,7 @@ Friend Class CTesto
   End Property
 
   Dim _ValoreCampo As Object
-  Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+  Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
     Get
       Return _ValoreCampo
     End Get
@@ -263,7 +263,7 @@ Friend Class CTesto
     If e.KeyCode = Keys.Enter Then RaiseEvent CampoLasciato(_Campo)
   End Sub
 
-  Public Property Editabile As Boolean
+  Public Property Editabile As Boolean Implements IControlloCampo.Editabile
     Get
       Return Me.TextEdit1.Enabled
     End Get

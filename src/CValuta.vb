@@ -141,7 +141,7 @@ Partial Class CValuta
             Me.TextEdit1.Font = value
         End Set
     End Property
-    Public Property Dettaglio As IDettaglio = Nothing
+    Public Property Dettaglio As IDettaglio = Nothing Implements IControlloCampo.Dettaglio
     Public Property ColoreSfondoCampo As Color Implements IControlloCampo.ColoreSfondoCampo
         Get
             Return Me.TextEdit1.BackColor
@@ -162,7 +162,7 @@ Partial Class CValuta
     ''' EditValueChanged from copying the value back and raising CambioValore. It is always reset to
     ''' False afterwards, whatever its earlier value.
     ''' </summary>
-    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object
+    Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
@@ -200,7 +200,7 @@ Partial Class CValuta
         End If
     End Sub
 
-    Public Property Editabile As Boolean
+    Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
             Return Me.TextEdit1.Enabled
         End Get

@@ -667,10 +667,10 @@ Public Class CZenrerex
         ''' </summary>
         Default Public Property FieldValue(fieldname As String) As Object
             Get
-                Return Dettaglio.Campo(fieldname)
+                Return Dettaglio.ElencoCampi(fieldname)(False)
             End Get
             Set(value As Object)
-                Dettaglio.Campo(fieldname) = value
+                Dettaglio.ElencoCampi(fieldname)(False) = value
             End Set
         End Property
         Public Function AddDataRow(tablename As String) As DataRow

@@ -533,7 +533,7 @@ Friend Class FBoxVista
         End Set
     End Property
 
-    Public Property CampiElenchiUtenti() As List(Of String)
+    Public Property CampiElenchiUtenti() As List(Of String) Implements IDettaglio.CampiElenchiUtenti
         Get
             Return Nothing
         End Get

@@ -104,23 +104,23 @@ Partial Friend Class FMain
                                             ' column in the grid table, so they are never written.
                                             If Not CampiImmagine.Contains(Dettaglio.ElencoCampi.Item(c).NomeCampo) And Not Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Separatore And Not Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Pulsante And Not Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Html Then
                                                 'Se arrivo qui, non è presente un pulsante o altro ed ha un conttollo associato. lo aggiorno.
-                                                If Not IsNothing(Dettaglio.ElencoCampi.Item(c).Item()) Then
+                                                If Not IsNothing(Dettaglio.ElencoCampi.Item(c).ValoreCampo()) Then
                                                     If Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.File Then
                                                         ' File fields hold a JSON object. The raw JSON goes
                                                         ' into the field's own column, and the name shown in
                                                         ' the grid goes into the file_ column. A value that
                                                         ' deserializes to no object sets that column to an
                                                         ' empty string.
-                                                        Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).Item)
+                                                        Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo)
                                                         CampiImmagine.Add("file_" + Dettaglio.ElencoCampi.Item(c).NomeCampo)
-                                                        riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).Item()
+                                                        riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).ValoreCampo()
                                                         If Not IsNothing(f) Then
                                                             riga("file_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = NT.SmontaPercorso(CStr(f("nomefile"))).NomeFileCompleto
                                                         Else
                                                             riga("file_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = ""
                                                         End If
                                                     ElseIf Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Immagine Then
-                                                        Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).Item)
+                                                        Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo)
                                                         If Not IsNothing(f) Then
                                                             'stessa routine sulla creazione nuova riga
                                                             If Not IsNothing(Dettaglio.ElencoCampi.Item(c).Controllo) Then
@@ -174,7 +174,7 @@ Partial Friend Class FMain
                                                             riga("thumb_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = Nothing
                                                         End If
                                                     ElseIf Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Firma Then
-                                                        Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).Item)
+                                                        Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo)
                                                         If Not IsNothing(f) Then
                                                             'stessa routine sulla creazione nuova riga
                                                             If Not IsNothing(Dettaglio.ElencoCampi.Item(c).Controllo) Then
@@ -215,7 +215,7 @@ Partial Friend Class FMain
                                                         ' For every other type a DBNull value leaves the
                                                         ' current cell unchanged.
                                                         If Dettaglio.ElencoCampi.Item(c).TipoCampo <> CDati.TipoCampo.Data Then
-                                                            If Not IsDBNull(Dettaglio.ElencoCampi.Item(c).Item) Then
+                                                            If Not IsDBNull(Dettaglio.ElencoCampi.Item(c).ValoreCampo) Then
                                                                 ' The type is tested on the value already in the
                                                                 ' cell, not on the column. A Double cell gets the
                                                                 ' value through Val, which always reads '.' as the
@@ -224,13 +224,13 @@ Partial Friend Class FMain
                                                                 ' "1,5" gives 1 and "abc" gives 0. A DBNull cell
                                                                 ' takes the raw value unchanged.
                                                                 If TypeOf riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) Is Double Then
-                                                                    riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Val(Dettaglio.ElencoCampi.Item(c).Item())
+                                                                    riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Val(Dettaglio.ElencoCampi.Item(c).ValoreCampo())
                                                                 Else
-                                                                    riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).Item()
+                                                                    riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).ValoreCampo()
                                                                 End If
                                                             End If
                                                         Else
-                                                            riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).Item()
+                                                            riga(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).ValoreCampo()
                                                         End If
                                                     End If
                                                 Else
@@ -254,7 +254,7 @@ Partial Friend Class FMain
                                 ' equal this list's archive number and recycle-bin state. This
                                 ' keeps an archived or deleted record out of a list that does not
                                 ' show it. Both keys must exist in ElencoCampi.
-                                If ListaRighe.Count = 0 AndAlso (Dettaglio.ElencoCampi("arc").Item() = v.NumeroArchivio And Dettaglio.ElencoCampi("eli").Item() = v.Cestino) Then
+                                If ListaRighe.Count = 0 AndAlso (Dettaglio.ElencoCampi("arc").ValoreCampo() = v.NumeroArchivio And Dettaglio.ElencoCampi("eli").ValoreCampo() = v.Cestino) Then
                                     'Se ancora la riga non è stata trovata la aggiungo
                                     Tabella.BeginDataUpdate()
                                     Dim r As DataRow = dt.NewRow()
@@ -276,15 +276,15 @@ Partial Friend Class FMain
                                     For Each c As String In elecampi
                                         'Se presente il campo (sempre)
                                         If Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.File Then
-                                            Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).Item())
-                                            r(c) = Dettaglio.ElencoCampi.Item(c).Item()
+                                            Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo())
+                                            r(c) = Dettaglio.ElencoCampi.Item(c).ValoreCampo()
                                             If Not IsNothing(f) Then
                                                 r("file_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = NT.SmontaPercorso(CStr(f("nomefile"))).NomeFileCompleto
                                             Else
                                                 r("file_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = ""
                                             End If
                                         ElseIf Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Immagine Then
-                                            Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).Item())
+                                            Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo())
                                             If Not IsNothing(f) Then
                                                 If Not IsNothing(Dettaglio.ElencoCampi.Item(c).Controllo) Then
                                                     If Not IsNothing(DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CImmagine).TextEdit1.Image) Then
@@ -305,7 +305,7 @@ Partial Friend Class FMain
                                                 r("thumb_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = Nothing
                                             End If
                                         ElseIf Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Firma Then
-                                            Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).Item())
+                                            Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo())
                                             ' For a signature with no JSON object, the new row's
                                             ' thumb column is not set. The loop below leaves
                                             ' byte-array columns as DBNull.
@@ -328,8 +328,8 @@ Partial Friend Class FMain
                                             End If
                                         ElseIf Not (Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Separatore Or Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Pulsante Or Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Html) Then
                                             If Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.NumeroVirgola Or Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Valuta Or Dettaglio.ElencoCampi.Item(c).TipoCampo = CDati.TipoCampo.Percentuale Then
-                                                If Not IsDBNull(Dettaglio.ElencoCampi.Item(c).Item()) Then
-                                                    If TypeOf Dettaglio.ElencoCampi.Item(c).Item() Is String Then
+                                                If Not IsDBNull(Dettaglio.ElencoCampi.Item(c).ValoreCampo()) Then
+                                                    If TypeOf Dettaglio.ElencoCampi.Item(c).ValoreCampo() Is String Then
                                                         Try
                                                             ' A decimal, currency or percentage value that
                                                             ' arrives as text has every '.' turned into ',', so
@@ -337,19 +337,19 @@ Partial Friend Class FMain
                                                             ' that text, the original value is assigned as a
                                                             ' second attempt. If that also fails, the error ends
                                                             ' the whole refresh with E107.
-                                                            r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Replace(CStr(Dettaglio.ElencoCampi.Item(c).Item()), ".", ",")
+                                                            r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Replace(CStr(Dettaglio.ElencoCampi.Item(c).ValoreCampo()), ".", ",")
                                                         Catch ex As Exception
-                                                            r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).Item()
+                                                            r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).ValoreCampo()
                                                         End Try
                                                     Else
-                                                        r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).Item()
+                                                        r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).ValoreCampo()
                                                     End If
                                                 End If
                                             Else
                                                 'L'aggiornamento non deve comportare una sovrascrittura di valori vuoti inviati dal webserver
                                                 'Es, l'invio solo della data di modifica (per aggiornare le versioni) non deve comportare un azzeramnento di altri valori
-                                                If Not IsDBNull(Dettaglio.ElencoCampi.Item(c).Item()) Then
-                                                    If NT.CheckStringDBNull(r(Dettaglio.ElencoCampi.Item(c).NomeCampo)) = "" Then r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).Item
+                                                If Not IsDBNull(Dettaglio.ElencoCampi.Item(c).ValoreCampo()) Then
+                                                    If NT.CheckStringDBNull(r(Dettaglio.ElencoCampi.Item(c).NomeCampo)) = "" Then r(Dettaglio.ElencoCampi.Item(c).NomeCampo) = Dettaglio.ElencoCampi.Item(c).ValoreCampo
                                                 Else
                                                     ' An empty date becomes DBNull, because a date
                                                     ' column cannot hold an empty string. Other types

@@ -31,4 +31,7 @@ Friend Interface IControlloCampo
     Property ContenitoreScroll As DevExpress.XtraEditors.XtraScrollableControl
     Property PaginaTab As DevExpress.XtraTab.XtraTabPage
     Sub ImpostaFocus()
+    Property Dettaglio As IDettaglio
+    Property Editabile As Boolean
+    Default Property ValoreCampo(BloccoMODATT As Boolean) As Object
 End Interface

@@ -79,6 +79,7 @@ Interface IDettaglio
     Sub CambioValoriTabella(Tabella As CTabella, Campo As CDati.CCampoControllo, Riga As DataRow, CalcolaEspressioni As Boolean)
     'Gestione documenti associati e documenti sospenso
     Property Editabile As Boolean
+    Property CampiElenchiUtenti As List(Of String)
     ''' <summary>
     ''' Lista per la gestione dei doppioni, ogni elemento della lista a sua volta è una lista con due elementi
     ''' Il primo elemento contiene il nome della tabella che viene duplicata
