@@ -364,6 +364,10 @@ Partial Friend Class CAnagrafica
 
         End Try
     End Sub
+    ''' <summary>True se il colore è chiaro (luminanza percepita), per scegliere il testo nero</summary>
+    Private Function islight(Colore As Color) As Boolean
+        Return Colore.R * 299 + Colore.G * 587 + Colore.B * 114 > 128000
+    End Function
 
     Private Sub HyperlinkLabelControl2_Click(sender As Object, e As EventArgs) Handles HyperlinkLabelControl2.Click
         FM.ApriOpzioni()

@@ -11,6 +11,8 @@ Partial Class CEDettaglioMobile
         Web
         Telefono
         Tablet
+        SCHEMA
+        MultipleDetails
     End Enum
 
     ''' <summary>

@@ -265,6 +265,17 @@ Friend Class CImportatoreDati
         End If
     End Sub
 
+    ''' <summary>Come BarButtonItem1 (apri file), con la tabella di arrivo già scelta</summary>
+    Public Sub LanciaImportaTabella(NomeTabella As String, Titolo As String)
+        Dim Apritore As New OpenFileDialog With {.Filter = MMain.NT.TR("IMPORTDATAFILELOAD"), .Title = Titolo, .CheckPathExists = True}
+        If Apritore.ShowDialog() <> DialogResult.OK Or Apritore.FileName = "" Then Return
+        Me.NomeTabella = NomeTabella
+        If Not CaricaFile(Apritore.FileName, NomeTabella, MMain.Errore) Then MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+        GGUIDTemplate = ""
+        BarButtonItem6.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
+        BarButtonItem7.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
+    End Sub
+
     Private Sub BarButtonItem3_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem3.ItemClick
         Dim br As BaseRow
         br = VGridControl2.FocusedRow

@@ -197,7 +197,7 @@ Partial Friend Class CPocketSell
         Try
             For Each Azione As JObject In Azioni
 
-                Select Case CType(Azione("type"), CAzioneCampo.TipoAzione)
+                Select Case CType(CInt(Azione("type")), CAzioneCampo.TipoAzione)
 
                     Case CAzioneCampo.TipoAzione.IdModulo
                         '= 8
