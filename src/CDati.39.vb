@@ -61,6 +61,16 @@ Partial Class CDati
       End Set
     End Property
 
+    ''' <summary>Valore del campo: ElencoCampi("x")(False)</summary>
+    Default Public Property ValoreCampoControllo(ByVal BloccoMODATT As Boolean) As Object
+      Get
+        Return Me.ValoreCampo(BloccoMODATT)
+      End Get
+      Set(ByVal value As Object)
+        Me.ValoreCampo(BloccoMODATT) = value
+      End Set
+    End Property
+
     Public Property TipoCampo() As CDati.TipoCampo
       Get
         Return Me._TipoCampo
@@ -338,6 +348,11 @@ Partial Class CDati
     Vista = 9
     CatalogoPDF = 10
     WebView = 11
+    ' moduli dell'altra versione (FMain.4, FMain.10, FTabella.5, FPromemoria): mai creati da questa
+    Report = 12
+    Charts = 13
+    Link = 14
+    Strumento = 15
   End Enum
 
   Public Enum TipoCampo
