@@ -29,11 +29,11 @@ Partial Class CAnagrafica
                 Case "AUTOMATICA", "FISSA"
                     CTabella1.VistaGriglia.OptionsView.ColumnAutoWidth = (Tag(0) = "AUTOMATICA")
                 Case "SCELTACOLONNE"
-                    CTabella1.VistaGriglia.ShowCustomization()
+                    CTabella1.VistaGriglia.ColumnsCustomization()
                 Case "ESPORTA"
                     If NT.EsportaGriglia(CTabella1.Griglia, Errore, Label1.Text) Then FM.VisualizzaConferma(NT.TR("EXPORTDATACOMPLETE"))
                 Case "STAMPAGRIGLIA"
-                    CTabella1.Griglia.ShowPrintPreview()
+                    Dim pcl As New DevExpress.XtraPrinting.PrintableComponentLink(New DevExpress.XtraPrinting.PrintingSystem()) With {.Component = CTabella1.Griglia, .Landscape = True} : pcl.CreateDocument(True) : pcl.ShowPreview(CTabella1.Griglia.LookAndFeel)
                 Case "STAMPA"
                     ' As the card's "STAMPA": the layout Tag(1) for the focused row, in the preview.
                     For Each R In Righe

@@ -16,6 +16,7 @@ Imports Newtonsoft.Json.Linq
 Imports DevExpress.XtraCharts
 Imports DevExpress.XtraEditors.Container
 Imports DevExpress.XtraEditors.Repository
+Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraRichEdit
 Imports DevExpress.Utils

@@ -490,9 +490,9 @@ Partial Class CDati
 
             ' Scripts are indexed by "<table>-<script type>", and a submit script returning False
             ' stops the archiving before any table is updated.
-            If Sistema.IndiceScript.ContainsKey(NomeTabella + "-" & TipoScript.ScriptSubmit) Then
+            If Sistema.IndiceScript.ContainsKey(NomeTabella + "-" & TipoScript.PreArchiviazioneScheda) Then
 
-                If Sistema.IndiceScript(NomeTabella + "-" & TipoScript.ScriptSubmit).Execute(FM, NT, DB, NomeTabella, GGUIDRiferimento, errore) = False Then
+                If Sistema.IndiceScript(NomeTabella + "-" & TipoScript.PreArchiviazioneScheda).Execute(FM, NT, DB, NomeTabella, GGUIDRiferimento, errore) = False Then
 
                     Return False
 
@@ -500,9 +500,9 @@ Partial Class CDati
 
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(NomeTabella + "-" & TipoScript.ScriptSubmit) Then
+            If Sistema.IndiceScriptLUA.ContainsKey(NomeTabella + "-" & TipoScript.PreArchiviazioneScheda) Then
 
-                For Each script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(NomeTabella + "-" & TipoScript.ScriptSubmit)
+                For Each script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(NomeTabella + "-" & TipoScript.PreArchiviazioneScheda)
 
                     ' The globals are set again before each script, because every script has its
                     ' own environment.
@@ -592,9 +592,9 @@ Partial Class CDati
             End If
 
             ' The after-submit scripts run only when every update above has succeeded.
-            If Sistema.IndiceScript.ContainsKey(NomeTabella + "-" & TipoScript.ScriptSubmitAfter) Then
+            If Sistema.IndiceScript.ContainsKey(NomeTabella + "-" & TipoScript.PostArchiviazioneScheda) Then
 
-                If Sistema.IndiceScript(NomeTabella + "-" & TipoScript.ScriptSubmitAfter).Execute(FM, NT, DB, NomeTabella, GGUIDRiferimento, errore) = False Then
+                If Sistema.IndiceScript(NomeTabella + "-" & TipoScript.PostArchiviazioneScheda).Execute(FM, NT, DB, NomeTabella, GGUIDRiferimento, errore) = False Then
 
                     Return False
 
@@ -602,9 +602,9 @@ Partial Class CDati
 
             End If
 
-            If Sistema.IndiceScriptLUA.ContainsKey(NomeTabella + "-" & TipoScript.ScriptSubmitAfter) Then
+            If Sistema.IndiceScriptLUA.ContainsKey(NomeTabella + "-" & TipoScript.PostArchiviazioneScheda) Then
 
-                For Each script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(NomeTabella + "-" & TipoScript.ScriptSubmitAfter)
+                For Each script As CLUA.CScriptLUA In Sistema.IndiceScriptLUA(NomeTabella + "-" & TipoScript.PostArchiviazioneScheda)
 
                     script.Script.Globals("gguidrow") = GGUIDRiferimento
                     script.Script.Globals("tablename") = NomeTabella

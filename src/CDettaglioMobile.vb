@@ -83,7 +83,7 @@ Partial Class CDettaglioMobile
     Public Property ElencoMail As New List(Of String) Implements IDettaglio.ElencoMail
     Public Property ElencoTemplateMail As New List(Of Object()) Implements IDettaglio.ElencoTemplateMail
     Public Property IconaBianca As Image Implements IDettaglio.IconaBianca
-    Public Property CampiElenchiUtenti As New List(Of String)
+    Public Property CampiElenchiUtenti As New List(Of String) Implements IDettaglio.CampiElenchiUtenti
 
     Public ReadOnly Property PortaTAB As XtraTabControl Implements IDettaglio.PortaTAB
         Get
@@ -265,7 +265,7 @@ Partial Class CDettaglioMobile
                     Else
                         _ElencoCampi(Chiave)(False) = value.ValoriDefault.Item(Chiave)
                     End If
-                    If Not IsNothing(_ElencoCampi(Chiave).Controllo) Then _ElencoCampi(Chiave).Controllo.Valore(False) = _ElencoCampi(Chiave)(False)
+                    If Not IsNothing(_ElencoCampi(Chiave).Controllo) Then _ElencoCampi(Chiave).Controllo.ValoreCampo(False) = _ElencoCampi(Chiave)(False)
                 Next
                 Etichetta = If(value.EtichettaNuovo <> "", value.EtichettaNuovo, NT.TR("NEWCARD"))
                 Editabile = NT.NPER(value.Editabile, S)

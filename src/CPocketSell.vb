@@ -51,6 +51,7 @@ Partial Friend Class CPocketSell
     Public SuperW As Boolean
 
     Public Sistema As CSistema
+    Public Dett As Boolean
     Public CNMCP As OleDbConnection
     Public CNPRINTER As OleDbConnection
 

@@ -360,7 +360,7 @@ Friend Class CPosizioneGeografica
                 Dim URL As String = "https://www.google.com/maps/@" & Replace(_ElencoCampi("lat_" & _Campo.NomeCampo).ValoreCampo(False).ToString, ",", ".") & "," & Replace(_ElencoCampi("lng_" & _Campo.NomeCampo).ValoreCampo(False).ToString, ",", ".") & ",15z"
                 Process.Start(URL)
             Case "PUNTOGPS"
-                Dim AccountMCP As CAccountMCP = NT.AccountMCP.Item(NT.AccountAttuale)
+                Dim AccountMCP As CPocketSell.CSettaggi = NT.AccountMCP.Item(NT.AccountAttuale)
                 Dim Sincro As New CSincro
                 Dim JSON As JArray = Sincro.RecuperaGPS(AccountMCP, NT.Sistema, TextEdit1.Text, Errore)
                 If IsNothing(JSON) Then

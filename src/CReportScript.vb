@@ -317,7 +317,7 @@ Partial Class CReportScript
                 If VistaGriglia.IsFilterRow(punto.RowHandle) = False Then
                     Dim Riga As System.Data.DataRow = Vista.GetDataRow(punto.RowHandle)
                     If Not IsNothing(Riga) Then
-                        If CType(Griglia.DataSource, DataTable).Columns.Contains("tap") And CType(Griglia.DataSource, DataTable).Columns.Contains("gguid") Then
+                        If CType(Griglia.DataSource, System.Data.DataTable).Columns.Contains("tap") And CType(Griglia.DataSource, System.Data.DataTable).Columns.Contains("gguid") Then
                             If MMain.NT.CheckStringDBNull(Riga.Item("tap")) <> "" And MMain.NT.CheckStringDBNull(Riga.Item("gguid")) <> "" Then
                                 ' The first call builds the detail and the second opens it. Each
                                 ' failure shows its own Errore message.

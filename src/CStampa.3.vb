@@ -140,7 +140,7 @@ Partial Friend Class CStampa
             Dim titolo As String = Template("titolo").ToString
             Dim listacondizioniTitolo As List(Of String) = NT.EstraiListaCondizioni(titolo)
             For Each c As String In listacondizioniTitolo
-                titolo = Replace(titolo, c, StringheSQL(PrimoIDTabelleStringheSQL)(0)(NT.NPAR(c)))
+                titolo = Replace(titolo, c, StringheSQL(PrimoIDTabelleStringheSQL).Rows(0)(NT.NPAR(c)))
             Next
             ParametriStampa.Add("TITOLO", titolo)
 

@@ -239,7 +239,7 @@ Partial Friend Class CStampa
             ' ricava nome
             Dim Codici1 As List(Of String) = MMain.NT.EstraiListaCondizioni(NomePrinc)
             For Each Codice6 As String In Codici1
-                NomePrinc = Replace(NomePrinc, Codice6, CStr(StringheSQL(TabellaPrincipale)(0)(MMain.NT.NPAR(Codice6))))
+                NomePrinc = Replace(NomePrinc, Codice6, CStr(StringheSQL(TabellaPrincipale).Rows(0)(MMain.NT.NPAR(Codice6))))
             Next
             ParametriStampa.Add("TITOLO", NomePrinc)
 

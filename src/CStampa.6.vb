@@ -82,13 +82,13 @@ Partial Friend Class CStampa
                                                         ' A missing column throws here and is ignored, so VA
                                                         ' stays Nothing and the field is treated as empty.
                                                         If StringheSQL(idTab).Rows.Count - 1 >= IndiceRigaDati Then
-                                                            VA = StringheSQL(idTab)(IndiceRigaDati)(CampoTab)
+                                                            VA = StringheSQL(idTab).Rows(IndiceRigaDati)(CampoTab)
 
-                                                            Riga = StringheSQL(idTab)(IndiceRigaDati)
+                                                            Riga = StringheSQL(idTab).Rows(IndiceRigaDati)
                                                         Else
-                                                            VA = StringheSQL(idTab)(StringheSQL(idTab).Rows.Count - 1)(CampoTab)
+                                                            VA = StringheSQL(idTab).Rows(StringheSQL(idTab).Rows.Count - 1)(CampoTab)
 
-                                                            Riga = StringheSQL(idTab)(StringheSQL(idTab).Rows.Count - 1)
+                                                            Riga = StringheSQL(idTab).Rows(StringheSQL(idTab).Rows.Count - 1)
                                                         End If
                                                     Catch ex As Exception
 
@@ -100,9 +100,9 @@ Partial Friend Class CStampa
                                                     If IndiceRigaTab = 0 Then IndiceRigaTab = 1
                                                     If StringheSQL(idTab).Rows.Count >= IndiceRigaTab Then
                                                         Try
-                                                            VA = StringheSQL(idTab)(IndiceRigaTab - 1)(CampoTab)
+                                                            VA = StringheSQL(idTab).Rows(IndiceRigaTab - 1)(CampoTab)
 
-                                                            Riga = StringheSQL(idTab)(IndiceRigaTab - 1)
+                                                            Riga = StringheSQL(idTab).Rows(IndiceRigaTab - 1)
 
                                                         Catch ex As Exception
 
@@ -425,9 +425,9 @@ Partial Friend Class CStampa
                                     If IndiceRigaTabella = -1 Then
                                         Try
                                             If StringheSQL(idTabella).Rows.Count - 1 >= IndiceRigaDati Then
-                                                VA = RecuperaImmagine(StringheSQL(idTabella)(IndiceRigaDati), m1("NT").ToString, NomeCampoTabella, errore)
+                                                VA = RecuperaImmagine(StringheSQL(idTabella).Rows(IndiceRigaDati), m1("NT").ToString, NomeCampoTabella, errore)
                                             Else
-                                                VA = RecuperaImmagine(StringheSQL(idTabella)(StringheSQL(idTabella).Rows.Count - 1), m1("NT").ToString, NomeCampoTabella, errore)
+                                                VA = RecuperaImmagine(StringheSQL(idTabella).Rows(StringheSQL(idTabella).Rows.Count - 1), m1("NT").ToString, NomeCampoTabella, errore)
                                             End If
                                         Catch ex As Exception
 
@@ -437,7 +437,7 @@ Partial Friend Class CStampa
 
                                         If StringheSQL(idTabella).Rows.Count >= IndiceRigaTabella Then
                                             Try
-                                                VA = RecuperaImmagine(StringheSQL(idTabella)(IndiceRigaTabella - 1), m1("NT").ToString, NomeCampoTabella, errore)
+                                                VA = RecuperaImmagine(StringheSQL(idTabella).Rows(IndiceRigaTabella - 1), m1("NT").ToString, NomeCampoTabella, errore)
                                             Catch ex As Exception
 
                                             End Try

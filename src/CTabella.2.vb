@@ -319,7 +319,7 @@ Partial Class CTabella
                     ' Password" matches by enum value, so reordering TipoCampo changes which types
                     ' get the text-editor branch.
                     Select Case CType(colonna.Tag, CDati.CCampoControllo).TipoCampo
-                        Case CDati.TipoCampo.Email, CDati.TipoCampo.Testo To CDati.TipoCampo.Password, CDati.TipoCampo.File
+                        Case CDati.TipoCampo.Email, CDati.TipoCampo.Testo, CDati.TipoCampo.File
                             If MMain.NT.NPER(CType(colonna.Tag, CDati.CCampoControllo).Editabile) Then
                                 ' Text-like columns stay editable through their ButtonEdit.
                                 ' HideTextEditor blocks typing but leaves the buttons usable, so
@@ -344,7 +344,7 @@ Partial Class CTabella
                 VisualizzaBottone(TipoBottone.Commenti) = False
                 For Each colonna As GridColumn In VistaGriglia.Columns
                     Select Case CType(colonna.Tag, CDati.CCampoControllo).TipoCampo
-                        Case CDati.TipoCampo.Email, CDati.TipoCampo.Testo To CDati.TipoCampo.Password, CDati.TipoCampo.File
+                        Case CDati.TipoCampo.Email, CDati.TipoCampo.Testo, CDati.TipoCampo.File
                             CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.HideTextEditor
                         Case Else
                             colonna.OptionsColumn.AllowEdit = False

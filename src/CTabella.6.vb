@@ -157,7 +157,6 @@ Partial Friend Class CTabella
                                                                                   MMain.DB,
                                                                                   Me,
                                                                                   Riga,
-                                                                                  Campo,
                                                                                   MMain.Errore)
                 ' A failed script shows its error and processing continues.
                 If Res = False Then

@@ -41,7 +41,7 @@ Partial Friend Class CTabella
     Public TabellaSezione As Boolean = False
     Dim _MODATT As Boolean = False
 
-    Dim TemplatePromemoria As JArray = New JArray
+    Friend TemplatePromemoria As JArray = New JArray
 
 #Region "Costruttore"
     Public Sub New()

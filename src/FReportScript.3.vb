@@ -182,7 +182,7 @@ Partial Friend Class FReportScript
         MMain.LUA.GestoreOutput.Testo = Nothing
     End Sub
 
-    Private MODATT As Boolean = False
+    Friend MODATT As Boolean = False
 
     ''' <summary>
     ''' This pushes the stored texts into the three editors and into every action editor, then

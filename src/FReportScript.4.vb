@@ -83,7 +83,7 @@ Partial Friend Class FReportScript
         Dim AD1 As AccordionControlElement = sender
 
         Dim f1 As AccordionControl = AD1.AccordionControl
-        Dim aODTA() = AD1.Tag
+        Dim aODTA() As Object = AD1.Tag
         Dim testo As String
         testo = aODTA(3)
         If aODTA(0) = 0 Then

@@ -104,9 +104,9 @@ Partial Friend Class FStart
 
             NavIndietro.Visible = False
 
-            Me(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
+            VisualizzaAttesa(NT.TR("LOADTEMPLATEONLINE"), NT.TR("UPLOADTEMPONLINE")) = True
             Dim TemplatePredefinito As String = NT.CercaTemplateDefault()
-            Me("", "") = False
+            VisualizzaAttesa("", "") = False
 
             If TemplatePredefinito = "" Then
 

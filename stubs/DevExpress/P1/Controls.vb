@@ -183,30 +183,21 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    ''' <summary>A LinkLabel whose whole text is the link; a click raises Click.</summary>
+    ''' <summary>A label drawn as a link (link colour, hand cursor); a click raises Click.</summary>
     Public Class HyperlinkLabelControl
-        Inherits LinkLabel
-        Public ReadOnly Property Appearance As New HyperlinkAppearance
-        Private _AutoSizeMode As LabelAutoSizeMode
+        Inherits LabelControl
+        Public Shadows ReadOnly Property Appearance As New HyperlinkAppearance
         Private _BorderStyle As BorderStyles
 
         Public Sub New()
-            AutoSize = True
+            Cursor = Cursors.Hand
+            ForeColor = Color.FromArgb(0, 102, 204)
             AddHandler Appearance.Changed, Sub()
                                                Appearance.ApplicaA(Me)
                                                TextAlign = Appearance.TextOptions.Allineamento(ContentAlignment.TopLeft)
-                                               If Not Appearance.LinkColor.IsEmpty Then LinkColor = Appearance.LinkColor : ActiveLinkColor = Appearance.LinkColor
+                                               If Not Appearance.LinkColor.IsEmpty Then ForeColor = Appearance.LinkColor
                                            End Sub
         End Sub
-
-        Public Property AutoSizeMode As LabelAutoSizeMode
-            Get
-                Return _AutoSizeMode
-            End Get
-            Set(value As LabelAutoSizeMode)
-                _AutoSizeMode = value : AutoSize = (value = LabelAutoSizeMode.Default OrElse value = LabelAutoSizeMode.Horizontal)
-            End Set
-        End Property
 
         Public Shadows Property BorderStyle As BorderStyles
             Get

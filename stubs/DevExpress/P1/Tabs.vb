@@ -73,6 +73,9 @@ Namespace DevExpress.XtraTab
         Public Sub New(owner As TabControl)
             MyBase.New(owner)
         End Sub
+        Public Shadows Function Add() As XtraTabPage
+            Return Add("")
+        End Function
         Public Shadows Function Add(text As String) As XtraTabPage
             Dim pagina As New XtraTabPage With {.Text = text}
             MyBase.Add(pagina)
