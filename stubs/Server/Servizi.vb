@@ -1,0 +1,329 @@
+' Stand-in for the vendor's services behind the proxy (see Proxy.vb): only the actions this program
+' calls, with the reply fields it reads. State is kept in data/state.json, files in data/files/<db>/,
+' reports (stat, stat_error, client_message, support_request, mails) in data/log.jsonl.
+Imports System.IO
+Imports System.Text
+Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
+
+Module Servizi
+    Private Stato As JObject
+    Private ReadOnly Blocco As New Object
+
+    Private Function Dati(nome As String) As String
+        Return Path.Combine(Cartella, "data", nome)
+    End Function
+
+    Sub Carica()
+        Directory.CreateDirectory(Dati("files"))
+        Stato = If(File.Exists(Dati("state.json")), JObject.Parse(File.ReadAllText(Dati("state.json"))), New JObject)
+        For Each k In {"accounts", "dbs", "cloud", "paid"}
+            If Stato(k) Is Nothing Then Stato(k) = New JObject
+        Next
+        If Stato("nextid") Is Nothing Then Stato("nextid") = 1
+    End Sub
+
+    Private Sub Salva()
+        File.WriteAllText(Dati("state.json"), Stato.ToString(Formatting.None))
+    End Sub
+
+    ' The tid of the service: UTC time as the number yyyyMMddHHmmss, like the program's NT.NTID.
+    Private Function Tid() As Double
+        Return CDbl(DateTime.UtcNow.ToString("yyyyMMddHHmmss"))
+    End Function
+
+    Private Sub Registra(tipo As String, q As Specialized.NameValueCollection, corpo As String)
+        Dim r As New JObject From {{"type", tipo}, {"time", Tid()}, {"body", corpo}}
+        For Each k As String In q.AllKeys
+            If k <> "token" AndAlso k <> "password" Then r(k) = q(k)
+        Next
+        File.AppendAllText(Dati("log.jsonl"), r.ToString(Formatting.None) & vbLf)
+    End Sub
+
+    Private Function Errore(codice As String, messaggio As String) As JObject
+        Return New JObject From {{"error", True}, {"error_code", codice}, {"error_message", messaggio}, {"result", "KO"}, {"code", codice}, {"message", messaggio}}
+    End Function
+
+    Private Function Ok(Optional o As JObject = Nothing) As JObject
+        If o Is Nothing Then o = New JObject
+        o("error") = False : o("result") = "OK" : o("code") = "" : o("message") = ""
+        Return o
+    End Function
+
+    Function Gestisci(metodo As String, url As Uri, corpo As Byte(), ByRef stato As Integer, ByRef tipo As String) As Byte()
+        Dim q = Web.HttpUtility.ParseQueryString(url.Query)
+        Dim testo As String = Encoding.UTF8.GetString(corpo)
+        Dim p As String = url.AbsolutePath
+        Dim r As JToken
+        SyncLock Blocco
+            If p.StartsWith("/_sync") AndAlso q("action") = "file_download" Then
+                Dim f As String = Path.Combine(Dati("files"), q("db"), q("gguid").Replace("*", "") & If(q("thumb") = "1", ".thumb", ""))
+                If File.Exists(f) Then tipo = "application/octet-stream" : Return File.ReadAllBytes(f)
+                stato = 404 : Return New Byte() {}
+            ElseIf p.StartsWith("/_temp/") Or p.StartsWith("/templates/") Then
+                Dim f As String = Path.Combine(If(p.StartsWith("/_temp/"), Dati("temp"), Path.Combine(Cartella, "templates")), Path.GetFileName(p))
+                If File.Exists(f) Then tipo = "application/octet-stream" : Return File.ReadAllBytes(f)
+                stato = 404 : Return New Byte() {}
+            ElseIf p.StartsWith("/_master/embed") Then
+                tipo = "text/html; charset=utf-8"
+                Return Encoding.UTF8.GetBytes("<html><body><p>Store stand-in: no add-ons can be bought here.</p></body></html>")
+            ElseIf p.StartsWith("/_sync") Then
+                r = Sync(q("action"), q, testo, corpo)
+            ElseIf p.StartsWith("/_master") Then
+                r = Master(q("action"), q, testo, url)
+            ElseIf p.StartsWith("/_databases") Then
+                r = New JArray
+            Else
+                r = AI(p, testo)
+            End If
+            If r("error_code") IsNot Nothing AndAlso r("error_code").ToString = "refused" Then stato = 403
+        End SyncLock
+        Return Encoding.UTF8.GetBytes(r.ToString(Formatting.None))
+    End Function
+
+    Private Function Account(q As Specialized.NameValueCollection) As JObject
+        If q("token") IsNot Nothing Then
+            For Each a As JProperty In Stato("accounts")
+                If a.Value("token").ToString = q("token") Then Return a.Value
+            Next
+        ElseIf q("email") IsNot Nothing Then
+            Dim a As JObject = Stato("accounts")(q("email").ToLower)
+            If a IsNot Nothing AndAlso BCrypt.Net.BCrypt.Verify(If(q("password"), ""), a("hash").ToString) Then Return a
+        End If
+        Return Nothing
+    End Function
+
+    Private Function DatiDb(d As JObject, a As JObject) As JObject
+        Return New JObject From {{"name", d("name")}, {"seed", d("seed")}, {"label", d("label")}, {"admin", d("owner").ToString = a("email").ToString},
+            {"deleted", d("deleted")}, {"price_per_user", False}, {"quota_users", 5}, {"size", d("size")}, {"scadenza_tid", d("scadenza_tid")},
+            {"owner", New JObject From {{"id", Stato("accounts")(d("owner").ToString)("id")}, {"email", d("owner")}}}}
+    End Function
+
+    Private Function NuovoDb(a As JObject, etichetta As String, seme As String, taglio As String) As JObject
+        Dim n As Integer = Stato("nextid") : Stato("nextid") = n + 1
+        Dim d As New JObject From {{"name", "db" & n}, {"label", etichetta}, {"seed", seme}, {"size", taglio}, {"owner", a("email")},
+            {"deleted", False}, {"scadenza_tid", CDbl(DateTime.UtcNow.AddYears(1).ToString("yyyyMMddHHmmss"))}, {"members", New JArray}}
+        Stato("dbs")(d("name").ToString) = d
+        Salva()
+        Return New JObject From {{"db", DatiDb(d, a)}, {"owner", New JObject From {{"id", a("id")}, {"email", a("email")}}}}
+    End Function
+
+    Private Function Master(azione As String, q As Specialized.NameValueCollection, testo As String, url As Uri) As JObject
+        Dim b As JObject = If(testo.TrimStart.StartsWith("{"), JObject.Parse(testo), New JObject)
+        Dim email As String = If(b("email"), "").ToString.ToLower
+        Select Case azione
+            Case "user_signup_precheck"
+                Return If(Stato("accounts")(email) Is Nothing, Ok(), Errore("user_duplicate", "The account exists."))
+            Case "user_signup"
+                If Stato("accounts")(email) IsNot Nothing Then Return Errore("user_duplicate", "The account exists.")
+                Dim n As Integer = Stato("nextid") : Stato("nextid") = n + 1
+                Dim codice As String = New Random().Next(100000, 999999).ToString
+                Stato("accounts")(email) = New JObject From {{"id", n}, {"email", email}, {"hash", b("password")}, {"token", Guid.NewGuid.ToString("N")},
+                    {"confirmed", b("no_email_confirmation") IsNot Nothing}, {"code", codice}}
+                Salva()
+                Registra("mail", q, "Confirmation code for " & email & ": " & codice)
+                Return Ok()
+            Case "user_signup_confirm"
+                Dim a As JObject = Stato("accounts")(email)
+                If a Is Nothing OrElse a("code").ToString <> If(b("code"), "").ToString Then Return Errore("wrong_code", "Wrong confirmation code.")
+                a("confirmed") = True : Salva()
+                Return Ok()
+            Case "user_signup_resend_confirmation"
+                If Stato("accounts")(email) Is Nothing Then Return Errore("user_not_found", "No such account.")
+                Registra("mail", q, "Confirmation code for " & email & ": " & Stato("accounts")(email)("code").ToString)
+                Return Ok()
+            Case "stat", "stat_error", "client_message", "support_request", "send_support_email", "email_send"
+                Registra(azione, q, testo)
+                Dim o As JObject = Ok()
+                If azione = "client_message" Then o("message") = Nothing
+                If azione.StartsWith("s") AndAlso azione.Contains("support") Then o("url") = "https://app.service.example/_master/?action=log&type=" & azione
+                Return o
+            Case "log"
+                ' Test-only reading of the stored reports: action=log[&type=stat_error]
+                Dim l As New JArray
+                If File.Exists(Dati("log.jsonl")) Then
+                    For Each riga In File.ReadAllLines(Dati("log.jsonl"))
+                        Dim o = JObject.Parse(riga)
+                        If q("type") Is Nothing OrElse o("type").ToString = q("type") Then l.Add(o)
+                    Next
+                End If
+                Return Ok(New JObject From {{"log", l}})
+            Case "products_template"
+                Dim prodotti As New JArray
+                For Each f In Directory.GetFiles(Path.Combine(Cartella, "templates"), "*.zenrerex")
+                    Dim nome As String = Path.GetFileNameWithoutExtension(f)
+                    prodotti.Add(New JObject From {{"code", nome}, {"name", nome}, {"subtitle", ""}, {"short_description", ""}, {"client_description", ""}, {"cover_image", ""},
+                        {"seed", nome.ToUpper}, {"color", "#FFFFFF"}, {"group", 1}, {"sync_json", "https://app.packages.example/templates/" & Path.GetFileName(f)}, {"shop_url", ""}, {"author", "stand-in"}})
+                Next
+                Return Ok(New JObject From {{"groups", New JArray(New JObject From {{"id", 1}, {"name", "Templates"}, {"description", ""}, {"color", "#FFFFFF"}, {"cover_image", ""}})}, {"products", prodotti}})
+            Case "product_template_details"
+                Return Ok(New JObject From {{"product", New JObject From {{"seed", If(q("seed"), "")}, {"price_currency_symbol", "€"}, {"price_per_user", False},
+                    {"prices", New JArray}, {"prices_cloud", New JArray}, {"prices_users", New JArray}, {"zero_expire", 0}}}})
+            Case "package_key"
+                Return Errore("refused", "Licences are not issued by the stand-in.")
+            Case "geocoding"
+                Return Errore("limit", "No geocoding in the stand-in.")
+        End Select
+        Dim acc As JObject = Account(q)
+        If acc Is Nothing Then Return Errore("not_logged", "Unknown account or wrong password.")
+        Dim db As JObject = If(q("db") Is Nothing, Nothing, Stato("dbs")(q("db")))
+        Select Case azione
+            Case "user_login"
+                Dim elenco As New JArray
+                For Each d As JProperty In Stato("dbs")
+                    If d.Value("owner").ToString = acc("email").ToString OrElse d.Value("members").Any(Function(m) m.ToString = acc("email").ToString) Then elenco.Add(DatiDb(d.Value, acc))
+                Next
+                Return Ok(New JObject From {{"user", New JObject From {{"su", 0}, {"white_label", False}, {"custom_data", "{}"}, {"email", acc("email")}, {"id", acc("id")},
+                    {"token", acc("token")}, {"password", acc("hash")}, {"assistenza_minuti", 0}}}, {"db", elenco}})
+            Case "db_create"
+                Return Ok(NuovoDb(acc, If(b("label"), "").ToString, "", "s"))
+            Case "db_create_cloud_zero"
+                Return Ok(NuovoDb(acc, If(b("options")?("dblabel"), "").ToString, If(b("seed"), "").ToString, "0"))
+            Case "db_check_label"
+                Dim doppio As Boolean = Stato("dbs").Values.Any(Function(d) d("owner").ToString = acc("email").ToString AndAlso d("label").ToString = q("label") AndAlso Not CBool(d("deleted")))
+                Return If(doppio, New JObject From {{"error", True}, {"label_duplicate", True}, {"error_message", "The label exists."}}, Ok(New JObject From {{"label_duplicate", False}}))
+            Case "db_rename", "db_delete_flag"
+                If db Is Nothing OrElse db("owner").ToString <> acc("email").ToString Then Return Errore("not_owner", "Not your database.")
+                If azione = "db_rename" Then db("label") = q("label") Else db("deleted") = True
+                Salva()
+                Return Ok()
+            Case "user_resend_invitation"
+                Return Ok()
+            Case "mynios_package_list"
+                ' The stand-in's packages: the template files, and what a test marked with action=test_mark_paid.
+                ' Nothing is paid unless marked.
+                Dim pagati As JArray = If(Stato("paid")(acc("email").ToString), New JArray)
+                Dim l As New JArray
+                For Each pk As JObject In pagati
+                    l.Add(New JObject From {{"gguid", pk("gguid")}, {"tid", pk("tid")}, {"type", pk("type")}, {"used", pk("used")}, {"installed", 0}, {"updated", 0}, {"paid", 1},
+                        {"url", "https://app.packages.example/_master/?action=package_key&gguid=" & pk("gguid").ToString}, {"name", pk("name")}, {"seed", ""}})
+                Next
+                For Each f In Directory.GetFiles(Path.Combine(Cartella, "templates"), "*.zenrerex")
+                    l.Add(New JObject From {{"gguid", Path.GetFileNameWithoutExtension(f)}, {"tid", 0}, {"type", 1}, {"used", 0}, {"installed", 0}, {"updated", 0}, {"paid", 0},
+                        {"url", "https://app.packages.example/templates/" & Path.GetFileName(f)}, {"name", Path.GetFileNameWithoutExtension(f)}, {"seed", ""}})
+                Next
+                Return Ok(New JObject From {{"packages", l}})
+            Case "test_mark_paid"
+                ' Test-only: marks a package paid for this account (type as in mynios_package_list).
+                If Stato("paid")(acc("email").ToString) Is Nothing Then Stato("paid")(acc("email").ToString) = New JArray
+                CType(Stato("paid")(acc("email").ToString), JArray).Add(New JObject From {{"gguid", q("gguid")}, {"type", CInt(If(q("type"), "1"))}, {"name", If(q("name"), q("gguid"))}, {"tid", Tid()}, {"used", 0}})
+                Salva()
+                Return Ok()
+            Case "mynios_package_use"
+                Dim pk = If(Stato("paid")(acc("email").ToString), New JArray).FirstOrDefault(Function(x) x("gguid").ToString = q("gguid"))
+                If pk Is Nothing Then Return Errore("not_paid", "This package is not paid.")
+                pk("used") = 1 : Salva()
+                Return Ok()
+            Case "email_send_log"
+                Return Ok(New JObject From {{"log", New JArray}})
+            Case "email_send_log_details"
+                Return Ok(New JObject From {{"events", New JArray}})
+        End Select
+        Return Errore("unknown_action", "The stand-in has no action " & azione & ".")
+    End Function
+
+    Private Function Sync(azione As String, q As Specialized.NameValueCollection, testo As String, corpo As Byte()) As JObject
+        Dim acc As JObject = Account(q)
+        If acc Is Nothing Then Return Errore("not_logged", "Unknown token.")
+        Dim d As JObject = Stato("dbs")(If(q("db"), ""))
+        If d Is Nothing OrElse CBool(d("deleted")) OrElse (d("owner").ToString <> acc("email").ToString AndAlso Not d("members").Any(Function(m) m.ToString = acc("email").ToString)) Then Return Errore("404", "No such cloud database for this account.")
+        Dim c As JObject = Stato("cloud")(d("name").ToString)
+        If c Is Nothing Then
+            c = New JObject From {{"rows", New JObject}, {"users", New JArray}, {"counters", New JObject}, {"history", New JArray}}
+            c("users").Value(Of JArray).Add(New JObject From {{"gguid", Guid.NewGuid.ToString}, {"username", acc("email")}, {"id", acc("id")}, {"admin", 1}, {"categories", 0}, {"eli", 0},
+                {"password_hash", acc("hash")}, {"param", "{""is_admin"":1,""is_user"":1}"}})
+            Stato("cloud")(d("name").ToString) = c
+        End If
+        Select Case azione
+            Case "sync_all"
+                Dim b As JObject = JObject.Parse(If(testo = "", "{}", testo))
+                If q("partial_send") Is Nothing Then
+                    ' Receive: the rows changed since tid_sync, in blocks of "partial" from "partial_from".
+                    Dim tidSync As Double = Val(q("tid_sync"))
+                    Dim cambi = c("rows").Values(Of JProperty).SelectMany(Function(t) t.Value.Values(Of JProperty)).Select(Function(x) CType(x.Value, JObject)) _
+                        .Where(Function(x) CDbl(x("tid_server")) >= tidSync).OrderBy(Function(x) CDbl(x("tid_server"))).ToList
+                    Dim da As Integer = CInt(Val(q("partial_from"))), quanti As Integer = If(Val(q("partial")) > 0, CInt(Val(q("partial"))), cambi.Count)
+                    Return Ok(New JObject From {{"tid_server", Tid()}, {"total", cambi.Count}, {"sync_box", New JArray(cambi.Skip(da).Take(quanti))},
+                        {"users", If(q("users") = "1", c("users"), New JArray)}})
+                End If
+                ' Send: each sync_box item replaces the server's row (insert) or marks it deleted.
+                Dim ora As Double = Tid()
+                For Each it As JObject In If(b("sync_box"), New JArray)
+                    Dim t As String = it("tablename").ToString
+                    If c("rows")(t) Is Nothing Then c("rows")(t) = New JObject
+                    it("tid_server") = ora
+                    c("rows")(t)(it("gguid").ToString) = it
+                    c("history").Value(Of JArray).Add(New JObject From {{"tid_server", ora}, {"user_email", acc("email")}, {"user_id", acc("id")}, {"ip", "127.0.0.1"},
+                        {"dos", q("dos")}, {"dmodel", q("dmodel")}, {"cvalues", it("cvalues")}, {"command", it("command")}, {"tablename", t}, {"gguid", it("gguid")}})
+                Next
+                Salva()
+                Return Ok(New JObject From {{"tid_server", ora}})
+            Case "quota"
+                Dim uso As Integer = c("rows").Values(Of JProperty).Sum(Function(t) t.Value.Count())
+                Return Ok(New JObject From {{"quota_tables", New JArray(New JObject From {{"lgroup", ""}, {"limit", 100000}, {"usage", uso}})}, {"quota_users", 5}})
+            Case "user_add"
+                Dim b As JObject = JObject.Parse(testo)
+                If c("users").Count >= 5 Then Return Errore("415", "User limit reached.")
+                Dim n As Integer = Stato("nextid") : Stato("nextid") = n + 1
+                Dim u As New JObject From {{"gguid", Guid.NewGuid.ToString}, {"username", b("username")}, {"id", n}, {"admin", 0}, {"categories", b("categories")}, {"eli", 0},
+                    {"password_hash", If(Stato("accounts")(b("username").ToString.ToLower)?("hash"), "")}, {"param", If(b("param"), New JObject).ToString(Formatting.None)}}
+                c("users").Value(Of JArray).Add(u)
+                If Not d("members").Any(Function(m) m.ToString = b("username").ToString.ToLower) Then d("members").Value(Of JArray).Add(b("username").ToString.ToLower)
+                Salva()
+                Return Ok(u.DeepClone)
+            Case "user_remove"
+                Dim g As String = JObject.Parse(testo)("gguid").ToString
+                Dim u = c("users").FirstOrDefault(Function(x) x("gguid").ToString = g)
+                If u IsNot Nothing Then u.Remove() : d("members").Value(Of JArray).Where(Function(m) m.ToString = u("username").ToString.ToLower).ToList.ForEach(Sub(m) m.Remove())
+                Salva()
+                Return Ok()
+            Case "counters_set"
+                For Each k As JObject In JArray.Parse(testo)
+                    c("counters")(k("gguid").ToString) = k
+                Next
+                Salva()
+                Return Ok()
+            Case "counters_get"
+                Return Ok(New JObject From {{"counters", New JArray(c("counters").Values)}})
+            Case "counter_increment"
+                Dim k As JObject = c("counters")(q("gguid"))
+                If k Is Nothing Then k = New JObject From {{"gguid", q("gguid")}, {"countervalue", 0}, {"countermask", ""}, {"counterlabel", ""}} : c("counters")(q("gguid")) = k
+                k("countervalue") = CDbl(k("countervalue")) + 1 : k("tid") = Tid()
+                Salva()
+                Return Ok(New JObject From {{"counter", k}})
+            Case "file_upload_temp"
+                Directory.CreateDirectory(Dati("temp"))
+                Dim nome As String = Guid.NewGuid.ToString("N") & "_" & Path.GetFileName(If(q("filename"), "file"))
+                File.WriteAllBytes(Path.Combine(Dati("temp"), nome), corpo)
+                Return Ok(New JObject From {{"url", "https://app.sync-service.example/_temp/" & nome}})
+            Case "sync_box_history"
+                Dim h = c("history").Where(Function(x) (q("tablename") Is Nothing OrElse x("tablename").ToString = q("tablename")) AndAlso
+                    (q("gguid") Is Nothing OrElse x("gguid").ToString = q("gguid")))
+                Return Ok(New JObject From {{"history", New JArray(h)}})
+            Case "sync_permission_history", "geo_track_query"
+                Return Ok(New JObject From {{"history", New JArray}, {"data", New JArray}})
+            Case "sync_request_log"
+                Return Ok(New JObject From {{"log", New JArray}})
+        End Select
+        Return Errore("unknown_action", "The stand-in has no action " & azione & ".")
+    End Function
+
+    ' The AI and help-desk stand-in: no model here; it answers from the request's own data.
+    Private Function AI(p As String, testo As String) As JObject
+        Dim b As JObject = If(testo.TrimStart.StartsWith("{"), JObject.Parse(testo), New JObject)
+        Dim domanda As String = If(b("prompt"), b("question"), "").ToString
+        Dim risposta As String = "AI stand-in (no model on this machine): you asked """ & domanda & """" &
+            If(b("dbname") IsNot Nothing, " about the database " & b("dbname").ToString, "") & "."
+        Select Case p.TrimEnd("/"c)
+            Case "/prompt"
+                Return New JObject From {{"result", "OK"}, {"typeresponse", "general"}, {"body", risposta}, {"prompt", domanda}, {"token", If(b("token"), "")}}
+            Case "/guide_ai"
+                Return New JObject From {{"result", "OK"}, {"response", New JObject From {{"completeresponse", "<p>" & Web.HttpUtility.HtmlEncode(risposta) & "</p>"}}}}
+            Case "/guide_user"
+                Return New JObject From {{"result", "OK"}, {"guide", New JArray}, {"faq", New JArray}, {"video", New JArray}}
+            Case "/search_client"
+                Return New JObject From {{"result", "OK"}, {"response", "<p>" & Web.HttpUtility.HtmlEncode(risposta) & "</p>"}}
+        End Select
+        Return Errore("unknown_path", "The stand-in does not serve " & p & ".")
+    End Function
+End Module
