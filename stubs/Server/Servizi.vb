@@ -311,7 +311,7 @@ Module Servizi
     ' The AI and help-desk stand-in: no model here; it answers from the request's own data.
     Private Function AI(p As String, testo As String) As JObject
         Dim b As JObject = If(testo.TrimStart.StartsWith("{"), JObject.Parse(testo), New JObject)
-        Dim domanda As String = If(b("prompt"), b("question"), "").ToString
+        Dim domanda As String = If(If(b("prompt"), b("question"))?.ToString, "")
         Dim risposta As String = "AI stand-in (no model on this machine): you asked """ & domanda & """" &
             If(b("dbname") IsNot Nothing, " about the database " & b("dbname").ToString, "") & "."
         Select Case p.TrimEnd("/"c)
