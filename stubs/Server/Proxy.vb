@@ -3,7 +3,7 @@
 ' 127.0.0.1: the program reaches it through its proxy setting (NT.Proxy/NT.PortaProxy) or the
 ' http_proxy variable, so its URLs stay as they are. HTTPS arrives as CONNECT and is answered with a
 ' certificate for the host signed by the local authority that setup-ca.sh makes.
-' Start: mono Server.exe [port=8888] [folder=stubs/Server]
+' Start: mono Server.exe [port=8888] [folder=stubs/Server, holding ca/ and templates/] [data folder=<folder>/data]
 Imports System.IO
 Imports System.Net
 Imports System.Net.Security
@@ -14,16 +14,17 @@ Imports System.Text
 Imports System.Threading
 
 Module Proxy
-    Public Cartella As String
+    Public Cartella As String, CartellaDati As String
     Private Certificati As New Dictionary(Of String, X509Certificate2)
 
     Sub Main(args As String())
         Dim porta As Integer = If(args.Length > 0, CInt(args(0)), 8888)
         Cartella = Path.GetFullPath(If(args.Length > 1, args(1), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../..")))
+        CartellaDati = If(args.Length > 2, Path.GetFullPath(args(2)), Path.Combine(Cartella, "data"))
         Servizi.Carica()
         Dim ascolto As New TcpListener(IPAddress.Loopback, porta)
         ascolto.Start()
-        Console.WriteLine("Zenrerex server stand-in on 127.0.0.1:" & porta & ", data in " & Path.Combine(Cartella, "data"))
+        Console.WriteLine("Zenrerex server stand-in on 127.0.0.1:" & porta & ", data in " & CartellaDati)
         Do
             Dim cliente As TcpClient = ascolto.AcceptTcpClient()
             Dim t As New Thread(Sub() Servi(cliente))

@@ -11,7 +11,7 @@ Module Servizi
     Private ReadOnly Blocco As New Object
 
     Private Function Dati(nome As String) As String
-        Return Path.Combine(Cartella, "data", nome)
+        Return Path.Combine(CartellaDati, nome)
     End Function
 
     Sub Carica()
