@@ -9,5 +9,7 @@ fi
 dotnet restore -v q stubs/VBCompiler/VBCompiler.proj
 VBC="$HOME/.nuget/packages/microsoft.net.compilers.toolset/4.0.1/tasks/net472/vbc.exe"
 sed "s#@VBC@#$VBC#" stubs/VBCompiler/vbnc > /usr/local/bin/vbnc && chmod +x /usr/local/bin/vbnc
+# The local certificate authority the vendor-services stand-in (stubs/Server) signs its HTTPS answers with.
+stubs/Server/setup-ca.sh
 export MONO_IOMAP=all
 xvfb-run -a dotnet test tests/Zenrerex.Tests/Zenrerex.Tests.vbproj
