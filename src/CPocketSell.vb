@@ -71,13 +71,13 @@ Partial Friend Class CPocketSell
     Public DBDefault As String
     Public IDAnonimo As String
     Public SerialePC As String
-    Private RimpiazzaCaratteri As Dictionary(Of String, String)
-    Public Lingue As List(Of String)
+    Private RimpiazzaCaratteri As New Dictionary(Of String, String)
+    Public Lingue As New List(Of String)
     ''' <summary>
     ''' Contiene l'elenco di tutti i tipi di script presenti sul programma.
     ''' La chiave rappresenta il codice id mentre il valore è composto da: Il nome dello script oppure il nome e il percorso
     ''' </summary>
-    Public ListaTipiScript As Dictionary(Of Integer, Object())
+    Public ListaTipiScript As New Dictionary(Of Integer, Object())
     Private ElencoComandiLUA As Dictionary(Of String, List(Of TipComandoLua))
     Public GlossarioComandiLUA As Newtonsoft.Json.Linq.JObject
 ''' <summary>
