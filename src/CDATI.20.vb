@@ -268,7 +268,7 @@ Partial Friend Class CDati
 
             ' TABELLA SO_CATEGORIES
             If EsisteTabella("so_categories", Sistema) = False Then
-                If CreaTabella("so_categories", Sistema, errore) = False Then
+                If CreaTabella("so_categories", Sistema, errore, True) = False Then
                     Return False
                 End If
             End If
@@ -285,7 +285,7 @@ Partial Friend Class CDati
             ' TABELLA SO_DASHBOARD
             If EsisteTabella("so_dashboard", Sistema) = False Then
 
-                If CreaTabella("so_dashboard", Sistema, errore) = False Then
+                If CreaTabella("so_dashboard", Sistema, errore, True) = False Then
                     Return False
                 End If
 
@@ -310,7 +310,7 @@ Partial Friend Class CDati
             ' TABELLA so_scriptslua
             If EsisteTabella("so_scriptslua", Sistema) = False Then
 
-                If CreaTabella("so_scriptslua", Sistema, errore) = False Then
+                If CreaTabella("so_scriptslua", Sistema, errore, True) = False Then
                     Return False
                 End If
 
@@ -361,7 +361,7 @@ Partial Friend Class CDati
                 ' TABELLA SO_DBVERSION
                 If EsisteTabella("so_dbversion", Sistema) = False Then
 
-                    If CreaTabella("so_dbversion", Sistema, errore) = False Then
+                    If CreaTabella("so_dbversion", Sistema, errore, True) = False Then
                         Return False
                     End If
 
@@ -393,7 +393,7 @@ Partial Friend Class CDati
                 If AggiornaDb = True Then
                     ' TABELLA SO_FORMS
                     If EsisteTabella("so_forms", Sistema) = False Then
-                        If CreaTabella("so_forms", Sistema, errore) = False Then
+                        If CreaTabella("so_forms", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -440,7 +440,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_LISTS
                     If EsisteTabella("so_lists", Sistema) = False Then
-                        If CreaTabella("so_lists", Sistema, errore) = False Then
+                        If CreaTabella("so_lists", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -457,7 +457,7 @@ Partial Friend Class CDati
                 If AggiornaDb = True Then
                     ' TABELLA SO_ALLOCATORS
                     If EsisteTabella("so_allocators", Sistema) = False Then
-                        If CreaTabella("so_allocators", Sistema, errore) = False Then
+                        If CreaTabella("so_allocators", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -472,7 +472,7 @@ Partial Friend Class CDati
                 If AggiornaDb = True Then
 
                     If EsisteTabella("so_scripts", Sistema) = False Then
-                        If CreaTabella("so_scripts", Sistema, errore) = False Then
+                        If CreaTabella("so_scripts", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -503,7 +503,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_GRIDUSERS
                     If EsisteTabella("so_gridusers", Sistema) = False Then
-                        If CreaTabella("so_gridusers", Sistema, errore) = False Then
+                        If CreaTabella("so_gridusers", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -658,7 +658,7 @@ Partial Friend Class CDati
                     Dim ro_settings As Boolean = False
 
                     If EsisteTabella("so_settings", Sistema) = False Then
-                        If CreaTabella("so_settings", Sistema, errore) = False Then
+                        If CreaTabella("so_settings", Sistema, errore, True) = False Then
                             Return False
                         End If
 
@@ -674,7 +674,7 @@ Partial Friend Class CDati
                 If AggiornaDb = True Then
                     ' TABELLA SO_MY
                     If EsisteTabella("so_my", Sistema) = False Then
-                        If CreaTabella("so_my", Sistema, errore) = False Then
+                        If CreaTabella("so_my", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -724,7 +724,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_COUNTERS
                     If EsisteTabella("so_counters", Sistema) = False Then
-                        If CreaTabella("so_counters", Sistema, errore) = False Then
+                        If CreaTabella("so_counters", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -765,7 +765,7 @@ Partial Friend Class CDati
                 If AggiornaDb = True Then
                     ' TABELLA SO_COSTANT
                     If EsisteTabella("so_constant", Sistema) = False Then
-                        If CreaTabella("so_constant", Sistema, errore) = False Then
+                        If CreaTabella("so_constant", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -788,7 +788,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_ARCHIVES
                     If EsisteTabella("so_archives", Sistema) = False Then
-                        If CreaTabella("so_archives", Sistema, errore) = False Then
+                        If CreaTabella("so_archives", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -808,7 +808,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_TREES
                     If EsisteTabella("so_trees", Sistema) = False Then
-                        If CreaTabella("so_trees", Sistema, errore) = False Then
+                        If CreaTabella("so_trees", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -825,7 +825,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_REPORTS
                     If EsisteTabella("so_reports", Sistema) = False Then
-                        If CreaTabella("so_reports", Sistema, errore) = False Then
+                        If CreaTabella("so_reports", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -856,7 +856,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_PRINTS
                     If EsisteTabella("so_prints", Sistema) = False Then
-                        If CreaTabella("so_prints", Sistema, errore) = False Then
+                        If CreaTabella("so_prints", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -884,7 +884,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_MAILS
                     If EsisteTabella("so_mails", Sistema) = False Then
-                        If CreaTabella("so_mails", Sistema, errore) = False Then
+                        If CreaTabella("so_mails", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -910,7 +910,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_SCHEMES
                     If EsisteTabella("so_schemes", Sistema) = False Then
-                        If CreaTabella("so_schemes", Sistema, errore) = False Then
+                        If CreaTabella("so_schemes", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -934,7 +934,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_SCHEMESMO
                     If EsisteTabella("so_schemesmo", Sistema) = False Then
-                        If CreaTabella("so_schemesmo", Sistema, errore) = False Then
+                        If CreaTabella("so_schemesmo", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -967,7 +967,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_TEMPIMPORT
                     If EsisteTabella("so_tempimport", Sistema) = False Then
-                        If CreaTabella("so_tempimport", Sistema, errore) = False Then
+                        If CreaTabella("so_tempimport", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If
@@ -986,7 +986,7 @@ Partial Friend Class CDati
 
                     ' TABELLA SO_NOTIFICATIONS
                     If EsisteTabella("so_notifications", Sistema) = False Then
-                        If CreaTabella("so_notifications", Sistema, errore) = False Then
+                        If CreaTabella("so_notifications", Sistema, errore, True) = False Then
                             Return False
                         End If
                     End If

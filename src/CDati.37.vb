@@ -220,7 +220,7 @@ Partial Class CDati
         End Try
         Return True
     End Function
-    Public Function SalvaCampo(ByVal Campo As CDati.CCampo, ByVal Sistema As CSistema, ByRef errore As CPocketSell.CErrore, Optional ByVal NoErroreSuEsiste As Boolean = False, Optional ByVal NoAggiornaModuli As Boolean = False, Optional ByVal BloccaSinc As Boolean = False) As Boolean
+    Public Function SalvaCampo(ByVal Campo As CDati.CCampo, ByVal Sistema As CSistema, ByRef errore As CPocketSell.CErrore, Optional ByVal NoErroreSuEsiste As Boolean = True, Optional ByVal NoAggiornaModuli As Boolean = False, Optional ByVal BloccaSinc As Boolean = False) As Boolean
         errore.Reset()
         Try
             If Campo.NomeCampo = "" Or Campo.NomeTabella = "" Or Campo.TipoCampo = CDati.TipoCampo.Nessuno Then errore.CodiceErrore = "E043" : errore.MessaggioErrore = MMain.NT.TR("WRONGFIELD") : Return False

@@ -6,14 +6,36 @@ Namespace My
     Partial Friend Class MyApplication
 
         ''' <summary>
-        ''' Sets the program's folders, the settings and printer databases and the language, then runs
-        ''' the first-installation wizard when no account exists yet and the login dialog. The program
-        ''' ends here when the login dialog opens no system.
+        ''' Prepares the program, then runs the first-installation wizard when no account exists yet and
+        ''' the login dialog. The program ends here when the login dialog opens no system.
         ''' </summary>
         Private Sub MyApplication_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
+            Prepara(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), MMain.SiglaProgramma) & Path.DirectorySeparatorChar)
+            If e.CommandLine.Count > 0 Then MMain.PacchettoDaAprire = e.CommandLine(0)
+
+            If NT.AccountMCP Is Nothing OrElse NT.AccountMCP.Count = 0 Then
+                MMain.PrimaPartenza = True
+                Dim Installazione As New FStart With {.Storia = FStart.TipoStoria.NuovaInstallazione}
+                Installazione.ShowDialog()
+                NT.AccountMCP = NT.CaricaSettaggiMCP(NT.CNMCP, MMain.Errore)
+                If NT.AccountMCP Is Nothing OrElse NT.AccountMCP.Count = 0 Then
+                    e.Cancel = True
+                    Return
+                End If
+            End If
+
+            Dim Accesso As New FSplash
+            Accesso.ShowDialog()
+            If NT.Sistema Is Nothing Then e.Cancel = True
+        End Sub
+
+        ''' <summary>
+        ''' Sets the program's folders under Documenti (ending with a separator), the language, the data
+        ''' layer, the settings and printer databases and the accounts they hold.
+        ''' </summary>
+        Friend Shared Sub Prepara(Documenti As String)
             Dim S As String = Path.DirectorySeparatorChar
-            Dim Documenti As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), MMain.SiglaProgramma) & S
-            NT.PercorsoProgramma = AppDomain.CurrentDomain.BaseDirectory
+            NT.PercorsoProgramma = Path.GetDirectoryName(GetType(MyApplication).Assembly.Location) & S
             NT.VolumeProgramma = Path.GetPathRoot(NT.PercorsoProgramma).TrimEnd(Path.DirectorySeparatorChar)
             NT.PercorsoDataBase = Documenti & "Database" & S
             NT.PercorsoTemp = Documenti & "Temp" & S
@@ -46,22 +68,6 @@ Namespace My
             End If
             NT.AccountMCP = NT.CaricaSettaggiMCP(NT.CNMCP, MMain.Errore)
             MMain.CaricaFrammentiLUA()
-            If e.CommandLine.Count > 0 Then MMain.PacchettoDaAprire = e.CommandLine(0)
-
-            If NT.AccountMCP Is Nothing OrElse NT.AccountMCP.Count = 0 Then
-                MMain.PrimaPartenza = True
-                Dim Installazione As New FStart With {.Storia = FStart.TipoStoria.NuovaInstallazione}
-                Installazione.ShowDialog()
-                NT.AccountMCP = NT.CaricaSettaggiMCP(NT.CNMCP, MMain.Errore)
-                If NT.AccountMCP Is Nothing OrElse NT.AccountMCP.Count = 0 Then
-                    e.Cancel = True
-                    Return
-                End If
-            End If
-
-            Dim Accesso As New FSplash
-            Accesso.ShowDialog()
-            If NT.Sistema Is Nothing Then e.Cancel = True
         End Sub
 
     End Class
