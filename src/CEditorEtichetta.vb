@@ -302,7 +302,7 @@ Partial Class CEditorEtichetta
         RepositoryItemComboBox1.Items.Clear()
         FormatiPagina.Clear()
         Dim NP As New Drawing.Printing.PrintDocument
-        For Each Formato As Drawing.Printing.PaperSize In NP.PrinterSettings.PaperSizes
+        For Each Formato As Drawing.Printing.PaperSize In If(NP.PrinterSettings.IsValid, NP.PrinterSettings.PaperSizes, New Drawing.Printing.PrinterSettings.PaperSizeCollection({New Drawing.Printing.PaperSize(FormatoStandardStampa, 827, 1169)}))
             ' Printers can list the same paper name more than once. Only the first entry for each
             ' name is kept, so the combo never shows duplicates.
             If Not FormatiPagina.ContainsKey(Formato.PaperName) Then

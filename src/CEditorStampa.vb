@@ -479,7 +479,7 @@ Partial Friend Class CEditorStampa
         ' The sizes come from the default printer's settings. If the list is empty, neither branch
         ' below sets a format, and width and height stay unset.
         Dim prtdoc As New System.Drawing.Printing.PrintDocument
-        For Each objK As System.Drawing.Printing.PaperSize In prtdoc.PrinterSettings.PaperSizes
+        For Each objK As System.Drawing.Printing.PaperSize In If(prtdoc.PrinterSettings.IsValid, prtdoc.PrinterSettings.PaperSizes, New Drawing.Printing.PrinterSettings.PaperSizeCollection({New Drawing.Printing.PaperSize(FormatoStandardStampa, 827, 1169)}))
             ' A printer can list the same paper name more than once. Only the first entry is kept,
             ' because the name is both the dictionary key and the combo item.
             If Me.FormatiPagina.ContainsKey(objK.PaperName) = False Then

@@ -348,7 +348,7 @@ Namespace TXTextControl
             Try
                 MyBase.Select(pos, 0)
                 Try
-                    SelectedRtf = tmp.RtfCorretto()
+                    If tmp.TextLength > 0 Then SelectedRtf = tmp.RtfCorretto()
                 Catch ex As Exception
                     SelectedText = tmp.Text
                 End Try
