@@ -1,0 +1,88 @@
+Imports Zenrerex
+
+''' <summary>Print templates (CElencoStampe, CEditorStampa), a record printed from one (CStampa, FAnteprimaStampa), PDF export, reports page.</summary>
+Public Class StampaTest
+    Private Errore As New CPocketSell.CErrore
+
+    ''' <summary>A table "clienti" with the text field "ragione" and one saved card per value, as the table editor and the card make them.</summary>
+    Private Function NuoviRecord(S As CSistema, ParamArray Valori() As String) As List(Of CDettaglioMobile)
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        Assert.True(MMain.DB.CreaTabella("clienti", S, Errore, False), Errore.MessaggioErrore)
+        Dim C As New CDati.CCampo With {.NomeCampo = "ragione", .TipoCampo = CDati.TipoCampo.Testo, .NomeTabella = "clienti", .EtichettaCampo = "Ragione", .EtichettaCampo2 = "Ragione", .Larghezza = 1, .Visualizzabile = 1, .Editabile = 1}
+        Assert.True(MMain.DB.SalvaCampo(C, S, Errore, True, False, False), Errore.MessaggioErrore)
+        MMain.DB.CaricaTabelleBase(S, Errore)
+        Dim Ris As New List(Of CDettaglioMobile)
+        For Each V In Valori
+            Dim D As New CDettaglioMobile With {.NomeTabella = "clienti", .GGUID = ""}
+            D.ElencoCampi("ragione")(False) = V
+            Assert.True(MMain.DB.SalvaDettaglio(S, D, Errore), Errore.MessaggioErrore)
+            Ris.Add(D)
+        Next
+        Return Ris
+    End Function
+
+    ''' <summary>A template on "clienti" with the field "ragione" in its detail band, saved as AggiungiStampa, InserisciCampo and SalvaStampa make it.</summary>
+    Private Function NuovoModello() As String
+        Dim EL As New CElencoStampe
+        Dim ED As New CEditorStampa With {.GGUID = "", .ElencoStampe = EL, .NomeTabellaPadre = "clienti", .NomeStampa = "Scheda cliente"}
+        ED.StringheSQL.Add(New Dictionary(Of String, Object) From {{"id", 1}, {"tablename", "clienti"}, {"copy", 1}, {"stringasql", "SELECT * FROM clienti WHERE gguid='[gguid]'"}})
+        Assert.True(EL.InserisciCampo(ED.Blocchi.First(Function(B) B.TipoBlocco = CEditorStampa.TipoBlocco.Dettagli).Testo, MMain.DB.CreaCCampo(MMain.NT.Sistema, "clienti", "ragione"), 1, Errore), Errore.MessaggioErrore)
+        Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
+        Return ED.GGUID
+    End Function
+
+    ''' <summary>Card action STAMPA: CStampa.Stampa, then the preview window gets the document.</summary>
+    Private Function Anteprima(S As CSistema, GGUIDStampa As String, D As IDettaglio) As FAnteprimaStampa
+        Dim TX = (New CStampa).Stampa(S, GGUIDStampa, D, New Dictionary(Of String, Object), False, Errore, True)
+        Assert.True(TX IsNot Nothing, Errore.MessaggioErrore)
+        Dim F As New FAnteprimaStampa With {.Dettaglio = D, .NomeTabella = D.NomeTabella}
+        F.Show()
+        F.Testo = TX
+        Return F
+    End Function
+
+    <Fact>
+    Public Sub RecordStampatoConIlModello()
+        Dim S = Ambiente.NuovoSistema()
+        Dim R = NuoviRecord(S, "Bianchi Srl", "Rossi Spa")
+        Dim G = NuovoModello()
+        Assert.Equal("Scheda cliente", S.Tabella("SELECT * FROM so_prints WHERE gguid='" & G & "'").Rows(0)("printname"))
+        Dim F = Anteprima(S, G, R(1))
+        Assert.Contains("Rossi Spa", F.Testo.Text)
+        Assert.DoesNotContain("Bianchi", F.Testo.Text)
+        Assert.DoesNotContain("<<Ragione>>", F.Testo.Text)
+        F.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnteprimaEsportataInPDF()
+        Dim S = Ambiente.NuovoSistema()
+        Dim R = NuoviRecord(S, "Rossi Spa")
+        Dim F = Anteprima(S, NuovoModello(), R(0))
+        Dim Nome = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".pdf")
+        F.Testo.Save(Nome, TXTextControl.StreamType.AdobePDF)
+        F.Close()
+        Dim Pdf = System.Text.Encoding.GetEncoding(1252).GetString(File.ReadAllBytes(Nome))
+        Assert.StartsWith("%PDF-", Pdf)
+        Assert.EndsWith("%%EOF" & vbLf, Pdf)
+        Dim Xref = CInt(Pdf.Split(vbLf).Reverse.Skip(2).First)
+        Assert.Equal("xref", Pdf.Substring(Xref, 4))
+        Assert.Contains("(Rossi Spa) Tj", Pdf)
+    End Sub
+
+    <Fact>
+    Public Sub ModelloMancante()
+        Dim S = Ambiente.NuovoSistema()
+        Dim R = NuoviRecord(S, "Rossi Spa")
+        Assert.Null((New CStampa).Stampa(S, Guid.NewGuid.ToString, R(0), New Dictionary(Of String, Object), False, Errore, True))
+        Assert.Equal("Impossibile trovare la stampa richiesta!", Errore.MessaggioErrore)
+    End Sub
+
+    <Fact>
+    Public Sub PaginaReport()
+        Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        MMain.FM.ApriReport()
+        Assert.Same(MMain.FM.PaginaReport.PaginaTAB, MMain.FM.ContenitoreTAB.SelectedTabPage)
+    End Sub
+End Class
