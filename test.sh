@@ -12,4 +12,8 @@ sed "s#@VBC@#$VBC#" stubs/VBCompiler/vbnc > /usr/local/bin/vbnc && chmod +x /usr
 # The local certificate authority the vendor-services stand-in (stubs/Server) signs its HTTPS answers with.
 stubs/Server/setup-ca.sh
 export MONO_IOMAP=all
-xvfb-run -a dotnet test tests/Zenrerex.Tests/Zenrerex.Tests.vbproj
+xvfb-run -a dotnet test tests/Zenrerex.Tests/Zenrerex.Tests.vbproj 2>&1 | tee /tmp/zenrerex-test.log
+esito=${PIPESTATUS[0]}
+# The plain closing line: "N passed, N failed".
+grep -E '^(Passed|Failed)!' /tmp/zenrerex-test.log | sed -E 's/.*Failed: *([0-9]+), Passed: *([0-9]+).*/\2 passed, \1 failed/' | tail -1
+exit $esito
