@@ -15,5 +15,5 @@ export MONO_IOMAP=all
 xvfb-run -a dotnet test tests/Zenrerex.Tests/Zenrerex.Tests.vbproj 2>&1 | tee /tmp/zenrerex-test.log
 esito=${PIPESTATUS[0]}
 # The plain closing line: "N passed, N failed".
-grep -E '^(Passed|Failed)!' /tmp/zenrerex-test.log | sed -E 's/.*Failed: *([0-9]+), Passed: *([0-9]+).*/\2 passed, \1 failed/' | tail -1
+grep -E '^(Passed|Failed)!' /tmp/zenrerex-test.log | sed -E 's/.*Failed: *([0-9]+), Passed: *([0-9]+).*/\2 passed, \1 failed/' | tail -1  || true
 exit $esito
