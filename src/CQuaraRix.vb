@@ -85,6 +85,8 @@ Partial Class CPocketSell
         cp.CompilerOptions = "/t:library"
         'True - memory generation, false - external file generation
         cp.GenerateInMemory = True
+        ' The file names the assembly: Zenrerex.Script is the friend (InternalsVisibleTo) that sees IScript, FMain...
+        cp.OutputAssembly = PercorsoTemp & "Zenrerex.Script.dll"
 
         ' The program's own executable is referenced so that script classes can see its types,
         ' such as IScript.
