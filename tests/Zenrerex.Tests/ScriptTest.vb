@@ -1,0 +1,72 @@
+Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
+Imports Zenrerex
+
+''' <summary>Scripts: LUA and VB event scripts stored in the database, the VB compiler's errors, expressions of fields.</summary>
+Public Class ScriptTest
+    Private ReadOnly Apertura As String = "**" & MMain.NomeProgramma & "-" & CInt(CPocketSell.TipoScript.AperturaDataBase)
+
+    ''' <summary>A script row as the script editors save it (body encrypted by NT.CRIPTA), enabled for every user.</summary>
+    Private Sub SalvaScript(S As CSistema, NomeTab As String, Corpo As String)
+        Dim c = S.CN.CreateCommand()
+        c.CommandText = "INSERT INTO " & NomeTab & "(gguid,eli,ind,tablename,scriptname,scripttype,scriptenable,scriptbody" &
+            If(NomeTab = "so_scriptslua", ",scriptclient) VALUES (?,0,0,?,?,?,1,?,1)", ") VALUES (?,0,0,?,?,?,1,?)")
+        For Each v In {Guid.NewGuid.ToString, "**" & MMain.NomeProgramma, "prova", CInt(CPocketSell.TipoScript.AperturaDataBase), MMain.NT.CRIPTA(Corpo, "")}
+            c.Parameters.AddWithValue("?", v)
+        Next
+        c.ExecuteNonQuery()
+    End Sub
+
+    <Fact>
+    Public Sub ScriptLUAdellAperturaLavoraSulDataBase()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Corpo As New Dictionary(Of String, String) From {{"D-ONE", "0"}, {"BODY", "if database.getsql(""SELECT * FROM so_scriptslua"") != nil then database.setsql(""UPDATE so_scriptslua SET scriptname='fatto'"") end"}}
+        SalvaScript(S, "so_scriptslua", JsonConvert.SerializeObject(Corpo))
+        Assert.True(S.CaricaElencoScript(True, Errore), Errore.MessaggioErrore)
+        For Each SL As CLUA.CScriptLUA In S.IndiceScriptLUA(Apertura)
+            Assert.True(MMain.LUA.Esegui(SL, Errore, True), Errore.MessaggioErrore)
+        Next
+        Assert.Equal("fatto", S.Tabella("SELECT scriptname FROM so_scriptslua").Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub ScriptVBdellAperturaCompilatoEdEseguito()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        SalvaScript(S, "so_scripts", Global.Zenrerex.My.Resources.Script_Program.Replace("GERROR.Reset()", "GERROR.Reset() : NT.Sistema.Etichetta = ""dallo script"""))
+        Assert.True(S.CaricaElencoScript(True, Errore), Errore.MessaggioErrore)
+        Assert.True(S.IndiceScript(Apertura).Execute(MMain.FM, MMain.NT, MMain.DB, Errore), Errore.MessaggioErrore)
+        Assert.Equal("dallo script", S.Etichetta)
+    End Sub
+
+    <Fact>
+    Public Sub ScriptVBConErroreDaEAAA()
+        Ambiente.Prepara()
+        Dim Errore As New CPocketSell.CErrore
+        Assert.Null(MMain.NT.GeneraScript("Class CScript_Program : Inherits CScriptBase", False, CPocketSell.TipoScript.AperturaDataBase, Errore))
+        Assert.Equal("EAAA", Errore.CodiceErrore)
+        Assert.Contains("End Class", Errore.MessaggioErrore)
+    End Sub
+
+    <Fact>
+    Public Sub ScriptLUAConErroreDiSintassi()
+        Ambiente.Prepara()
+        Dim Errore As New CPocketSell.CErrore
+        Dim SL As CLUA.CScriptLUA = MMain.LUA.GeneraScript("x", MMain.NT.CRIPTA("if then", ""), CPocketSell.TipoScript.AzioneProgramma, Errore)
+        Assert.False(MMain.LUA.Esegui(SL, Errore, True))
+        Assert.Equal("eLUA4", Errore.CodiceErrore)
+    End Sub
+
+    <Fact>
+    Public Sub EspressioneDiCampiCalcolata()
+        Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim T As New CTabella With {.TabellaDati = New DataTable("prova")}
+        For Each c In {"a", "b", "c"} : T.TabellaDati.Columns.Add(c, GetType(Double)) : Next
+        Dim R As DataRow = T.TabellaDati.NewRow() : R("a") = 3 : R("b") = 4 : R("c") = 0
+        T.Espressioni = New List(Of JObject) From {JObject.Parse("{""key"":""[c]"",""exp"":""[a] * [b] + 1""}")}
+        Assert.True(New CEspressioni().CalcolaEspressioniTabella(T, R, Errore), Errore.MessaggioErrore)
+        Assert.Equal(13.0, CDbl(R("c")))
+    End Sub
+End Class
