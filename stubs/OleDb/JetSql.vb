@@ -63,7 +63,7 @@ Namespace Global.System.Data.OleDb
             Dim cn As SqliteConnection = cmd.Connection.Interno
             Dim tabAlter As String = Nothing
             Dim affette As Integer
-            Dim nomi As New List(Of String), tipi As New List(Of Type), righe As New List(Of Object()), chiavi As New List(Of String)
+            Dim nomi As New List(Of String), tipi As New List(Of Type), righe As New List(Of Object()), chiavi As New List(Of String), basi As New HashSet(Of String)
             Try
                 Using sc As New SqliteCommand(Traduci(cmd.CommandText, tabAlter), cn)
                     For i As Integer = 0 To cmd.Parameters.Count - 1
@@ -77,6 +77,7 @@ Namespace Global.System.Data.OleDb
                         If chiave AndAlso r.FieldCount > 0 Then
                             For Each s As DataRow In r.GetSchemaTable().Rows
                                 If s("IsKey") IsNot DBNull.Value AndAlso CBool(s("IsKey")) Then chiavi.Add(s("ColumnName").ToString())
+                                If s("BaseTableName") IsNot DBNull.Value AndAlso s("BaseTableName").ToString() <> "" Then basi.Add(s("BaseTableName").ToString())
                             Next
                         End If
                         While r.Read()
@@ -127,6 +128,8 @@ Namespace Global.System.Data.OleDb
             Next
             dt.EndLoadData()
             dt.AcceptChanges()
+            ' With the key information the table takes the name of its one base table, as the OleDb adapter names it.
+            If basi.Count = 1 AndAlso dt.TableName = "" Then dt.TableName = basi.First()
             If chiavi.Count > 0 AndAlso dt.PrimaryKey.Length = 0 Then
                 Try
                     dt.PrimaryKey = chiavi.Select(Function(n) dt.Columns(n)).ToArray()
