@@ -1,0 +1,151 @@
+Imports Zenrerex
+Imports System.Windows.Forms
+
+''' <summary>Tables, fields and menu sections defined as the Options page defines them; rows through the program's own SQL.</summary>
+Public Class SchemaTest
+
+    Private Shared Function Campo(S As CSistema, Tabella As String, Nome As String) As DataRow
+        Return S.Tabella("SELECT * FROM so_fields WHERE tablename='" & Tabella & "' AND fieldname='" & Nome & "'").Rows(0)
+    End Function
+
+    ' Issue 6: a table and its fields created, altered and dropped, rows inserted, read, updated and deleted, on a new file.
+    <Fact>
+    Public Sub TabellaCampiERighe()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("Clienti", S, E, False), E.MessaggioErrore)
+        Dim Tipi = {CDati.TipoCampo.Testo, CDati.TipoCampo.NumeroIntero, CDati.TipoCampo.NumeroVirgola, CDati.TipoCampo.Data, CDati.TipoCampo.Elenco, CDati.TipoCampo.Check}
+        For Each T In Tipi
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(T, "clienti", T.ToString, T.ToString), S, E, False, False, False), E.MessaggioErrore)
+        Next
+        Dim Colonne As DataColumnCollection = S.Tabella("SELECT * FROM clienti").Columns
+        Assert.Equal({GetType(String), GetType(Integer), GetType(Double), GetType(DateTime), GetType(String), GetType(Integer)}, Tipi.Select(Function(T) Colonne(LCase(T.ToString)).DataType))
+
+        ' Label, parameters and kind changed as FCampo saves an existing field.
+        Dim C As CDati.CCampo = MMain.DB.CreaCCampo(Campo(S, "clienti", "testo"))
+        C.EtichettaCampo = "Cognome" : C.Parametri("NCAR") = 30 : C.TipoCampo = CDati.TipoCampo.Email
+        Assert.True(MMain.DB.SalvaCampo(C, S, E, False, False, False), E.MessaggioErrore)
+        Dim R As DataRow = Campo(S, "clienti", "testo")
+        Assert.Equal({"Cognome", CStr(CInt(CDati.TipoCampo.Email)), "{""NCAR"":30}"}, {R("fieldlabel"), R("fieldtype").ToString, R("param")})
+
+        ' The field dropped as the Fields tab deletes it.
+        Dim Dip As New List(Of Object)
+        Assert.True(MMain.DB.IsCampoEliminabile(S, "clienti", "elenco", True, Dip, E, True), E.MessaggioErrore)
+        Assert.True(MMain.DB.EliminaCampo(S, "clienti", "elenco", CDati.TipoCampo.Elenco, Dip, E), E.MessaggioErrore)
+        Assert.False(S.Tabella("SELECT * FROM clienti").Columns.Contains("elenco"))
+        Assert.Equal(0, S.Tabella("SELECT * FROM so_fields WHERE tablename='clienti' AND fieldname='elenco'").Rows.Count)
+
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,testo,numerointero,numerovirgola,data) VALUES ('g1','Rossi',3,2.5," & MMain.NT.NDATASQL(#5/1/2024 10:00#, S.TipoDB) & ")", E, "T1"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("UPDATE clienti SET testo='Bianchi', numerovirgola=numerovirgola+1 WHERE gguid='g1'", E, "T2"), E.MessaggioErrore)
+        R = S.Tabella("SELECT * FROM clienti WHERE gguid='g1'").Rows(0)
+        Assert.Equal({"Bianchi", "3", "3.5", "2024-05-01 10:00"}, {R("testo"), R("numerointero").ToString, CDbl(R("numerovirgola")).ToString(Globalization.CultureInfo.InvariantCulture), CDate(R("data")).ToString("yyyy-MM-dd HH:mm")})
+        Assert.True(S.EseguiSQL("DELETE FROM clienti WHERE gguid='g1'", E, "T3"), E.MessaggioErrore)
+        Assert.Equal(0, S.Tabella("SELECT * FROM clienti").Rows.Count)
+    End Sub
+
+    ' Duplicate, empty and delete a table as the Tables tab does.
+    <Fact>
+    Public Sub DuplicaSvuotaEliminaTabella()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("articoli", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "articoli", "nome", "Nome"), S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.DuplicaTabella(S, "articoli", "articoli2", E), E.MessaggioErrore)
+        Assert.True(S.Tabella("SELECT * FROM articoli2").Columns.Contains("nome"))
+        Assert.Equal("Nome", Campo(S, "articoli2", "nome")("fieldlabel"))
+
+        Assert.True(S.EseguiSQL("INSERT INTO articoli2 (gguid,nome) VALUES ('a1','vite')", E, "T4"), E.MessaggioErrore)
+        Assert.True(MMain.DB.EliminaDefinitivamenteDaSQL(S, "SELECT * FROM articoli2", E), E.MessaggioErrore)
+        Assert.Equal(0, S.Tabella("SELECT * FROM articoli2").Rows.Count)
+
+        Dim Dip As New List(Of Object)
+        Assert.True(MMain.DB.IsTabellaEliminabile(S, "articoli2", True, Dip, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.EliminaTabella(S, "articoli2", Dip, E), E.MessaggioErrore)
+        Assert.False(MMain.DB.EsisteTabella("articoli2", S))
+        Assert.Equal(0, S.Tabella("SELECT * FROM so_tables WHERE tablename='articoli2'").Rows.Count)
+    End Sub
+
+    ' A section added on the Forms tab and saved appears in the main window's accordion menu.
+    <Fact>
+    Public Sub SezioneNelMenu()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("fornitori", S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Dim Editor As New CEditorSezioni
+        Using F As New Form
+            F.Controls.Add(Editor)
+            F.Show()
+            Assert.True(Editor.CaricaModuli(E), E.MessaggioErrore)
+            Dim Righe As Integer = Editor.CTabella4.TabellaDati.Rows.Count
+            Premi(Editor.CTabella4, CTabella.TipoBottone.Aggiungi)
+            Dim R As DataRow = Editor.CTabella4.TabellaDati.Rows(Righe)
+            R("formlabel") = "Fornitori"
+            R("tablename") = "fornitori"
+            R("ttipo_modulo") = MMain.DB.TipiModuli(CDati.TipoModulo.Anagrafica)(0)
+            R("tvisualizzabile") = MMain.DB.GeneraStringaCategorieUtenti(S, 1)
+            R("ttipo_client") = MMain.DB.GeneraStringaCategorieClient(1)
+            R("NN") = True
+            Assert.True(Editor.Salva(E), E.MessaggioErrore)
+        End Using
+        Assert.Equal(1, S.Tabella("SELECT * FROM so_forms WHERE formlabel='Fornitori' AND tablename='fornitori'").Rows.Count)
+        Assert.True(MMain.FM.GeneraMenu(False, E), E.MessaggioErrore)
+        Assert.Contains(Testi(MMain.FM.AccordionControl1.Elements), Function(t) t = "Fornitori")
+    End Sub
+
+    Private Shared Function Testi(Elementi As IEnumerable) As IEnumerable(Of String)
+        Return Elementi.Cast(Of DevExpress.XtraBars.Navigation.AccordionControlElement).SelectMany(Function(x) {x.Text}.Concat(Testi(x.Elements)))
+    End Function
+
+    ' A button of a CTabella pressed as the user presses it.
+    Private Shared Sub Premi(T As CTabella, Tipo As CTabella.TipoBottone)
+        Dim Coda As New Queue(Of Control)({T})
+        While Coda.Count > 0
+            Dim C As Control = Coda.Dequeue()
+            If TypeOf C Is Button AndAlso TypeOf C.Tag Is DevExpress.XtraBars.Docking2010.WindowsUIButton AndAlso Val(CType(C.Tag, DevExpress.XtraBars.Docking2010.WindowsUIButton).Tag) = Tipo Then CType(C, Button).PerformClick() : Return
+            For Each Figlio As Control In C.Controls
+                Coda.Enqueue(Figlio)
+            Next
+        End While
+        Throw New InvalidOperationException("button " & Tipo.ToString)
+    End Sub
+
+    ' Names a normal user may not give a table; an existing field is reported, not made twice.
+    <Fact>
+    Public Sub NomiVietatiECampoEsistente()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.False(MMain.NT.SuperU)
+        Assert.False(MMain.DB.CreaTabella("so_x", S, E, False))
+        Assert.False(MMain.DB.EsisteTabella("so_x", S))
+        Assert.False(MMain.DB.CreaTabella("1tab", S, E, False))
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E, False), E.MessaggioErrore)
+        Assert.False(MMain.DB.CreaTabella("Ordini", S, E, False))
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "ordini", "nota", "Nota"), S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.EsisteCampo("ORDINI", "Nota", S))
+        Assert.False(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "ordini", "NOTA", "x"), S, E, False, False, False))
+        Assert.Equal("E044", E.CodiceErrore)
+    End Sub
+
+    ' Jet forms the program sends that SQLite reads otherwise: TOP, #date#, LIKE 'so[_]%', '|' + x + '|', case-insensitive =.
+    <Fact>
+    Public Sub SqlJet()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("prove", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Data, "prove", "quando", "Quando"), S, E, False, False, False), E.MessaggioErrore)
+        For i As Integer = 1 To 3
+            Assert.True(S.EseguiSQL("INSERT INTO prove (gguid,ind,uta,quando) VALUES ('p" & i & "'," & i & ",'u" & i & "'," & MMain.NT.NDATASQL(New Date(2024, i, 10), S.TipoDB) & ")", E, "T5"), E.MessaggioErrore)
+        Next
+        ' CDati.14.vb:285
+        Dim T As DataTable = S.Tabella("Select top 1 gguid,ind FROM prove order by ind desc")
+        Assert.Equal("p3", T.Rows.Cast(Of DataRow).Single()("gguid"))
+        Assert.Equal(2, S.Tabella("SELECT * FROM prove WHERE [quando] BETWEEN " & MMain.NT.NDATA(New Date(2024, 2, 1)) & " AND " & MMain.NT.NDATA(New Date(2024, 3, 31))).Rows.Count)
+        Assert.Equal(1, S.Tabella("SELECT * FROM prove WHERE '|' + uta + '|' LIKE '%|u2|%'").Rows.Count)
+        Assert.Equal(1, S.Tabella("SELECT * FROM prove WHERE GGUID='P1'").Rows.Count)
+        ' CEditorTabelle.vb:110 lists the user tables without the system ones.
+        Dim Nomi = S.Tabella("SELECT * FROM so_tables WHERE tablename NOT LIKE 'so[_]%' ORDER BY tablename").Rows.Cast(Of DataRow).Select(Function(x) CStr(x("tablename"))).ToList()
+        Assert.Contains("prove", Nomi)
+        Assert.DoesNotContain(Nomi, Function(n) n.StartsWith("so_"))
+    End Sub
+End Class
