@@ -70,6 +70,8 @@ Public Class SchemaTest
     Public Sub SezioneNelMenu()
         Dim S As CSistema = Ambiente.NuovoSistema()
         Dim E As New CPocketSell.CErrore
+        ' The user categories made as the first-run wizard makes them (FStart.3.vb:153).
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
         Assert.True(MMain.DB.CreaTabella("fornitori", S, E), E.MessaggioErrore)
         MMain.FM = New FMain
         Dim Editor As New CEditorSezioni
@@ -83,12 +85,13 @@ Public Class SchemaTest
             R("formlabel") = "Fornitori"
             R("tablename") = "fornitori"
             R("ttipo_modulo") = MMain.DB.TipiModuli(CDati.TipoModulo.Anagrafica)(0)
-            R("tvisualizzabile") = MMain.DB.GeneraStringaCategorieUtenti(S, 1)
+            R("tvisualizzabile") = MMain.DB.GeneraStringaCategorieUtenti(S, S.CategoriaUtente)
             R("ttipo_client") = MMain.DB.GeneraStringaCategorieClient(1)
             R("NN") = True
             Assert.True(Editor.Salva(E), E.MessaggioErrore)
         End Using
-        Assert.Equal(1, S.Tabella("SELECT * FROM so_forms WHERE formlabel='Fornitori' AND tablename='fornitori'").Rows.Count)
+        Dim W As DataRow = S.Tabella("SELECT * FROM so_forms WHERE formlabel='Fornitori' AND tablename='fornitori'").Rows.Cast(Of DataRow).Single()
+        Assert.True(MMain.NT.NPER(W("displayable")) AndAlso (CInt(W("clienttype")) And 1) = 1, W("displayable") & "/" & W("clienttype") & "/" & S.CategoriaUtente)
         Assert.True(MMain.FM.GeneraMenu(False, E), E.MessaggioErrore)
         Assert.Contains(Testi(MMain.FM.AccordionControl1.Elements), Function(t) t = "Fornitori")
     End Sub
