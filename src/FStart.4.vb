@@ -1069,6 +1069,7 @@ Partial Friend Class FStart
                                     Exit Sub
                                 End If
                             Else
+                                DbLocale = True
                                 VisualizzaAttesa = False
                                 Titolo = NT.TR("SELECTMODELDB")
                                 NavIndietro.Visible = False

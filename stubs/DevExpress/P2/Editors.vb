@@ -512,7 +512,9 @@ Namespace DevExpress.XtraEditors
                 Return IndiceDi(EditValue)
             End Get
             Set(value As Integer)
+                Dim prima As Integer = IndiceDi(EditValue)
                 EditValue = If(value >= 0 AndAlso value < Elementi().Count, ValoreDi(value), Nothing)
+                If IndiceDi(EditValue) <> prima Then OnSelectedIndexChanged(EventArgs.Empty)
             End Set
         End Property
     End Class
