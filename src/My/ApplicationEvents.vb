@@ -50,7 +50,7 @@ Namespace My
             Next
 
             NT.Localita = Globalization.RegionInfo.CurrentRegion.TwoLetterISORegionName
-            NT.Lingua = Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
+            NT.Lingua = Replace(Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName, "iv", "en")
             MMain.DB = New CDati
             MMain.DB.Inizializza()
 

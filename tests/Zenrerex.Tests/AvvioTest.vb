@@ -1,6 +1,7 @@
+Imports System.Reflection
 Imports Zenrerex
 
-''' <summary>The start: a database is made from Data/DUMMY.mdb and a user logs in to it.</summary>
+''' <summary>The start: first-run wizard, settings database, login dialog, language and licence level.</summary>
 Public Class AvvioTest
     <Fact>
     Public Sub NuovoDataBaseEAccesso()
@@ -9,4 +10,92 @@ Public Class AvvioTest
         Assert.Equal("admin", S.NomeUtente)
         Assert.True(S.Tabella("SELECT * FROM so_tables").Columns.Contains("tablename"))
     End Sub
+
+    ''' <summary>"Continue without registering" with no default template: an empty local database, saved in MCP and read back.</summary>
+    <Fact>
+    Public Sub PrimaInstallazioneSenzaRegistrazione()
+        Ambiente.Prepara()
+        Using F As New FStart With {.Storia = FStart.TipoStoria.NuovaInstallazione}
+            F.Show()
+            F.XtraTabControl1.SelectedTabPage = F.XtraTabPage5
+            F.RadioGroup1.SelectedIndex = 0
+            Avanti(F)
+            Assert.Same(F.XtraTabPage2, F.XtraTabControl1.SelectedTabPage)
+            F.RadioGroup3.SelectedIndex = 0
+            Avanti(F)
+            F.CTestone7.TestoInserito = "Negozio"
+            Avanti(F)
+        End Using
+        Dim Errore As New CPocketSell.CErrore
+        Dim Letti As Dictionary(Of String, CPocketSell.CSettaggi) = MMain.NT.CaricaSettaggiMCP(MMain.NT.CNMCP, Errore)
+        Dim S As CSistema = Letti(MMain.NT.TR("ANONYMOUS")).Sistemi.Single(Function(x) x.Etichetta = "Negozio")
+        Assert.False(S.Cloud)
+        Assert.True(File.Exists(S.PercorsoDataBase))
+        Assert.True(S.ApriSistema("admin", "admin", Errore), Errore.MessaggioErrore)
+    End Sub
+
+    ''' <summary>FSplash lists the default account's database; Apertura: a wrong password is refused, admin/admin opens the system at licence level FREE.</summary>
+    <Fact>
+    Public Sub AccessoDallaFinestraDiLogin()
+        Dim S As CSistema = NuovoSistemaNelConto("Login")
+        MMain.NT.Sistema = Nothing
+        MMain.NT.AccountDefault = "Login"
+        MMain.NT.DBDefault = S.NomeSistema
+        Using F As New FSplash
+            Assert.Equal(S.NomeSistema, F.LookUpEdit1.EditValue)
+            F.TextEdit3.Text = "admin"
+            F.TextEdit4.Text = "sbagliata"
+            Assert.False(F.Apertura())
+            Assert.Equal(MMain.NT.TR("WRONGUSERPASSWORD"), MMain.Errore.MessaggioErrore)
+            Assert.Null(MMain.NT.Sistema)
+            F.TextEdit4.Text = "admin"
+            Assert.True(F.Apertura(), MMain.Errore.MessaggioErrore)
+        End Using
+        Assert.Same(S, MMain.NT.Sistema)
+        Assert.False(S.VersioneStandard OrElse S.VersionePRO)
+    End Sub
+
+    ''' <summary>A key bound to another PC's serial gives no licence.</summary>
+    <Fact>
+    Public Sub ChiaveDiAltroPCNonConta()
+        Dim S As CSistema = NuovoSistemaNelConto("Chiavi")
+        Assert.NotEqual("-1", MMain.NT.SerialePC)
+        S.PortaChiavi.Add(New Newtonsoft.Json.Linq.JObject From {{"PC", MMain.NT.SerialePC & "0"}, {"CH", "0c7aa758-74c8-4aba-8825-a9a4d15e03ed"}})
+        MMain.NT.ControllaChiavi(S)
+        Assert.False(S.VersioneStandard OrElse S.VersionePRO)
+    End Sub
+
+    ''' <summary>NT.Lingua switches the login dialog's labels between English and Italian.</summary>
+    <Fact>
+    Public Sub LinguaDellaFinestraDiLogin()
+        Ambiente.Prepara()
+        Dim Prima As String = MMain.NT.Lingua
+        Try
+            MMain.NT.Lingua = "IT"
+            Using F As New FSplash
+                Assert.Equal("Chiudi", F.SimpleButton1.Text)
+                Assert.Equal("Nome utente", F.Label4.Text)
+            End Using
+            MMain.NT.Lingua = "EN"
+            Using F As New FSplash
+                Assert.Equal("Close", F.SimpleButton1.Text)
+                Assert.Equal("Username", F.Label4.Text)
+            End Using
+        Finally
+            MMain.NT.Lingua = Prima
+        End Try
+    End Sub
+
+    Private Shared Sub Avanti(F As FStart)
+        GetType(FStart).GetMethod("Avanti", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, Nothing)
+    End Sub
+
+    ''' <summary>A new system in a local account of NT.AccountMCP, as the wizard leaves it.</summary>
+    Private Shared Function NuovoSistemaNelConto(Conto As String) As CSistema
+        Dim S As CSistema = Ambiente.NuovoSistema(Conto.ToLower)
+        Dim A As New CPocketSell.CSettaggi With {.TokenAccount = "", .NomeAccount = Conto, .MailAccount = "", .PasswordAccount = "admin", .Sistemi = New List(Of CSistema) From {S}, .UtenteRegistrato = False}
+        S.Settaggi = A
+        MMain.NT.AccountMCP(Conto) = A
+        Return S
+    End Function
 End Class
