@@ -168,10 +168,9 @@ Partial Friend Class FStart
     Private PerUtente As Boolean
 
     ''' <summary>
-    ''' The dictionary is only declared here, so it is Nothing until an instance is assigned.
-    ''' Reading or adding keys before that throws a NullReferenceException.
+    ''' CreaDBDaTemplate reads and fills it (DBTYPE); nothing else assigns it.
     ''' </summary>
-    Private ParametriDataBase As Dictionary(Of String, Object)
+    Private ParametriDataBase As New Dictionary(Of String, Object)
 
     ''' <summary>
     ''' Info is Nothing until it is assigned, so any member read through it needs that assignment to
