@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress Spreadsheet (XtraSpreadsheet control and the Spreadsheet API): reads an xlsx
-' file through ClosedXML, as far as the program reads cells. Covers only what Zenrerex calls.
+' file through ClosedXML (a CSV file into a sheet), as far as the program reads cells. Covers only what Zenrerex calls.
 Imports ClosedXML.Excel
 
 Namespace DevExpress.Spreadsheet
@@ -119,10 +119,23 @@ Namespace DevExpress.XtraSpreadsheet
         Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel
         Public Property MenuManager As Object
         Public Sub LoadDocument(path As String)
-            Dim wb As New XLWorkbook(path)
+            Dim wb As XLWorkbook = If(IO.Path.GetExtension(path).ToLower = ".csv", DaCsv(path), New XLWorkbook(path))
             If Document.Cartella IsNot Nothing Then Document.Cartella.Dispose()
             Document.Cartella = wb
         End Sub
+        ' A CSV file: a row a line, cells split on ";" (as the grid export writes) or else on ","; numbers stay numbers.
+        Private Shared Function DaCsv(path As String) As XLWorkbook
+            Dim wb As New XLWorkbook, ws = wb.Worksheets.Add("Foglio1"), righe = IO.File.ReadAllLines(path)
+            Dim sep As Char = If(righe.Any(Function(l) l.Contains(";")), ";"c, ","c)
+            For r = 0 To righe.Length - 1
+                Dim celle = righe(r).Split(sep), n As Double
+                For c = 0 To celle.Length - 1
+                    Dim t = celle(c).Trim(""""c)
+                    If Double.TryParse(t, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, n) Then ws.Cell(r + 1, c + 1).Value = n Else ws.Cell(r + 1, c + 1).Value = t
+                Next
+            Next
+            Return wb
+        End Function
         Public ReadOnly Property ActiveWorksheet As DevExpress.Spreadsheet.Worksheet
             Get
                 Return New DevExpress.Spreadsheet.Worksheet(Document.Cartella?.Worksheets.FirstOrDefault())
