@@ -137,6 +137,9 @@ Partial Friend Class CSincro
         If NuovoTID AndAlso Esistente.Columns.Contains("tid") Then Valori("tid") = Tid
         Dim Nomi As List(Of String) = Valori.Properties.Select(Function(P) P.Name).Where(Function(N) Esistente.Columns.Contains(N) AndAlso N <> "gguid").ToList
         Dim Dati As List(Of Object) = Nomi.Select(Function(N) CType(If(Valori(N).Type = JTokenType.Null, DBNull.Value, CType(Valori(N), JValue).Value), Object)).ToList
+        ' What changed, for the caller's refresh and cloud queue: a table by name, a field as "table|field", other rows by gguid.
+        Dim Chiave As String = If(NomeTabella = "so_tables", CStr(Valori("tablename")), If(NomeTabella = "so_fields", Valori("tablename").ToString & "|" & Valori("fieldname").ToString, GGUID))
+        Call If(Esistente.Rows.Count > 0, ListaAggiornamentiDati, ListaNuoviDati).Add(New List(Of String) From {NomeTabella, Chiave})
         If Esistente.Rows.Count > 0 Then
             If Anti Then
                 Dim Riga As Dictionary(Of String, Object) = Estrai_RigaXSynBOX(Sistema, Esistente.Rows(0), NomeTabella, Esistente, Sistema.ElencoTipoCampi(NomeTabella), 0, New CPocketSell.CErrore)
