@@ -1,0 +1,131 @@
+Imports System.Windows.Forms
+Imports Ionic.Zip
+Imports Zenrerex
+
+''' <summary>Packages (.zenrerex with estrazione.txt), grid export and spreadsheet import, through the program's own code.</summary>
+Public Class PacchettoTest
+
+    ' Answers the next file dialog with Percorso, or the next message box with Si, as the user would.
+    Private Shared Sub Rispondi(Optional Percorso As String = "")
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(x) x.GetType.Name = "DialogForm" OrElse TypeOf x Is FMessaggio)
+                               If F Is Nothing Then Return
+                               T.Stop()
+                               If TypeOf F Is FMessaggio Then CType(F, FMessaggio).Valore = FMessaggio.TipoMessaggio.Si : F.Close() : Return
+                               F.Controls.OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = Percorso
+                               CType(F.AcceptButton, Button).PerformClick()
+                           End Sub
+        T.Start()
+    End Sub
+
+    ' A database with the table "clienti", its text field "nome" and one row, made as the table and field editors make them.
+    Private Shared Function SistemaConClienti(ByRef E As CPocketSell.CErrore) As CSistema
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeTabella = "clienti", .NomeCampo = "nome", .TipoCampo = CDati.TipoCampo.Testo}, S, E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", E, "T", False), E.MessaggioErrore)
+        Return S
+    End Function
+
+    Private Shared Function NuovoFile(Estensione As String) As String
+        Return Path.Combine(Path.GetTempPath, "pacchetto-" & Guid.NewGuid.ToString("N") & "." & Estensione)
+    End Function
+
+    <Fact>
+    Public Sub DataBaseEsportatoCreaUnNuovoDataBaseDaTemplate()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        ' Export as the main window's ESPORTASTRUTTURAEDATI does.
+        Dim Pacchetto As Dictionary(Of String, Object) = New CSincro().EstraiDataBase(S, True, E)
+        Dim File As String = NuovoFile(MMain.EstensionePacchetto)
+        Assert.True(MMain.NT.SalvaPacchetto(File, Pacchetto, E, MMain.DB.ElencoCampiFileXEsportazione(S, New List(Of String) From {"*welcome*", "*logo*", "*"})), E.MessaggioErrore)
+        ' Install as InstallaFilePacchetto hands a template to FStart (AggiungiTemplateDAFile), the new database named "copia".
+        Dim Account As New CPocketSell.CSettaggi With {.NomeAccount = "pacchetti"}
+        MMain.NT.AccountMCP(Account.NomeAccount) = Account
+        MMain.NT.AccountAttuale = Account.NomeAccount
+        Dim FS As New FStart With {.Storia = FStart.TipoStoria.AggiungiTemplateDAFile, .SAccount = Account}
+        FS.FileTemplate = File
+        FS.CTestone7.TestoInserito = "copia"
+        Assert.True(FS.CreaDBDaTemplate(File, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Dim Nuovo As CSistema = FS.SSistema
+        Assert.NotEqual(S.PercorsoDataBase, Nuovo.PercorsoDataBase)
+        Assert.True(Nuovo.ApriSistema("admin", "admin", E), E.MessaggioErrore)
+        Assert.Equal(1, Nuovo.Tabella("SELECT * FROM so_fields WHERE tablename='clienti' AND fieldname='nome'").Rows.Count)
+        Assert.Equal("Rossi", Nuovo.Tabella("SELECT nome FROM clienti WHERE gguid='c1'").Rows(0)("nome"))
+    End Sub
+
+    <Fact>
+    Public Sub TabellaEsportataSiInstallaDallaFinestraPrincipale()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        ' Export as the table editor's ESPORTATABELLA does, with its data.
+        Dim Sincro As New CSincro
+        Dim Pacchetto As Dictionary(Of String, Object) = Sincro.EstraiTabella(S, "clienti", True, True, E)
+        CType(Pacchetto("sync_box"), List(Of Object)).AddRange(Sincro.Estrai_RigheXSynBOX(S, S.Tabella("SELECT * FROM clienti"), "clienti", E, Nothing, Nothing))
+        Pacchetto.Add("data", New Dictionary(Of String, Object) From {{"SSEED", MMain.SuperSEME}, {"TEMPLATE", 0}, {"SEED", S.Seme}})
+        Dim File As String = NuovoFile(MMain.EstensionePacchetto)
+        Assert.True(MMain.NT.SalvaPacchetto(File, Pacchetto, E, MMain.DB.ElencoCampiFileXEsportazione(S, New List(Of String) From {"clienti"})), E.MessaggioErrore)
+        ' Install into another database as the INSTALLAPACCHETTO verb does, confirming its question.
+        If MMain.FM Is Nothing Then MMain.FM = New FMain
+        Dim Altro As CSistema = Ambiente.NuovoSistema()
+        Rispondi()
+        Assert.True(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, Altro, File, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal("Rossi", Altro.Tabella("SELECT nome FROM clienti").Rows(0)("nome"))
+    End Sub
+
+    <Fact>
+    Public Sub PacchettoRischiosoODannosoRifiutato()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        ' An entry that would land outside the temp folder: nothing is extracted, nothing installed.
+        Dim Fuori As String = "fuori-" & Guid.NewGuid.ToString("N") & ".txt"
+        Dim File As String = NuovoFile(MMain.EstensionePacchetto)
+        Using Z As New ZipFile
+            Z.AddEntry("estrazione.txt", "{""tables"":[{""tablename"":""intrusa"",""gguid"":""x1""}]}")
+            Z.AddEntry("../" & Fuori, "x")
+            Z.Save(File)
+        End Using
+        Assert.False(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, S, File, E))
+        Assert.Equal("E365D error packet", E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.False(IO.File.Exists(Path.Combine(Path.GetDirectoryName(MMain.NT.PercorsoTemp.TrimEnd(Path.DirectorySeparatorChar)), Fuori)))
+        Assert.False(MMain.DB.EsisteTabella("intrusa", S))
+        ' A package whose estrazione.txt is not JSON.
+        Using Z As New ZipFile
+            Z.AddEntry("estrazione.txt", "non json")
+            File = NuovoFile(MMain.EstensionePacchetto)
+            Z.Save(File)
+        End Using
+        Assert.False(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, S, File, E))
+        Assert.Equal("E365DA", E.CodiceErrore)
+    End Sub
+
+    <Fact>
+    Public Sub GrigliaEsportataInCsv()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        Dim Griglia As New DevExpress.XtraGrid.GridControl With {.MainView = New DevExpress.XtraGrid.Views.Grid.GridView}
+        Griglia.DataSource = S.Tabella("SELECT nome FROM clienti")
+        Dim File As String = NuovoFile("csv")
+        Rispondi(File)
+        Assert.True(MMain.NT.EsportaGriglia(Griglia, E, "clienti"), E.MessaggioErrore)
+        Assert.Equal({"nome", "Rossi"}, IO.File.ReadAllLines(File))
+    End Sub
+
+    <Fact>
+    Public Sub CsvImportatoAggiungeRighe()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        If MMain.FM Is Nothing Then MMain.FM = New FMain
+        Dim File As String = NuovoFile("csv")
+        IO.File.WriteAllLines(File, {"Bianchi", "Verdi"})
+        ' As a list's Import button: the file, then column A mapped to the field "nome", then Import.
+        Dim Importatore As New CImportatoreDati
+        Rispondi(File)
+        Importatore.LanciaImportaTabella("clienti", "Importa")
+        CType(Importatore.VGridControl2.DataSource, DataTable).Rows(0)("nomecampo") = "nome [nome]"
+        Rispondi()
+        Assert.True(Importatore.Importa(E), E.MessaggioErrore)
+        Assert.Equal({"Bianchi", "Rossi", "Verdi"}, S.Tabella("SELECT nome FROM clienti ORDER BY nome").Rows.Cast(Of DataRow).Select(Function(R) CStr(R("nome"))).ToArray)
+    End Sub
+End Class
