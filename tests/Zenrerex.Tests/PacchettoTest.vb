@@ -87,7 +87,7 @@ Public Class PacchettoTest
             Z.Save(File)
         End Using
         Assert.False(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, S, File, E))
-        Assert.Equal("E365D error packet", E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal("E365D - error packet", E.MessaggioErrore)
         Assert.False(IO.File.Exists(Path.Combine(Path.GetDirectoryName(MMain.NT.PercorsoTemp.TrimEnd(Path.DirectorySeparatorChar)), Fuori)))
         Assert.False(MMain.DB.EsisteTabella("intrusa", S))
         ' A package whose estrazione.txt is not JSON.
