@@ -247,6 +247,7 @@ Namespace DevExpress.XtraEditors
             Properties.OwnerEdit = Me
             AddHandler Properties.Appearance.Changed, Sub() Properties.Appearance.ApplicaA(Me)
         End Sub
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
 
         Public Property EditValue As Object
             Get
@@ -395,6 +396,7 @@ Namespace DevExpress.XtraEditors
     Public Class ColorEdit
         Inherits Control
         Public ReadOnly Property Properties As RepositoryItemColorEdit
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
         Public Event EditValueChanged As EventHandler
         Private _Colore As Color = Color.Empty
         Private ReadOnly _Bottone As New Button With {.Text = "...", .Dock = DockStyle.Right, .Width = 24}

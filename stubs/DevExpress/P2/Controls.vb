@@ -157,7 +157,10 @@ Namespace DevExpress.XtraEditors.Controls
         Friend Sub Cambiato()
             RaiseEvent Modificata(Me, EventArgs.Empty)
         End Sub
+        ''' <summary>The button a new ButtonEdit starts with; designer code's AddRange replaces it.</summary>
+        Friend Predefinito As EditorButton
         Public Sub AddRange(bottoni As EditorButton())
+            If Count = 1 AndAlso Item(0) Is Predefinito Then Clear()
             For Each b In bottoni
                 Add(b)
             Next

@@ -107,6 +107,8 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Sub New()
             AddHandler Buttons.Modificata, AddressOf Notifica
+            ' A new ButtonEdit (not the editors built on it) already has one button.
+            If GetType(RepositoryItemButtonEdit) Is Me.GetType() Then Buttons.Predefinito = New EditorButton : Buttons.Add(Buttons.Predefinito)
         End Sub
         Public Property TextEditStyle As TextEditStyles
             Get
