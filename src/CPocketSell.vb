@@ -23,7 +23,7 @@ Partial Friend Class CPocketSell
     Public PassProxy As String
     Public ContaCloud As Integer
     Public UtenteIterno As Integer
-    Public DatiSwitch As Dictionary(Of String, Object)
+    Public DatiSwitch As New Dictionary(Of String, Object)
     Public SalvaFileInDB As Boolean
     Public PercorsoFileStandard As String
     Public ScaricaFileSubito As Boolean

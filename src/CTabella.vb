@@ -145,7 +145,7 @@ Partial Friend Class CTabella
     Public ChiaviModificatori As List(Of String)
     Public CampiNONDuplicabili As List(Of String)
     Public DisattivaOrdinamentoColonne As Boolean
-    Public ElencoCampiDaTradurre As Dictionary(Of String, Dictionary(Of String, CDati.CValoriElenco))
+    Public ElencoCampiDaTradurre As New Dictionary(Of String, Dictionary(Of String, CDati.CValoriElenco))
     Public TerminiTradottiListaCheck As Dictionary(Of String, String)
     Private ColonneFormattate As List(Of String)
     Private _ColoreBordo As Color
