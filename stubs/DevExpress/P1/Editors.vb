@@ -242,12 +242,19 @@ Namespace DevExpress.XtraEditors
         Inherits CheckBox
         Public ReadOnly Property Properties As New RepositoryItemCheckEdit
         Public Event EditValueChanged As EventHandler
+        Public Property BorderStyle As Controls.BorderStyles
+            Get
+                Return Properties.BorderStyle
+            End Get
+            Set(value As Controls.BorderStyles)
+                Properties.BorderStyle = value
+            End Set
+        End Property
 
         Public Sub New()
             Properties.OwnerEdit = Me
             AddHandler Properties.Appearance.Changed, Sub() Properties.Appearance.ApplicaA(Me)
         End Sub
-        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
 
         Public Property EditValue As Object
             Get

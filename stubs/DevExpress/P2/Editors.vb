@@ -69,6 +69,15 @@ Namespace DevExpress.XtraEditors
             Return New TextBox With {.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle}
         End Function
 
+        ''' <summary>The border of Properties (set late-bound on any field editor).</summary>
+        Public Property BorderStyle As BorderStyles
+            Get
+                Return _Prop.BorderStyle
+            End Get
+            Set(value As BorderStyles)
+                _Prop.BorderStyle = value
+            End Set
+        End Property
         Public ReadOnly Property Properties As RepositoryItemTextEdit
             Get
                 Return _Prop
@@ -85,15 +94,6 @@ Namespace DevExpress.XtraEditors
             End Get
             Set(value As Boolean)
                 _Prop.ReadOnly = value : Aggiorna()
-            End Set
-        End Property
-        ''' <summary>The editor's border, kept in Properties.</summary>
-        Public Property BorderStyle As BorderStyles
-            Get
-                Return _Prop.BorderStyle
-            End Get
-            Set(value As BorderStyles)
-                _Prop.BorderStyle = value : Aggiorna()
             End Set
         End Property
         Public Property ToolTip As String
