@@ -109,6 +109,9 @@ Namespace DevExpress.Utils
     Public Class FlyoutPanel
         Inherits Panel
         Implements ISupportInitialize
+        Public Sub New()
+            Visible = False ' hidden until ShowPopup
+        End Sub
         Public ReadOnly Property IsPopupOpen As Boolean
             Get
                 Return Visible
