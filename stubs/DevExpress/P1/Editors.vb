@@ -242,6 +242,14 @@ Namespace DevExpress.XtraEditors
         Inherits CheckBox
         Public ReadOnly Property Properties As New RepositoryItemCheckEdit
         Public Event EditValueChanged As EventHandler
+        Public Property BorderStyle As Controls.BorderStyles
+            Get
+                Return Properties.BorderStyle
+            End Get
+            Set(value As Controls.BorderStyles)
+                Properties.BorderStyle = value
+            End Set
+        End Property
 
         Public Sub New()
             Properties.OwnerEdit = Me
@@ -395,6 +403,7 @@ Namespace DevExpress.XtraEditors
     Public Class ColorEdit
         Inherits Control
         Public ReadOnly Property Properties As RepositoryItemColorEdit
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
         Public Event EditValueChanged As EventHandler
         Private _Colore As Color = Color.Empty
         Private ReadOnly _Bottone As New Button With {.Text = "...", .Dock = DockStyle.Right, .Width = 24}
