@@ -434,6 +434,7 @@ Partial Friend Class FMain
 
                                 Return Nothing
                             End If
+                            Return dettaglioschema
                         Else
                             Return Nothing
                         End If
