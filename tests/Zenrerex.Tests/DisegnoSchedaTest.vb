@@ -2,7 +2,7 @@ Imports Zenrerex
 Imports System.Windows.Forms
 
 ''' <summary>Card layouts designed as Options > Forms designs them, then used by the card opened for a record.</summary>
-Public Class DisegnoSchedaTest
+Partial Public Class DisegnoSchedaTest
 
     Private Shared Function Tabella(Nome As String, ParamArray Campi As String()) As CSistema
         Dim S As CSistema = Ambiente.NuovoSistema()
@@ -64,5 +64,49 @@ Public Class DisegnoSchedaTest
         Assert.Equal(1, Campo.Cella.IndiceColonna)
         Assert.Same(Scheda.PortaTAB.TabPages(0), Campo.Cella.Riga.TABPadre.Tab)
         Assert.False(Scheda.ElencoCampi.ContainsKey("nome") AndAlso Scheda.ElencoCampi("nome").Controllo IsNot Nothing)
+    End Sub
+End Class
+Partial Public Class DisegnoSchedaTest
+    ' The next input box (NT.CINPUT) that opens is answered with the text.
+    Private Shared Sub Rispondi(Testo As String)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F As FInputBox = Application.OpenForms.OfType(Of FInputBox).FirstOrDefault()
+                               If F Is Nothing Then Return
+                               T.Stop()
+                               F.TextEdit1.Text = Testo
+                               F.Valore = F.TextEdit1.Text ' as its OK (NavSI_ElementClick) does
+                               F.Close()
+                           End Sub
+        T.Start()
+    End Sub
+
+    ' 3.26: a field moved by CEDettaglioMobile (EDITASCHEDEMOBILE, Windows) to a new panel at half width and saved
+    ' in so_schemesmo; the card opened for a record with no desktop schema is a CDettaglioMobile with that field
+    ' on the panel's tab page, the others on the main page.
+    <Fact>
+    Public Sub SchemaMobileNellaScheda()
+        Dim S As CSistema = Tabella("ordini", "numero", "nota")
+        Dim E As New CPocketSell.CErrore
+        Dim D As New CEDettaglioMobile With {.Visualizzazione = CEDettaglioMobile.TipoVisualizzazione.Windows, .GGUIDSchemaMobile = "", .NomeSchemaMobile = "", .Permesso = 1}
+        D.NomeTabella = "ordini"
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Rispondi("Extra")
+            Voce(AddressOf D.PremoBottonePOP, "PALTRO", D.ElencoCampi("nota"))
+            Voce(AddressOf D.PremoBottonePOP, "LMETA", D.ElencoCampi("nota"))
+            Assert.Equal("Extra", D.ElencoCampi("nota").Campo.Pannello)
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Assert.Equal(1, S.Tabella("SELECT * FROM so_schemesmo WHERE tablename='ordini'").Rows.Count)
+
+        Assert.True(S.EseguiSQL("INSERT INTO ordini (gguid,numero,nota) VALUES ('o1','7','urgente')", E, "T2"), E.MessaggioErrore)
+        Dim Scheda As IDettaglio = MMain.FM.AggiungiDettaglio(Nothing, "o1", New CDati.CModulo With {.NomeTabella = "ordini"}, Nothing, Nothing, E)
+        Assert.True(TypeOf Scheda Is CDettaglioMobile, E.CodiceErrore & " " & E.MessaggioErrore)
+        Dim Nota As CDati.CCampoControllo = Scheda.ElencoCampi("nota")
+        Assert.Equal("Extra", Nota.Controllo.PaginaTab.Text)
+        Assert.Equal(CDati.CCampo.TipLarghezza.Mezzo, Nota.Larghezza)
+        Assert.Same(CType(Scheda, CDettaglioMobile).TABPrincipale, Scheda.ElencoCampi("numero").Controllo.PaginaTab)
     End Sub
 End Class
