@@ -67,16 +67,17 @@ Partial Public Class DisegnoSchedaTest
     End Sub
 End Class
 Partial Public Class DisegnoSchedaTest
-    ' The next input box (NT.CINPUT) that opens is answered with the text.
-    Private Shared Sub Rispondi(Testo As String)
+    ' The next input boxes (NT.CINPUT, a String answer) and messages (NT.CBOX, a TipoMessaggio) that open are answered in turn.
+    Private Shared Sub Rispondi(ParamArray Risposte As Object())
+        Dim Coda As New Queue(Of Object)(Risposte)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim F As FInputBox = Application.OpenForms.OfType(Of FInputBox).FirstOrDefault()
+                               Dim F As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) TypeOf x Is FInputBox OrElse TypeOf x Is FMessaggio)
                                If F Is Nothing Then Return
-                               T.Stop()
-                               F.TextEdit1.Text = Testo
-                               F.Valore = F.TextEdit1.Text ' as its OK (NavSI_ElementClick) does
+                               ' as their OK/Yes/No buttons (NavSI/NavNO_ElementClick) do
+                               If TypeOf F Is FInputBox Then CType(F, FInputBox).Valore = Coda.Dequeue() Else CType(F, FMessaggio).Valore = Coda.Dequeue()
                                F.Close()
+                               If Coda.Count = 0 Then T.Stop()
                            End Sub
         T.Start()
     End Sub
@@ -108,5 +109,34 @@ Partial Public Class DisegnoSchedaTest
         Assert.Equal("Extra", Nota.Controllo.PaginaTab.Text)
         Assert.Equal(CDati.CCampo.TipLarghezza.Mezzo, Nota.Larghezza)
         Assert.Same(CType(Scheda, CDettaglioMobile).TABPrincipale, Scheda.ElencoCampi("numero").Controllo.PaginaTab)
+    End Sub
+End Class
+Partial Public Class DisegnoSchedaTest
+    ' 3.11: on the table diagram (Options > Tables > DIAGRAMMATABELLA) a calendar section is made from the table:
+    ' a row in so_forms of that table and type, its preset fields in the table, the section in the menu.
+    <Fact>
+    Public Sub SezioneDalDiagramma()
+        Dim S As CSistema = Tabella("visite", "medico")
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            MMain.FM.ApriOpzioni()
+            Dim Editor As CEditorTabelle = MMain.FM.PaginaOpzioni.CEditorTabelle1
+            Editor.VisualizzaDiagramma()
+            Editor.Diagramma.SelezionaTabella("visite")
+            Rispondi("Visite", FMessaggio.TipoMessaggio.Si)
+            Voce(AddressOf Editor.Diagramma.PremoBottonePOP, "NUOVASEZIONE", CDati.TipoModulo.Agenda)
+            Dim R As DataRow = S.Tabella("SELECT * FROM so_forms WHERE formlabel='Visite' AND eli=0").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"visite", CStr(CInt(CDati.TipoModulo.Agenda))}, {R("tablename").ToString, R("formtype").ToString})
+            ' The start date the calendar reads is a new date field of the table.
+            Dim Inizio As String = Newtonsoft.Json.Linq.JObject.Parse(R("param").ToString)("DSTART").ToString.Trim("["c, "]"c)
+            Assert.Equal(CStr(CInt(CDati.TipoCampo.Data)), S.Tabella("SELECT fieldtype FROM so_fields WHERE tablename='visite' AND fieldname='" & Inizio & "'").Rows(0)(0).ToString)
+            Assert.Contains(MMain.FM.VociMenu, Function(v) v.Modulo.EtichettaModulo = "Visite")
+        Finally
+            MMain.FM.Dispose()
+        End Try
     End Sub
 End Class
