@@ -20,14 +20,15 @@ Partial Public Class DisegnoSchedaTest
         Gestore(Nothing, New DevExpress.XtraBars.ItemClickEventArgs(New DevExpress.XtraBars.BarButtonItem With {.Tag = Tag}))
     End Sub
 
-    ' The row whose column has the value is clicked in the next choice window (FSceltaSuTabella) that opens.
-    Private Shared Sub Scegli(Colonna As String, Valore As String)
+    ' The row whose column has the value is picked in the next choice window (FSceltaSuTabella) that opens, then OK.
+    Private Shared Sub Scegli(Colonna As String, Valore As String, Optional Prima As Action(Of DataTable) = Nothing)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
                                Dim F As FSceltaSuTabella = Application.OpenForms.OfType(Of FSceltaSuTabella).FirstOrDefault()
                                If F Is Nothing Then Return
                                T.Stop()
-                               F.RigaSelezionata = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).First(Function(r) r(Colonna).ToString = Valore)
+                               If Prima IsNot Nothing Then Prima(F.CTabella1.TabellaDati)
+                               F.RigaSelezionata = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) r(Colonna).ToString = Valore)
                                F.SimpleButton4.PerformClick()
                            End Sub
         T.Start()
@@ -138,5 +139,35 @@ Partial Public Class DisegnoSchedaTest
         Finally
             MMain.FM.Dispose()
         End Try
+    End Sub
+End Class
+Partial Public Class DisegnoSchedaTest
+    ' 3.25: a saved schema reopened (APRISCHEMA), renamed and made visible to no category is not used by the
+    ' card (the mobile card opens); deleted, its row leaves so_schemes.
+    <Fact>
+    Public Sub NomePermessiEliminaSchema()
+        Dim S As CSistema = Tabella("fornitori", "ragione")
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        Dim D As New CEDettaglio With {.NomeTabella = "fornitori", .NomeSchema = "A"}
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim G As String = D.GGUIDSchema
+        D = New CEDettaglio With {.NomeTabella = "fornitori", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            D.GGUIDSchema = G
+            Rispondi("Scheda B")
+            Voce(AddressOf D.PremoBottonePOP, "NOMESCHEMA")
+            Scegli("sel", "", Sub(T) T.Rows.Cast(Of DataRow).ToList.ForEach(Sub(x) x("sel") = 0))
+            Voce(AddressOf D.PremoBottonePOP, "PERMESSI")
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+            Dim R As DataRow = S.Tabella("SELECT * FROM so_schemes WHERE gguid='" & G & "'").Rows(0)
+            Assert.Equal({"Scheda B", "0"}, {R("schemename").ToString, R("displayable").ToString})
+            Assert.True(TypeOf MMain.FM.AggiungiDettaglio(Nothing, "", New CDati.CModulo With {.NomeTabella = "fornitori"}, Nothing, Nothing, E) Is CDettaglioMobile, E.MessaggioErrore)
+
+            Voce(AddressOf D.PremoBottonePOP, "ELIMINASCHEMA")
+            Assert.Equal(0, S.Tabella("SELECT * FROM so_schemes WHERE gguid='" & G & "'").Rows.Count)
+        End Using
     End Sub
 End Class
