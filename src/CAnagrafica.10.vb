@@ -55,7 +55,8 @@ Partial Class CAnagrafica
                 Case "DUPLICARIGA"
                     ' Tag: verb, schema GGUID, schema or {label, table}, row.
                     Dim D As IDettaglio = FM.AggiungiDettaglio(sender, Tag(3)("gguid"), _VoceMenu.Modulo, _PaginaTAB, Nothing, Errore)
-                    If Not IsNothing(D) Then NT.DuplicaDettaglio(D, If(Tag(1) = "", CStr(Tag(2)(1)), D.NomeTabella), CStr(Tag(1)), Errore)
+                    ' The copy is made and shown by the card's own DUPLICA verb.
+                    If Not IsNothing(D) Then NT.PremoBottonePOPDettaglio(sender, New ItemClickEventArgs(FM.AggiungiVocePopMenu("", {D, "DUPLICA", New Object() {"", If(Tag(1) = "", CStr(Tag(2)(1)), D.NomeTabella)}, CStr(Tag(1))}, Nothing, False)))
                 Case "INVIAMAIL", "INVIAMAILTEMPLATE"
                     Dim Mail As New CInviaMail
                     Mail.AddRecipientTo(CStr(Tag(1)))
