@@ -1,0 +1,143 @@
+Imports DevExpress.XtraBars
+Imports Zenrerex
+
+''' <summary>
+''' Records of a user table with a field of each kind and a menu section: the card saves and shows
+''' them again, the list page's and the main window's popup verbs run their code.
+''' </summary>
+Public Class SchedaTest
+    Private E As New CPocketSell.CErrore
+
+    ''' <summary>Table "clienti", its fields and section made as the program makes them, in a new main window.</summary>
+    Private Function Sezione(Optional Obbligatorio As String = "") As FMain.CVoceMenu
+        MMain.FM = Nothing ' the window of an earlier test shows another database
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Dim Lista As String = MMain.DB.CreaLista(S, "colori", E)
+        For Each C In {({"nome", CDati.TipoCampo.Testo}), ({"eta", CDati.TipoCampo.NumeroIntero}), ({"nascita", CDati.TipoCampo.Data}), ({"colore", CDati.TipoCampo.Elenco}), ({"attivo", CDati.TipoCampo.Check})}
+            Dim Campo As New CDati.CCampo With {.NomeCampo = C(0), .NomeTabella = "clienti", .EtichettaCampo = C(0), .TipoCampo = C(1), .VisualizzaColonna = True, .Obbligatorio = (C(0) = Obbligatorio)}
+            If C(1) = CDati.TipoCampo.Elenco Then Campo.Parametri.Add("glist", Lista)
+            Assert.True(MMain.DB.SalvaCampo(Campo, S, E, False), E.MessaggioErrore)
+        Next
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-clienti',1,1,'7',31,'clienti','{}','Clienti',2,'',0,0)", E, "T1", False), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+        Return MMain.FM.VociMenu.First(Function(V) V.Modulo.NomeTabella = "clienti" AndAlso V.Cestino = 0)
+    End Function
+
+    ''' <summary>A new card from the main window's "+" menu (verb AGGIUNGID), values typed in its editors.</summary>
+    Private Function NuovaScheda(Voce As FMain.CVoceMenu, Nome As String) As IDettaglio
+        Dim Prima As Integer = MMain.FormAttivi.Count
+        Dim B As BarItem = MMain.FM.AggiungiVocePopMenu("", {"AGGIUNGID", Voce.Modulo.GGUIDModulo}, Nothing, False)
+        AddHandler B.ItemClick, AddressOf MMain.FM.PremoBottonePOP
+        B.PerformClick()
+        Assert.Equal(Prima + 1, MMain.FormAttivi.Count)
+        Dim D As CDettaglioMobile = MMain.FormAttivi.Last.Controls(0)
+        Assert.Equal("", D.GGUID)
+        CType(D.ElencoCampi("nome").Controllo, CTesto).TextEdit1.EditValue = Nome
+        CType(D.ElencoCampi("eta").Controllo, CNumeroIntero).TextEdit1.EditValue = 42
+        CType(D.ElencoCampi("nascita").Controllo, CDataV).TextEdit1.EditValue = New Date(1980, 5, 17)
+        CType(D.ElencoCampi("colore").Controllo, CElenco).TextEdit1.Text = "rosso"
+        CType(D.ElencoCampi("attivo").Controllo, CCheck).TextEdit1.Checked = True
+        Return D
+    End Function
+
+    Private Function Pagina() As CAnagrafica
+        Return MMain.FM.ContenitoreTAB.TabPages.Cast(Of DevExpress.XtraTab.XtraTabPage).Select(Function(P) P.Controls(0)).OfType(Of CAnagrafica).Single
+    End Function
+
+    ''' <summary>The row menu of the list's first row (as a right click builds it); the item of a verb, Nothing if not offered.</summary>
+    Private Function VoceMenuRiga(Verbo As String) As BarItem
+        Dim A As CAnagrafica = Pagina()
+        A.CTabella1.VistaGriglia.SelectRow(0)
+        A.CreaMenuDestro(A.CTabella1.VistaGriglia.GetDataRow(0), False)
+        Dim Cerca As Func(Of IEnumerable(Of BarItem), BarItem) =
+            Function(Voci) Voci.Select(Function(B) If(TypeOf B Is BarSubItem, Cerca(CType(B, BarSubItem).LinksPersistInfo.Select(Function(L) L.Item)), If(TypeOf B.Tag Is Object() AndAlso CStr(B.Tag(0)) = Verbo, B, Nothing))).FirstOrDefault(Function(B) B IsNot Nothing)
+        Return Cerca(MMain.FM.BottoniMenuPop)
+    End Function
+
+    Private Function Righe() As DataRowCollection
+        Return MMain.NT.Sistema.Tabella("SELECT * FROM clienti").Rows
+    End Function
+
+    <Fact>
+    Public Sub SchedaSalvaERiapreOgniTipoDiCampo()
+        Dim Voce As FMain.CVoceMenu = Sezione()
+        MMain.FM.SelezioneVoceMenu(Voce)
+        Dim D As IDettaglio = NuovaScheda(Voce, "Mario")
+        Assert.True(D.MODATT)
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim G As String = D.GGUID
+        Assert.NotEqual("", G)
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
+
+        Dim R As IDettaglio = MMain.FM.AggiungiDettaglio(Nothing, G, Voce.Modulo, Nothing, Nothing, E)
+        Assert.IsType(Of CDettaglioMobile)(R)
+        Assert.Equal("Mario", R.ElencoCampi("nome").Controllo(False))
+        Assert.Equal(42, CInt(R.ElencoCampi("eta").Controllo(False)))
+        Assert.Equal(New Date(1980, 5, 17), CDate(R.ElencoCampi("nascita").Controllo(False)))
+        Assert.Equal("rosso", R.ElencoCampi("colore").Controllo(False))
+        Assert.Equal(1, CInt(R.ElencoCampi("attivo").Controllo(False)))
+        Assert.Equal(1, Pagina().CTabella1.VistaGriglia.RowCount)
+        Assert.True(R.ChiudiDettaglio(E), E.MessaggioErrore)
+    End Sub
+
+    <Fact>
+    Public Sub CampoObbligatorioVuotoRifiutaIlSalvataggio()
+        Dim D As IDettaglio = NuovaScheda(Sezione("nome"), "")
+        Assert.False(D.Salva(E))
+        Assert.Contains(MMain.NT.TR("FIELDOBBLIGATORYNO"), E.MessaggioErrore)
+        Assert.Equal(0, Righe.Count)
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
+    End Sub
+
+    <Fact>
+    Public Sub CestinoRipristinoEliminazioneDallaLista()
+        Dim Voce As FMain.CVoceMenu = Sezione()
+        Dim D As IDettaglio = NuovaScheda(Voce, "Anna")
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
+        MMain.FM.SelezioneVoceMenu(Voce)
+        ' The free version offers deleting for good but no trash
+        Assert.Null(VoceMenuRiga("METTIINCESTINO"))
+        Assert.NotNull(VoceMenuRiga("ELIMINADEFINITIVAMENTE"))
+        Try
+            MMain.NT.SuperU = True
+            Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+            Voce = MMain.FM.VociMenu.First(Function(V) V.Modulo.NomeTabella = "clienti" AndAlso V.Cestino = 0)
+            MMain.FM.SelezioneVoceMenu(Voce)
+            VoceMenuRiga("METTIINCESTINO").PerformClick()
+            Assert.Equal(1, CInt(Righe(0)("eli")))
+            Assert.Equal(0, Pagina().CTabella1.VistaGriglia.RowCount)
+
+            MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(V) V.Modulo.NomeTabella = "clienti" AndAlso V.Cestino = 1))
+            VoceMenuRiga("RIPRISTINA").PerformClick()
+            Assert.Equal(0, CInt(Righe(0)("eli")))
+            Assert.Equal(0, Pagina().CTabella1.VistaGriglia.RowCount)
+        Finally
+            MMain.NT.SuperU = False
+        End Try
+        MMain.FM.SelezioneVoceMenu(Voce)
+        VoceMenuRiga("ELIMINADEFINITIVAMENTE").PerformClick()
+        Assert.Equal(0, Righe.Count)
+        Assert.Equal(0, Pagina().CTabella1.VistaGriglia.RowCount)
+    End Sub
+
+    <Fact>
+    Public Sub DuplicaRigaApreUnaCopiaNonSalvata()
+        Dim Voce As FMain.CVoceMenu = Sezione()
+        Dim D As IDettaglio = NuovaScheda(Voce, "Luca")
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
+        MMain.FM.SelezioneVoceMenu(Voce)
+        VoceMenuRiga("DUPLICARIGA").PerformClick()
+        Dim Copia As IDettaglio = MMain.FormAttivi.Last.Controls(0)
+        Assert.Equal("", Copia.GGUID)
+        Assert.Equal("Luca", Copia.ElencoCampi("nome")(False))
+        Assert.Equal(42, CInt(Copia.ElencoCampi("eta")(False)))
+        Assert.Equal(1, Righe.Count)
+        Assert.True(Copia.Salva(E), E.MessaggioErrore)
+        Assert.Equal(2, Righe.Count)
+    End Sub
+End Class
