@@ -1,0 +1,124 @@
+Imports System.Reflection
+Imports Zenrerex
+
+''' <summary>Reports defined in Options › Reports (CEditorReport) and run from the reports page (CElencoReport); print-template editor (CElencoStampe, CEditorStampa, CEditorEtichetta, FSQLStampa).</summary>
+Public Class ReportTest
+    Private Errore As New CPocketSell.CErrore
+
+    ''' <summary>A table with the given fields, as the table editor makes it.</summary>
+    Private Sub NuovaTabella(S As CSistema, Nome As String, ParamArray Campi() As Object)
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        Assert.True(MMain.DB.CreaCategorie(S, Errore) AndAlso MMain.DB.CaricaCategorieUtenti(S, Errore), Errore.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella(Nome, S, Errore, False), Errore.MessaggioErrore)
+        For i = 0 To Campi.Length - 1 Step 2
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CType(Campi(i + 1), CDati.TipoCampo), Nome, CStr(Campi(i)), CStr(Campi(i))), S, Errore, False, False, False), Errore.MessaggioErrore)
+        Next
+        MMain.DB.CaricaTabelleBase(S, Errore)
+    End Sub
+
+    ''' <summary>A card saved as the record card saves it; returns its gguid.</summary>
+    Private Function NuovaRiga(S As CSistema, Tabella As String, ParamArray Valori() As Object) As String
+        Dim D As New CDettaglioMobile With {.NomeTabella = Tabella, .GGUID = ""}
+        For i = 0 To Valori.Length - 1 Step 2
+            D.ElencoCampi(Valori(i))(False) = Valori(i + 1)
+        Next
+        Assert.True(MMain.DB.SalvaDettaglio(S, D, Errore), Errore.MessaggioErrore)
+        Return D.ElencoCampi("gguid")(False)
+    End Function
+
+    Private Sub Premi(Oggetto As Object, Metodo As String, ParamArray Argomenti() As Object)
+        Oggetto.GetType.GetMethod(Metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Oggetto, Argomenti)
+    End Sub
+
+    ''' <summary>Options › Reports: AGGIUNGI, the type chosen in the grid, the settings given, Salva.</summary>
+    Private Function DefinisciReport(Nome As String, Tipo As CDati.TipoReport, Corpo As String) As CEditorReport
+        Dim ED As New CEditorReport
+        Assert.True(ED.CaricaReport(Errore), Errore.MessaggioErrore)
+        Premi(ED, "CTabella1_EventoBottonePremuto", Nothing, Nothing, "AGGIUNGI")
+        Dim R = ED.CTabella1.TabellaDati.Rows(ED.CTabella1.TabellaDati.Rows.Count - 1)
+        R("reportname") = Nome
+        R("treport") = MMain.DB.TipiReport.First(Function(T) T(1) = Tipo)(0)
+        R("ttipo_client") = MMain.DB.GeneraStringaCategorieClient(1)
+        R("tvisualizzabile") = MMain.DB.GeneraStringaCategorieUtenti(MMain.NT.Sistema, MMain.NT.Sistema.CategoriaUtente)
+        R("reportbody") = Corpo
+        Assert.True(ED.Salva(Errore), Errore.MessaggioErrore)
+        Return ED
+    End Function
+
+    ''' <summary>The reports page: the menu item clicked, the filters given, Execute pressed.</summary>
+    Private Function EseguiReport(Nome As String, Optional Da As Date? = Nothing, Optional A As Date? = Nothing) As CReportBase
+        Dim P As New CElencoReport
+        Assert.True(P.CaricaReport(Errore), Errore.MessaggioErrore)
+        Dim Voce = P.AccordionControl2.Elements.First(Function(V) V.Text = Nome)
+        Premi(P, "PremoVoceMenu", Voce, EventArgs.Empty)
+        Dim RB = P.XtraTabPage2.Controls.OfType(Of CReportBase).First
+        If Da.HasValue Then
+            RB.Valore("CHECKDATA") = True
+            RB.Valore("DADATA") = Da.Value
+            RB.Valore("ADATA") = A.Value
+        End If
+        P.SimpleButton2.PerformClick()
+        Return RB
+    End Function
+
+    ''' <summary>Report settings as the settings dialogs write them: every key present, the unused ones "".</summary>
+    Private Function Corpo(ParamArray Valori() As String) As String
+        Dim J As New Newtonsoft.Json.Linq.JObject
+        For Each K In {"TAB", "STAB", "CDATE", "FSQL", "CSEARCH", "CCHECK", "CSUBT"}.Concat(Enumerable.Range(1, 5).SelectMany(Function(N) {"CVAL", "CTEXT", "CNUM", "CGROUP"}.Select(Function(X) X & N)))
+            J(K) = ""
+        Next
+        For i = 0 To Valori.Length - 1 Step 2
+            J(Valori(i)) = Valori(i + 1)
+        Next
+        Return J.ToString(Newtonsoft.Json.Formatting.None)
+    End Function
+
+    Private Sub Vendite(S As CSistema)
+        NuovaTabella(S, "vendite", "data", CDati.TipoCampo.Data, "importo", CDati.TipoCampo.NumeroVirgola, "cliente", CDati.TipoCampo.Testo)
+        NuovaRiga(S, "vendite", "data", #3/1/2026#, "importo", 10.5, "cliente", "Rossi")
+        NuovaRiga(S, "vendite", "data", #3/1/2026#, "importo", 4.5, "cliente", "Rossi")
+        NuovaRiga(S, "vendite", "data", #3/31/2026 18:00#, "importo", 2, "cliente", "Bianchi")
+        NuovaRiga(S, "vendite", "data", #4/2/2026#, "importo", 100, "cliente", "Rossi")
+    End Sub
+
+    Private Function Colonna(T As DataTable, Nome As String) As Object()
+        Return T.Rows.Cast(Of DataRow).Select(Function(R) R(Nome)).ToArray
+    End Function
+
+    <Fact>
+    Public Sub ReportSommaValori()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        DefinisciReport("Incassi", CDati.TipoReport.SommaValori, Corpo("TAB", "vendite", "CDATE", "data", "CVAL1", "importo"))
+        Dim T = EseguiReport("Incassi", #3/1/2026#, #3/31/2026#).CTabella1.TabellaDati
+        Assert.Equal({15.0, 2.0}, Colonna(T, "so_importo").Select(Function(V) CDbl(V)))
+        Assert.Equal(3, EseguiReport("Incassi").CTabella1.TabellaDati.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ReportValoriTabella()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        DefinisciReport("Per cliente", CDati.TipoReport.ValoriTabella, Corpo("TAB", "vendite", "CDATE", "data", "CTEXT1", "cliente", "CNUM1", "importo", "CGROUP1", "COUNT", "FSQL", "importo<50"))
+        Dim T = EseguiReport("Per cliente").CTabella1.TabellaDati
+        Assert.Equal({"Rossi", "Bianchi"}, Colonna(T, "cliente"))
+        Assert.Equal({2, 1}, Colonna(T, "COUNT_importo").Select(Function(V) CInt(V)))
+        Assert.Equal(0, EseguiReport("Per cliente", #1/1/2025#, #1/31/2025#).CTabella1.TabellaDati.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ReportValoriSottoTabella()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        NuovaTabella(S, "righe", "articolo", CDati.TipoCampo.Testo, "qta", CDati.TipoCampo.NumeroIntero)
+        Dim G = MMain.NT.Sistema.Tabella("SELECT gguid FROM vendite ORDER BY importo").Rows.Cast(Of DataRow).Select(Function(R) R(0).ToString).ToArray
+        NuovaRiga(S, "righe", "gguidp", G(1), "articolo", "Viti", "qta", 3)
+        NuovaRiga(S, "righe", "gguidp", G(2), "articolo", "Viti", "qta", 4)
+        NuovaRiga(S, "righe", "gguidp", G(3), "articolo", "Dadi", "qta", 9)
+        NuovaRiga(S, "righe", "gguidp", "", "articolo", "Chiodi", "qta", 1)
+        DefinisciReport("Articoli", CDati.TipoReport.ValoriSottoTabella, Corpo("TAB", "vendite", "STAB", "righe", "CDATE", "data", "CTEXT1", "articolo", "CNUM1", "qta", "CGROUP1", "SUM"))
+        Dim T = EseguiReport("Articoli", #3/1/2026#, #3/31/2026#).CTabella1.TabellaDati
+        Assert.Equal({"Viti"}, Colonna(T, "articolo"))
+        Assert.Equal({7.0}, Colonna(T, "SUM_qta").Select(Function(V) CDbl(V)))
+    End Sub
+End Class
