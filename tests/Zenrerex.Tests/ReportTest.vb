@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Windows.Forms
 Imports Zenrerex
 
 ''' <summary>Reports defined in Options › Reports (CEditorReport) and run from the reports page (CElencoReport); print-template editor (CElencoStampe, CEditorStampa, CEditorEtichetta, FSQLStampa).</summary>
@@ -120,5 +121,64 @@ Public Class ReportTest
         Dim T = EseguiReport("Articoli", #3/1/2026#, #3/31/2026#).CTabella1.TabellaDati
         Assert.Equal({"Viti"}, Colonna(T, "articolo"))
         Assert.Equal({7.0}, Colonna(T, "SUM_qta").Select(Function(V) CDbl(V)))
+    End Sub
+    ''' <summary>Answers the next file dialog as the user does: the name typed in its name box, then Save.</summary>
+    Private Sub RispondiDialogo(Nome As String)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(X) X.Modal AndAlso X.AcceptButton IsNot Nothing)
+                               If F Is Nothing Then Return
+                               T.Stop()
+                               F.ActiveControl.Text = Nome
+                               F.AcceptButton.PerformClick()
+                           End Sub
+        T.Start()
+    End Sub
+
+    <Fact>
+    Public Sub ReportEsportatoComePacchetto()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        Dim ED = DefinisciReport("Incassi", CDati.TipoReport.SommaValori, Corpo("TAB", "vendite", "CDATE", "data", "CVAL1", "importo"))
+        Dim Nome = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".txt")
+        RispondiDialogo(Nome)
+        Premi(ED, "CTabella1_EventoBottonePremuto", Nothing, Nothing, "ESPORTAREPORT")
+        Dim P = Newtonsoft.Json.Linq.JObject.Parse(File.ReadAllText(Nome))
+        Dim R = Newtonsoft.Json.Linq.JObject.Parse(P("sync_box")(0)("cvalues").ToString)
+        Assert.Equal({"so_reports", "Incassi", "3"}, {P("sync_box")(0)("tablename").ToString, R("reportname").ToString, R("reporttype").ToString})
+    End Sub
+
+    <Fact>
+    Public Sub ReportEliminato()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        Dim ED = DefinisciReport("Incassi", CDati.TipoReport.SommaValori, Corpo("TAB", "vendite", "CDATE", "data", "CVAL1", "importo"))
+        ED.CTabella1.VistaGriglia.FocusedRowHandle = 0
+        Premi(ED, "CTabella1_EventoBottonePremuto", Nothing, Nothing, "ELIMINA")
+        Assert.True(ED.Salva(Errore), Errore.MessaggioErrore)
+        Assert.Equal(0, S.Tabella("SELECT * FROM so_reports").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ReportScriptConAzione()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        Dim Corpo = New Dictionary(Of String, Object) From {{"NAME", "Clienti"}, {"REP3", ""},
+            {"REP1", "filtertable.addtextrow('N', 'Nome') reporttable.addtextcolumn('nome', 'Nome', 100, true)"},
+            {"REP2", "reporttable.clearrows() local r = reporttable.adddatarow() r.setvalue('nome', filtertable.getvalue('N'))"},
+            {"ACTIONS", {New Dictionary(Of String, String) From {{"NAME", "Svuota"}, {"REP", "reporttable.clearrows()"}}}}}
+        DefinisciReport("Clienti", CDati.TipoReport.Script, Newtonsoft.Json.JsonConvert.SerializeObject(New Dictionary(Of String, String) From {{"BODY", MMain.NT.CRIPTA(Newtonsoft.Json.JsonConvert.SerializeObject(Corpo), "")}}))
+        Dim P As New CElencoReport
+        Assert.True(P.CaricaReport(Errore), Errore.MessaggioErrore)
+        Premi(P, "PremoVoceMenu", P.AccordionControl2.Elements.First(Function(V) V.Text = "Clienti"), EventArgs.Empty)
+        Dim RS = P.XtraTabPage2.Controls.OfType(Of CReportScript).First
+        RS.VGridControl1.Rows.OfType(Of DevExpress.XtraVerticalGrid.Rows.EditorRow).First.Properties.Value = "Rossi"
+        P.SimpleButton2.PerformClick()
+        Dim T As DataTable = RS.Griglia.DataSource
+        Assert.Equal({"Rossi"}, Colonna(T, "nome"))
+        P.SimpleButton1.PerformClick()
+        Dim Azione = MMain.FM.BottoniMenuPop.First(Function(B) B.Caption = "Svuota")
+        RS.PremoBottonePOP(Azione, New DevExpress.XtraBars.ItemClickEventArgs(Azione))
+        Assert.Equal(0, T.Rows.Count)
     End Sub
 End Class
