@@ -313,7 +313,7 @@ Partial Friend Class CPocketSell
 	Public Function ScalaImmagine(ByVal ImmagineIniziale As System.Drawing.Image, ByVal Altezza As Integer, ByVal Larghezza As Integer, Optional ByVal SfondoBianco As Boolean = False) As Bitmap
 		Dim immagineScalata As New Bitmap(ImmagineIniziale)
 
-		Return ScalaImmagine(immagineScalata, Larghezza, Altezza, SfondoBianco)
+		Return AdattaImmagine(immagineScalata, Larghezza, Altezza, SfondoBianco)
 	End Function
 
 

@@ -181,4 +181,44 @@ Public Class ReportTest
         RS.PremoBottonePOP(Azione, New DevExpress.XtraBars.ItemClickEventArgs(Azione))
         Assert.Equal(0, T.Rows.Count)
     End Sub
+    ''' <summary>Answers the next modal window of type F with what the user does in it.</summary>
+    Private Sub Rispondi(Of F As Form)(Azione As Action(Of F))
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim Finestra = Application.OpenForms.OfType(Of F).LastOrDefault(Function(X) X.Modal AndAlso X.Visible)
+                               If Finestra Is Nothing Then Return
+                               T.Stop()
+                               Azione(Finestra)
+                           End Sub
+        T.Start()
+    End Sub
+
+    <Fact>
+    Public Sub CodiceBarreNelModello()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "clienti", "ragione", CDati.TipoCampo.Testo)
+        Dim G = NuovaRiga(S, "clienti", "ragione", "ROSSI01")
+        Dim EL As New CElencoStampe
+        Dim ED As New CEditorStampa With {.GGUID = "", .ElencoStampe = EL, .NomeTabellaPadre = "clienti", .NomeStampa = "Etichetta", .PaginaTAB = EL.ContenitoreTAB.TabPages.Add}
+        ED.StringheSQL.Add(New Dictionary(Of String, Object) From {{"id", 1}, {"tablename", "clienti"}, {"copy", 1}, {"stringasql", "SELECT * FROM clienti WHERE gguid='[gguid]'"}})
+        ED.PaginaTAB.Controls.Add(ED)
+        EL.ContenitoreTAB.SelectedTabPage = ED.PaginaTAB
+        Dim Testo = ED.Blocchi.First(Function(B) B.TipoBlocco = CEditorStampa.TipoBlocco.Dettagli).Testo
+        Rispondi(Of FCodiceBarre)(Sub(F)
+                                      F.row.Properties.Value = DevExpress.XtraPrinting.BarCode.Native.BarCodeSymbology.Code128 - 1
+                                      F.row11.Properties.Value = 1 : F.row12.Properties.Value = "clienti" : F.row13.Properties.Value = "ragione"
+                                      F.SimpleButton4.PerformClick()
+                                  End Sub)
+        Dim Voce = MMain.FM.AggiungiVocePopMenu("", {"INSBARCODE", Testo, Nothing}, Nothing, False)
+        EL.PremoBottonePOP(Voce, New DevExpress.XtraBars.ItemClickEventArgs(Voce))
+        Assert.Contains("""NC"":""ragione""", Testo.Images(0).Name)
+        Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
+        Dim D As New CDettaglioMobile With {.NomeTabella = "clienti", .GGUID = G}
+        D.ElencoCampi("gguid")(False) = G
+        Dim TX = (New CStampa).Stampa(S, ED.GGUID, D, New Dictionary(Of String, Object), False, Errore, True)
+        Assert.True(TX IsNot Nothing, Errore.MessaggioErrore)
+        Dim Img = TX.Images.Cast(Of TXTextControl.Image).Single
+        Assert.DoesNotContain("BARCODE", Img.Name)
+        Assert.True(Img.Size.Width > 0)
+    End Sub
 End Class
