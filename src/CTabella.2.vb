@@ -395,7 +395,7 @@ Partial Class CTabella
         End Get
 
         Set(value As Dictionary(Of String, Object))
-            _ChiaviEspressioni = value
+            _ChiaviEspressioni = If(value, New Dictionary(Of String, Object))
         End Set
     End Property
 

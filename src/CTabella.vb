@@ -84,7 +84,7 @@ Partial Friend Class CTabella
     Private _Editabile As Boolean
 
     Private _TabellaDati As DataTable
-    Private _ChiaviEspressioni As Dictionary(Of String, Object)
+    Private _ChiaviEspressioni As New Dictionary(Of String, Object)
     Private _ChiaviTrigger As Dictionary(Of String, Object)
 
     Private HotTrackRowValue As Integer
@@ -138,7 +138,7 @@ Partial Friend Class CTabella
     Public ListaColoriRiga As Dictionary(Of String, Color)
     Public NomeCampoColoriRiga As String
     Public GGUIDListaColori As String
-    Public CampiStati As Dictionary(Of String, CDati.CCampoControllo)
+    Public CampiStati As New Dictionary(Of String, CDati.CCampoControllo)
     Public ModificatoriValori As JArray
     Public Commenti As JArray
     Public ListaModificatori As Dictionary(Of String, String)
