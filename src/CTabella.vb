@@ -75,11 +75,11 @@ Partial Friend Class CTabella
     Public ValoreARC As Integer
     Public ValoreELI As Integer
 
-    Public Espressioni As List(Of JObject)
+    Public Espressioni As New List(Of JObject)
 
-    Public TriggerLettura As List(Of JObject)
+    Public TriggerLettura As New List(Of JObject)
 
-    Public TriggerScrittura As List(Of JObject)
+    Public TriggerScrittura As New List(Of JObject)
 
     Private _Editabile As Boolean
 
@@ -116,7 +116,7 @@ Partial Friend Class CTabella
     Public Event RigaEliminata As RigaEliminataEventHandler
     Public Event ControlloRigaEliminata As ControlloRigaEliminataEventHandler
     Public Event RigaEliminataDefinitivamente As RigaEliminataDefinitivamenteEventHandler
-    Public RigheEliminate As List(Of DataRow)
+    Public RigheEliminate As New List(Of DataRow)
     Public Event PreEliminazioneRigheELI As PreEliminazioneRigheELIEventHandler
     Public Event PreEliminazioneRigheDefinitivamente As PreEliminazioneRigheDefinitivamenteEventHandler
     Public Event PremutoGuida As PremutoGuidaEventHandler
@@ -132,7 +132,7 @@ Partial Friend Class CTabella
 
 #End Region
     Public BloccaRicalcoloSottoTabelle As Boolean
-    Public ElencoCampi As Dictionary(Of String, CDati.CCampoControllo)
+    Public ElencoCampi As New Dictionary(Of String, CDati.CCampoControllo)
     Public _NomeTabella As String
     Private _TabellaDB As CDati.CTabellaDB
     Public ListaColoriRiga As Dictionary(Of String, Color)
@@ -141,21 +141,21 @@ Partial Friend Class CTabella
     Public CampiStati As New Dictionary(Of String, CDati.CCampoControllo)
     Public ModificatoriValori As JArray
     Public Commenti As JArray
-    Public ListaModificatori As Dictionary(Of String, String)
-    Public ChiaviModificatori As List(Of String)
-    Public CampiNONDuplicabili As List(Of String)
+    Public ListaModificatori As New Dictionary(Of String, String)
+    Public ChiaviModificatori As New List(Of String)
+    Public CampiNONDuplicabili As New List(Of String)
     Public DisattivaOrdinamentoColonne As Boolean
-    Public ElencoCampiDaTradurre As Dictionary(Of String, Dictionary(Of String, CDati.CValoriElenco))
-    Public TerminiTradottiListaCheck As Dictionary(Of String, String)
-    Private ColonneFormattate As List(Of String)
+    Public ElencoCampiDaTradurre As New Dictionary(Of String, Dictionary(Of String, CDati.CValoriElenco))
+    Public TerminiTradottiListaCheck As New Dictionary(Of String, String)
+    Private ColonneFormattate As New List(Of String)
     Private _ColoreBordo As Color
-    Private CampiChiaviEspressioni As List(Of String)
-    Public SottoTabelleLocali As Dictionary(Of String, CBOXSottoTabella)
-    Public BoxDataLocali As Dictionary(Of String, CBoxData)
-    Public BoxAlberoLocali As Dictionary(Of String, CBoxAlbero)
-    Public Obbligatori As List(Of String)
-    Public Contatori As List(Of String)
-    Public ListaUtenti As List(Of String)
+    Private CampiChiaviEspressioni As New List(Of String)
+    Public SottoTabelleLocali As New Dictionary(Of String, CBOXSottoTabella)
+    Public BoxDataLocali As New Dictionary(Of String, CBoxData)
+    Public BoxAlberoLocali As New Dictionary(Of String, CBoxAlbero)
+    Public Obbligatori As New List(Of String)
+    Public Contatori As New List(Of String)
+    Public ListaUtenti As New List(Of String)
     Public DatiModificati As Boolean
     Public Event RiordinateColonne As RiordinateColonneEventHandler
     Private BloccaRiordinoColonne As Boolean
