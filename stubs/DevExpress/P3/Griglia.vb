@@ -883,7 +883,11 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
         Public Sub EndDataUpdate()
             _Blocco = Math.Max(0, _Blocco - 1)
-            If _Blocco = 0 Then Collega()
+            If _Blocco > 0 Then Return
+            Collega()
+            ' A focus moved while the update held events back (e.g. the first row added) is reported now.
+            Dim ora = FocusedRowHandle, prima = _UltimoFocus
+            If Tabella IsNot Nothing AndAlso ora <> prima Then _UltimoFocus = ora : RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(prima, ora))
         End Sub
 
         ''' <summary>Filters the rows to those where a visible column contains testo ("" shows all).</summary>

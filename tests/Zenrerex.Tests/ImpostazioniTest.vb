@@ -1,0 +1,102 @@
+Imports System.Windows.Forms
+Imports Zenrerex
+
+''' <summary>Options pages (users, counters, lists) and reminders, through the editors' own calls.</summary>
+Public Class ImpostazioniTest
+    Private E As New CPocketSell.CErrore
+
+    ''' <summary>A new database with its user categories, as the first-run wizard makes it, and a main window.</summary>
+    Private Function Sistema() As CSistema
+        Dim S = Ambiente.NuovoSistema()
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Return S
+    End Function
+
+    ''' <summary>The editor shown in a window, as the Options page shows it.</summary>
+    Private Function Mostra(Editor As Control) As Control
+        Dim F As New Form With {.Width = 900, .Height = 600}
+        Editor.Dock = DockStyle.Fill : F.Controls.Add(Editor) : F.Show() : Application.DoEvents()
+        Return Editor
+    End Function
+
+    ''' <summary>The Users page's "add" button, the new-user dialog filled in and confirmed, then Save.</summary>
+    Private Sub AggiungiUtente(Nome As String, Password As String, Categoria As String)
+        Dim U As CEditorUtenti = Mostra(New CEditorUtenti)
+        Assert.True(U.CaricaUtenti(E), E.MessaggioErrore)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim G = Application.OpenForms.OfType(Of FSceltaSuVGriglia).FirstOrDefault()
+                               If G Is Nothing Then Return
+                               T.Stop()
+                               For Each V In {({"NOME", Nome}), ({"P1", Password}), ({"P2", Password}), ({"P3", Categoria}), ({"NOME2", Nome & " Rossi"}), ({"INIZIALI", "XY"})}
+                                   G.Valore(V(0)) = V(1)
+                               Next
+                               G.BeginInvoke(Sub() G.PremutoInvio())
+                           End Sub
+        T.Start()
+        GetType(CEditorUtenti).GetMethod("CTabella1_EventoBottonePremuto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(U, {Nothing, Nothing, "AGGIUNGI"})
+        Assert.True(U.Salva(E), E.MessaggioErrore)
+    End Sub
+
+    <Fact>
+    Public Sub UtenteLocaleAccedeConLaSuaPassword()
+        Dim S = Sistema()
+        AggiungiUtente("mario", "segreta", "(default user)")
+        Dim S2 As New CSistema With {.NomeSistema = S.NomeSistema, .StringaDataBase = S.StringaDataBase, .PercorsoDataBase = S.PercorsoDataBase}
+        Assert.False(S2.ApriSistema("mario", "sbagliata", E))
+        Assert.True(S2.ApriSistema("mario", "segreta", E), E.MessaggioErrore)
+        Assert.False(S2.OpzioniAdmin)
+        Assert.Equal(2.0, CDbl(S2.CategoriaUtente))
+        S2.CN.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ContatoreNumeraIlNuovoRecord()
+        Dim S = Sistema()
+        Dim C As CEditorContatori = Mostra(New CEditorContatori)
+        Assert.True(C.CaricaContatori(E), E.MessaggioErrore)
+        Dim R = C.CTabella6.AggiungiRiga(True)
+        R("counterlabel") = "fatture" : R("countervalue") = 6 : R("countermask") = "FT-****/A"
+        Assert.True(C.Salva(E), E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella("fatture", S, E), E.MessaggioErrore)
+        Dim Campo As New CDati.CCampo With {.NomeCampo = "numero", .NomeTabella = "fatture", .EtichettaCampo = "numero", .TipoCampo = CDati.TipoCampo.ContatoreGlobale, .VisualizzaColonna = True}
+        Campo.Parametri.Add("gcounter", S.Tabella("SELECT gguid FROM so_counters").Rows(0)(0))
+        Assert.True(MMain.DB.SalvaCampo(Campo, S, E, False) AndAlso MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("fatture", "", E)
+        Assert.True(MMain.FM.AggiungiDettaglioMobile(D, E) AndAlso D.Salva(E), E.MessaggioErrore)
+        Assert.Equal("FT-0007/A", S.Tabella("SELECT numero FROM fatture").Rows(0)(0))
+        Assert.Equal(7, CInt(S.Tabella("SELECT countervalue FROM so_counters").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub ValoriDellElencoOffertiDalCampo()
+        Dim S = Sistema()
+        Dim L As CEditorElenchi = Mostra(New CEditorElenchi With {.PrimoCaricamento = True})
+        Assert.True(L.CaricaElenchi(E), E.MessaggioErrore)
+        L.CTabella4.AggiungiRiga(True)("listname") = "colori"
+        For Each V In {"rosso", "verde"}
+            Dim R = L.CTabella5.AggiungiRiga(True) : R("valore") = V : R("colore") = -1
+        Next
+        Assert.True(L.Salva(E), E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella("auto", S, E), E.MessaggioErrore)
+        Dim Campo As New CDati.CCampo With {.NomeCampo = "colore", .NomeTabella = "auto", .EtichettaCampo = "colore", .TipoCampo = CDati.TipoCampo.Elenco}
+        Campo.Parametri.Add("glist", S.Tabella("SELECT gguid FROM so_lists").Rows(0)(0))
+        Assert.True(MMain.DB.SalvaCampo(Campo, S, E, False), E.MessaggioErrore)
+        Dim CE As New CElenco With {.Campo = MMain.DB.CreaCCampoControllo(MMain.DB.CreaCTabellaDB(S, "auto").Campi("colore"))}
+        Assert.Equal({"rosso", "verde"}, CE.TextEdit1.Properties.Items.Cast(Of Object).Select(Function(I) I.ToString))
+    End Sub
+
+    <Fact>
+    Public Sub PromemoriaSalvatoCompareNellePromemoria()
+        Sistema()
+        Dim F As New FPromemoria : F.Show() : Application.DoEvents()
+        F.row1.Properties.Value = Now.AddDays(2) : F.row2.Properties.Value = Now.AddDays(2)
+        F.row3.Properties.Value = "Chiamare" : F.row4.Properties.Value = "il cliente"
+        F.SimpleButton4.PerformClick()
+        Assert.True(F.PromemoriaCorretto, MMain.FM.NavButton2.Caption)
+        Assert.True(MMain.DB.SalvaNotifica(MMain.NT.Sistema, F.Notifica, E), E.MessaggioErrore)
+        Assert.True(MMain.FM.CNotifiche1.Aggiorna(E), E.MessaggioErrore)
+        Assert.Contains(MMain.FM.CNotifiche1.Elenco.Items.Cast(Of String), Function(I) I.Contains("Chiamare"))
+    End Sub
+End Class
