@@ -69,7 +69,7 @@ Partial Friend Class CTabella
 
     Private _AltezzaControllo As Integer
 
-    Public ElencoTEMPFile As Dictionary(Of String, CDati.CTEMPFile)
+    Public ElencoTEMPFile As New Dictionary(Of String, CDati.CTEMPFile)
 
     Public CopiaTabella As DataTable
     Public ValoreARC As Integer
@@ -84,7 +84,7 @@ Partial Friend Class CTabella
     Private _Editabile As Boolean
 
     Private _TabellaDati As DataTable
-    Private _ChiaviEspressioni As Dictionary(Of String, Object)
+    Private _ChiaviEspressioni As New Dictionary(Of String, Object)
     Private _ChiaviTrigger As Dictionary(Of String, Object)
 
     Private HotTrackRowValue As Integer
