@@ -171,3 +171,38 @@ Partial Public Class DisegnoSchedaTest
         End Using
     End Sub
 End Class
+Partial Public Class DisegnoSchedaTest
+    ' 3.14/3.27: a mobile schema of one table copied to another (DUPCARDMOBILE of the Tables tab, the same call the
+    ' diagram makes), then reopened (EDITASCHEDAMOBILE) and deleted: the copy stays, the card goes back to so_fields.
+    <Fact>
+    Public Sub SchedaMobileDuplicataEliminata()
+        Dim S As CSistema = Tabella("ordini", "nota")
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("ordini2", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "ordini2", "nota", "nota"), S, E, False, False, False), E.MessaggioErrore)
+        Dim D As New CEDettaglioMobile With {.Visualizzazione = CEDettaglioMobile.TipoVisualizzazione.Windows, .GGUIDSchemaMobile = "", .NomeSchemaMobile = "", .Permesso = 1}
+        D.NomeTabella = "ordini"
+        Rispondi("Extra")
+        Voce(AddressOf D.PremoBottonePOP, "PALTRO", D.ElencoCampi("nota"))
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim G As String = D.GGUIDSchemaMobile
+
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.ApriOpzioni()
+        Dim Editor As CEditorTabelle = MMain.FM.PaginaOpzioni.CEditorTabelle1
+        Scegli("tablename", "ordini")
+        Voce(AddressOf Editor.PremoBottonePOP, "DUPCARDMOBILE", S.Tabella("SELECT * FROM so_tables WHERE tablename='ordini2'").Rows(0))
+        Dim Copia As DataRow = S.Tabella("SELECT * FROM so_schemesmo WHERE tablename='ordini2'").Rows.Cast(Of DataRow).Single()
+        Assert.Equal(S.Tabella("SELECT schemetable FROM so_schemesmo WHERE gguid='" & G & "'").Rows(0)(0), Copia("schemetable"))
+
+        Dim Scheda As CDettaglioMobile = MMain.FM.AggiungiDettaglioMobile("ordini", "", E)
+        Assert.Equal("Extra", Scheda.ElencoCampi("nota").Controllo.PaginaTab.Text)
+        Voce(AddressOf Editor.PremoBottonePOP, "EDITASCHEDAMOBILE", S.Tabella("SELECT * FROM so_tables WHERE tablename='ordini'").Rows(0), CEDettaglioMobile.TipoVisualizzazione.Windows, G, "", 1)
+        D = CType(MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0), CEDettaglioMobile)
+        Voce(AddressOf D.PremoBottonePOP, "ELIMINASCHEMA")
+        Assert.Equal(0, S.Tabella("SELECT * FROM so_schemesmo WHERE gguid='" & G & "'").Rows.Count)
+        Scheda = MMain.FM.AggiungiDettaglioMobile("ordini", "", E)
+        Assert.Same(Scheda.TABPrincipale, Scheda.ElencoCampi("nota").Controllo.PaginaTab)
+    End Sub
+End Class
