@@ -7,11 +7,11 @@ Partial Public Class DisegnoSchedaTest
     Private Shared Function Tabella(Nome As String, ParamArray Campi As String()) As CSistema
         Dim S As CSistema = Ambiente.NuovoSistema()
         Dim E As New CPocketSell.CErrore
+        MMain.FM = New FMain
         Assert.True(MMain.DB.CreaTabella(Nome, S, E), E.MessaggioErrore)
         For Each C In Campi
             Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, Nome, C, C), S, E, False, False, False), E.MessaggioErrore)
         Next
-        MMain.FM = New FMain
         Return S
     End Function
 
