@@ -81,7 +81,7 @@ Partial Friend Class CDati
                     End If
 
                     If CTabella.Parametri.ContainsKey("rdev") Then
-                        CTabella.RecordDerivativi = NT.CONVBO(CTabella.Parametri("rdev"))
+                        CTabella.RecordDerivativi = NT.CONVBO(CInt(CTabella.Parametri("rdev")))
                     Else
                         CTabella.RecordDerivativi = False
                     End If

@@ -1,0 +1,165 @@
+Imports System.Reflection
+Imports Zenrerex
+
+''' <summary>Table parameters (read/write triggers), program and database settings, mail templates, SQL console, options by role, free-version quota.</summary>
+Public Class ParametriTest
+    Private E As New CPocketSell.CErrore
+
+    ''' <summary>Tables "clienti" (codice, nome) and "anagrafe" (codice, nome) as the table and field editors make them.</summary>
+    Private Function Sistema() As CSistema
+        Dim S = Ambiente.NuovoSistema()
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        MMain.NT.SuperU = False
+        For Each T In {"clienti", "anagrafe"}
+            Assert.True(MMain.DB.CreaTabella(T, S, E, False), E.MessaggioErrore)
+            For Each C In {"codice", "nome"}
+                Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = C, .TipoCampo = CDati.TipoCampo.Testo, .NomeTabella = T, .EtichettaCampo = C, .EtichettaCampo2 = C, .Larghezza = 1, .Visualizzabile = 1, .Editabile = 1}, S, E, True, False, False), E.MessaggioErrore)
+            Next
+        Next
+        Assert.True(S.EseguiSQL("INSERT INTO anagrafe (gguid,ind,eli,codice,nome) VALUES ('a1',1,0,'A1','Rossi Spa')", E, "T", False), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Return S
+    End Function
+
+    ''' <summary>Options › Tables › PARAMETRI on the table: FTabella edited by Modifica, OK, then the tables editor saves.</summary>
+    Private Sub ParametriTabella(Nome As String, Modifica As Action(Of FTabella))
+        Dim ED As New CEditorTabelle
+        Assert.True(ED.CaricaTabelle(E), E.MessaggioErrore)
+        Dim R = CType(ED.CTabella2.Griglia.DataSource, DataTable).Rows.Cast(Of DataRow).Single(Function(x) x("tablename") = Nome)
+        Dim F As New FTabella With {.DaEditor = False, .RigaTabella = R}
+        F.Show()
+        Modifica(F)
+        F.SimpleButton4.PerformClick()
+        Assert.Contains("trigger", CStr(R("param")))
+        Assert.True(ED.Salva(E), E.MessaggioErrore)
+        Assert.Contains("trigger", CStr(MMain.NT.Sistema.Tabella("SELECT param FROM so_tables WHERE tablename='" & Nome & "'").Rows(0)(0)))
+        Assert.True(MMain.DB.CaricaTabelleBase(MMain.NT.Sistema, E), E.MessaggioErrore)
+    End Sub
+
+    Private Function NuovaScheda(Tabella As String) As CDettaglioMobile
+        Return New CDettaglioMobile With {.NomeTabella = Tabella, .GGUID = ""}
+    End Function
+
+    <Fact>
+    Public Sub TriggerLetturaRiempieIlCampo()
+        Dim S = Sistema()
+        ParametriTabella("clienti", Sub(F) F.TriggerLettura.Add(New Dictionary(Of String, Object) From {
+            {"key", "[codice]"}, {"sql", "SELECT nome FROM anagrafe WHERE codice='[codice]'"},
+            {"ABBI", New List(Of Object) From {New Dictionary(Of String, Object) From {{"FROM", "[nome]"}, {"TO", "[nome]"}}}}, {"cond", New List(Of Object)}}))
+        Dim D = NuovaScheda("clienti")
+        Assert.Single(D.TriggerLettura)
+        D.ElencoCampi("codice")(False) = "A1"
+        D.CambioValoreCampo(D.ElencoCampi("codice"))
+        Assert.Equal("Rossi Spa", D.ElencoCampi("nome")(False))
+    End Sub
+
+    <Fact>
+    Public Sub TriggerScritturaEsegueLaSuaSQLAlSalvataggio()
+        Dim S = Sistema()
+        ParametriTabella("clienti", Sub(F) F.TriggerScrittura.Add(New Dictionary(Of String, Object) From {
+            {"sql", "UPDATE anagrafe SET nome=[nome] WHERE codice=[codice]"},
+            {"cond", New List(Of Object) From {New Dictionary(Of String, Object) From {{"C", "[codice]"}, {"CO", 1}, {"V1", "A1"}}}}}))
+        Dim D = NuovaScheda("clienti")
+        D.ElencoCampi("codice")(False) = "B2" : D.ElencoCampi("nome")(False) = "Bianchi"
+        Assert.True(MMain.DB.SalvaDettaglio(S, D, E), E.MessaggioErrore)
+        Assert.Equal("Rossi Spa", S.Tabella("SELECT nome FROM anagrafe WHERE codice='A1'").Rows(0)("nome"))
+        D = NuovaScheda("clienti")
+        D.ElencoCampi("codice")(False) = "A1" : D.ElencoCampi("nome")(False) = "Verdi Srl"
+        Assert.True(MMain.DB.SalvaDettaglio(S, D, E), E.MessaggioErrore)
+        Assert.Equal("Verdi Srl", S.Tabella("SELECT nome FROM anagrafe WHERE codice='A1'").Rows(0)("nome"))
+    End Sub
+
+    Private Function Opzioni() As COpzioni
+        Dim O As New COpzioni
+        Assert.True(O.CaricaOpzioni(E), E.MessaggioErrore)
+        O.ImpostaOpzioni()
+        Return O
+    End Function
+
+    <Fact>
+    Public Sub SettaggiSalvatiSiRileggonoAlCaricamento()
+        Dim S = Sistema()
+        Dim O = Opzioni()
+        O.ContenitoreTAB.SelectedTabPage = O.XtraTabPage20
+        With O.CEditorSettaggi1
+            .row26.Properties.Value = "proxy.locale"
+            .row27.Properties.Value = "8080"
+            .row28.Properties.Value = True
+        End With
+        O.SimpleButton4.PerformClick()
+        ' Next start: the settings database and the database's own settings are read again.
+        MMain.NT.Proxy = "" : S.SincronizzaSuSalva = False
+        Assert.NotNull(MMain.NT.CaricaSettaggiMCP(MMain.NT.CNMCP, E))
+        Assert.Equal("proxy.locale", MMain.NT.Proxy)
+        Assert.Equal("8080", CStr(MMain.NT.PortaProxy))
+        Assert.True(S.LeggiSettaggi(E), E.MessaggioErrore)
+        Assert.True(S.SincronizzaSuSalva)
+    End Sub
+
+    <Fact>
+    Public Sub TemplateMailRiempitoDalRecord()
+        Dim S = Sistema()
+        Dim D = NuovaScheda("clienti")
+        D.ElencoCampi("nome")(False) = "Rossi Spa"
+        Assert.True(MMain.DB.SalvaDettaglio(S, D, E), E.MessaggioErrore)
+        ' Options › Mail templates: a new template on clienti, opened in FEditorMail, the field "nome" put in its body, saved.
+        Dim ED As New CEditorMail
+        Assert.True(ED.CaricaMail(E), E.MessaggioErrore)
+        Dim R = MMain.DB.AggiungiRigaVuota(S, CType(ED.CTabella1.Griglia.DataSource, DataTable), E)
+        R("mailname") = "Benvenuto" : R("tablename") = "clienti" : R("NN") = True : R("mailwindows") = "{}" : R("mailmobile") = "{}" : R("ind") = 1
+        Dim F As New FEditorMail With {.CEditor = ED, .Riga = R}
+        F.Show()
+        Assert.True(F.InserisciCampo(MMain.DB.CreaCCampo(S, "clienti", "nome"), E), E.MessaggioErrore)
+        F.SimpleButton2.PerformClick()
+        F.Close()
+        Dim M = S.Tabella("SELECT * FROM so_mails WHERE eli=0").Rows.Cast(Of DataRow).Single()
+        Dim Testi = MMain.NT.GeneraTemplateMail(D, {M("mailname"), M("gguid"), M("mailwindows")}, E)
+        Assert.Equal("", E.MessaggioErrore)
+        Assert.Contains("Rossi Spa", CStr(Testi(1)))
+        Assert.DoesNotContain("<<", CStr(Testi(1)))
+    End Sub
+
+    <Fact>
+    Public Sub ConsoleSQLRifiutaDeletePerUtenteNormale()
+        Dim S = Sistema()
+        Dim C As New CSQL
+        C.ButtonEdit1.Text = "DELETE FROM anagrafe"
+        ' The run button of the console (index 0), pressed as the mouse presses it.
+        GetType(DevExpress.XtraEditors.ButtonEdit).GetMethod("PremiBottone", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(C.ButtonEdit1, {C.ButtonEdit1.Properties.Buttons(0)})
+        Assert.Equal(1, S.Tabella("SELECT * FROM anagrafe").Rows.Count)
+        C.ButtonEdit1.Text = "SELECT * FROM anagrafe"
+        GetType(DevExpress.XtraEditors.ButtonEdit).GetMethod("PremiBottone", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(C.ButtonEdit1, {C.ButtonEdit1.Properties.Buttons(0)})
+        Assert.Equal(1, CType(C.Griglia.DataSource, DataTable).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub OpzioniAmministratoreNascosteAlNonAmministratore()
+        Dim S = Sistema()
+        Assert.True(S.EseguiSQL("UPDATE so_localusers SET optionsadmin=0", E, "T", False), E.MessaggioErrore)
+        Assert.True(S.RicaricaUtenteCorrente(E), E.MessaggioErrore)
+        Dim O = Opzioni()
+        Assert.False(O.XtraTabPage20.PageVisible)
+        Assert.False(O.XtraTabPage24.PageVisible)
+        Assert.True(O.XtraTabPage15.PageVisible)
+    End Sub
+
+    <Fact>
+    Public Sub QuotaGratuitaRifiutaIlRecordOltreIlLimite()
+        Dim S = Sistema()
+        Assert.False(S.VersioneStandard)
+        MMain.SaltaControlloGratis = False
+        S.LimitiDati("") = 1
+        ' FSpaziofinito is shown modally (near the limit and at the limit): closed as the user would.
+        Dim T As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of FSpaziofinito).FirstOrDefault?.Close()
+        T.Start()
+        Try
+            Assert.True(MMain.DB.SalvaDettaglio(S, NuovaScheda("anagrafe"), E), E.MessaggioErrore)
+            Assert.False(MMain.DB.SalvaDettaglio(S, NuovaScheda("anagrafe"), E))
+            Assert.Equal("E998", E.CodiceErrore)
+            Assert.Equal(2, S.Tabella("SELECT * FROM anagrafe").Rows.Count)
+        Finally
+            T.Stop()
+        End Try
+    End Sub
+End Class
