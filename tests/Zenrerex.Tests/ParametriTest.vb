@@ -148,7 +148,7 @@ Public Class ParametriTest
         Dim S = Sistema()
         Assert.False(S.VersioneStandard)
         MMain.SaltaControlloGratis = False
-        S.LimitiDati("") = 1
+        S.LimitiDati("general") = 1
         ' FSpaziofinito is shown modally (near the limit and at the limit): closed as the user would.
         Dim T As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler T.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of FSpaziofinito).FirstOrDefault?.Close()
@@ -161,5 +161,49 @@ Public Class ParametriTest
         Finally
             T.Stop()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub SpazioGratisPerGruppo()
+        Dim S = Sistema()
+        S.LimitiDati("general") = 3
+        Dim F As New FSpazio With {.Tipo = FSpazio.TipoLettura.Gratis}
+        Dim R = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).Single(Function(x) x("dati") = "general")
+        Assert.Equal(1.0F, R("usato"))
+        Assert.Equal("2", R("liberi"))
+        Assert.Equal(4, R("CC"))
+    End Sub
+
+    <Fact>
+    Public Sub TuoiDatiSalvatiNellaRigaInfo()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "ragione", .TipoCampo = CDati.TipoCampo.Testo, .NomeTabella = "info", .EtichettaCampo = "Ragione", .EtichettaCampo2 = "Ragione", .Larghezza = 1, .Visualizzabile = 1, .Editabile = 1}, S, E, True, False, False), E.MessaggioErrore)
+        MMain.DB.ElencoTabelleDB.Clear()
+        Dim O = Opzioni()
+        O.ContenitoreTAB.SelectedTabPage = O.XtraTabPage15
+        O.Info.ElencoCampi("ragione")(False) = "Rossi Spa"
+        O.SimpleButton4.PerformClick()
+        Assert.Equal("Rossi Spa", S.Tabella("SELECT ragione FROM info WHERE gguid='00000000-0000-1111-1111-000000000000'").Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub BackupAllaChiusura()
+        Dim S = Sistema()
+        Dim Cartella = Path.Combine(Path.GetTempPath, "bk-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Cartella)
+        ' Options › Settings: backup folder and "backup on close", saved; then the main window is closed.
+        Dim O = Opzioni()
+        O.ContenitoreTAB.SelectedTabPage = O.XtraTabPage20
+        O.CEditorSettaggi1.row23.Properties.Value = Cartella
+        O.CEditorSettaggi1.row24.Properties.Value = MMain.NT.TR("CLOSEPRBACKUP")
+        O.SimpleButton4.PerformClick()
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM = New FMain
+        MMain.FM.Show()
+        MMain.FM.Close()
+        Using Z = Ionic.Zip.ZipFile.Read(Path.Combine(Cartella, "bk_" & S.NomeSistema & ".zip"))
+            Assert.Contains(Z.Entries, Function(x) x.FileName = Path.GetFileName(S.PercorsoDataBase))
+        End Using
     End Sub
 End Class
