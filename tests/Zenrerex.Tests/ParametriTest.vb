@@ -119,17 +119,36 @@ Public Class ParametriTest
         Assert.DoesNotContain("<<", CStr(Testi(1)))
     End Sub
 
+    ' The run button of the console (index 0), pressed as the mouse presses it.
+    Private Shared Sub Esegui(C As CSQL)
+        GetType(DevExpress.XtraEditors.ButtonEdit).GetMethod("PremiBottone", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(C.ButtonEdit1, {C.ButtonEdit1.Properties.Buttons(0)})
+    End Sub
+
     <Fact>
     Public Sub ConsoleSQLRifiutaDeletePerUtenteNormale()
         Dim S = Sistema()
         Dim C As New CSQL
         C.ButtonEdit1.Text = "DELETE FROM anagrafe"
-        ' The run button of the console (index 0), pressed as the mouse presses it.
-        GetType(DevExpress.XtraEditors.ButtonEdit).GetMethod("PremiBottone", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(C.ButtonEdit1, {C.ButtonEdit1.Properties.Buttons(0)})
+        Esegui(C)
         Assert.Equal(1, S.Tabella("SELECT * FROM anagrafe").Rows.Count)
         C.ButtonEdit1.Text = "SELECT * FROM anagrafe"
-        GetType(DevExpress.XtraEditors.ButtonEdit).GetMethod("PremiBottone", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(C.ButtonEdit1, {C.ButtonEdit1.Properties.Buttons(0)})
+        Esegui(C)
         Assert.Equal(1, CType(C.Griglia.DataSource, DataTable).Rows.Count)
+        ' The super user may, after confirming.
+        MMain.NT.SuperU = True
+        Dim T As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = System.Windows.Forms.Application.OpenForms.OfType(Of FMessaggio).FirstOrDefault
+                               If F IsNot Nothing Then T.Stop() : F.Valore = FMessaggio.TipoMessaggio.Si : F.Close()
+                           End Sub
+        T.Start()
+        Try
+            C.ButtonEdit1.Text = "DELETE FROM anagrafe"
+            Esegui(C)
+            Assert.Equal(0, S.Tabella("SELECT * FROM anagrafe").Rows.Count)
+        Finally
+            T.Stop() : MMain.NT.SuperU = False
+        End Try
     End Sub
 
     <Fact>
