@@ -21,6 +21,8 @@ Friend Module Ambiente
         Assert.True(MMain.DB.CreaDataBaseBase(S, "admin", "admin", True, Errore), Errore.CodiceErrore & " " & Errore.MessaggioErrore)
         Assert.True(S.ApriSistema("admin", "admin", Errore), Errore.CodiceErrore & " " & Errore.MessaggioErrore)
         MMain.NT.Sistema = S
+        ' A main window left by an earlier test shows another database.
+        MMain.FM = Nothing
         Return S
     End Function
 End Module
