@@ -242,6 +242,14 @@ Namespace DevExpress.XtraEditors
         Inherits CheckBox
         Public ReadOnly Property Properties As New RepositoryItemCheckEdit
         Public Event EditValueChanged As EventHandler
+        Public Property BorderStyle As Controls.BorderStyles
+            Get
+                Return Properties.BorderStyle
+            End Get
+            Set(value As Controls.BorderStyles)
+                Properties.BorderStyle = value
+            End Set
+        End Property
 
         Public Sub New()
             Properties.OwnerEdit = Me

@@ -66,9 +66,18 @@ Namespace DevExpress.XtraEditors
 
         ''' <summary>The inner control that takes the typing.</summary>
         Protected Overridable Function CreaCasella() As Control
-            Return New TextBox With {.BorderStyle = BorderStyle.FixedSingle}
+            Return New TextBox With {.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle}
         End Function
 
+        ''' <summary>The border of Properties (set late-bound on any field editor).</summary>
+        Public Property BorderStyle As BorderStyles
+            Get
+                Return _Prop.BorderStyle
+            End Get
+            Set(value As BorderStyles)
+                _Prop.BorderStyle = value
+            End Set
+        End Property
         Public ReadOnly Property Properties As RepositoryItemTextEdit
             Get
                 Return _Prop
@@ -211,7 +220,7 @@ Namespace DevExpress.XtraEditors
                     .MaxLength = If(_Prop.MaxLength > 0, _Prop.MaxLength, 32767)
                     .PasswordChar = If(_Prop.UseSystemPasswordChar, "*"c, _Prop.PasswordChar)
                     .ReadOnly = TestoBloccato()
-                    .BorderStyle = If(_Prop.BorderStyle = BorderStyles.NoBorder, BorderStyle.None, BorderStyle.FixedSingle)
+                    .BorderStyle = If(_Prop.BorderStyle = BorderStyles.NoBorder, System.Windows.Forms.BorderStyle.None, System.Windows.Forms.BorderStyle.FixedSingle)
                     Select Case _Prop.Appearance.TextOptions.HAlignment
                         Case DevExpress.Utils.HorzAlignment.Far : .TextAlign = HorizontalAlignment.Right
                         Case DevExpress.Utils.HorzAlignment.Center : .TextAlign = HorizontalAlignment.Center
@@ -287,7 +296,7 @@ Namespace DevExpress.XtraEditors
             MyBase.New(p)
         End Sub
         Protected Overrides Function CreaCasella() As Control
-            Return New TextBox With {.AutoSize = False, .Multiline = True, .AcceptsReturn = True, .WordWrap = True, .ScrollBars = ScrollBars.Vertical, .BorderStyle = BorderStyle.FixedSingle}
+            Return New TextBox With {.AutoSize = False, .Multiline = True, .AcceptsReturn = True, .WordWrap = True, .ScrollBars = ScrollBars.Vertical, .BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle}
         End Function
         Public Shadows ReadOnly Property Properties As RepositoryItemMemoEdit
             Get
@@ -701,7 +710,7 @@ Namespace DevExpress.XtraEditors
         End Sub
         Private Sub Apri()
             If _Tendina IsNot Nothing AndAlso _Tendina.Visible Then Return
-            Dim lista As New CheckedListBox With {.CheckOnClick = True, .BorderStyle = BorderStyle.None, .IntegralHeight = False,
+            Dim lista As New CheckedListBox With {.CheckOnClick = True, .BorderStyle = System.Windows.Forms.BorderStyle.None, .IntegralHeight = False,
                                                   .Width = Math.Max(Width, 120), .Height = Math.Min(300, Math.Max(1, Properties.Items.Count) * 18 + 6)}
             If Properties.AppearanceDropDown.Options.UseFont Then lista.Font = Properties.AppearanceDropDown.Font
             For Each i As CheckedListBoxItem In Properties.Items
