@@ -127,7 +127,7 @@ Partial Friend Class CPocketSell
 
 
         For Pos = Len(NomeFile) To 1 Step -1
-            If Mid(NomeFile, Pos, 1) = "\" Then
+            If Mid(NomeFile, Pos, 1) = "\" Or Mid(NomeFile, Pos, 1) = IO.Path.DirectorySeparatorChar Then
                 Exit For
             End If
         Next

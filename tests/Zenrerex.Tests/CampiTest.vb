@@ -1,0 +1,90 @@
+Imports System.Windows.Forms
+Imports Newtonsoft.Json
+Imports Zenrerex
+
+''' <summary>The special fields of a card (file, image, lookup, detail rows, button) through their editors and the card's save.</summary>
+Public Class CampiTest
+
+    ''' <summary>A new table with the given fields, made as the table designer makes it (DB.CreaTabella, DB.SalvaCampo).</summary>
+    Private Function NuovaTabella(S As CSistema, Nome As String, ParamArray Campi() As Object) As String
+        Dim Errore As New CPocketSell.CErrore
+        Nome &= Guid.NewGuid.ToString("N").Substring(0, 4)
+        Assert.True(MMain.DB.CreaTabella(Nome, S, Errore), Errore.MessaggioErrore)
+        For i = 0 To Campi.Length - 1 Step 2
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(Campi(i), Nome, Campi(i + 1)), S, Errore, False), Errore.MessaggioErrore)
+        Next
+        Return Nome
+    End Function
+
+    ''' <summary>A card of the table as the main window opens it (in its window).</summary>
+    Private Function NuovaScheda(Tabella As String, Optional GGUID As String = "") As CDettaglioMobile
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        Dim Errore As New CPocketSell.CErrore
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile(Tabella, GGUID, Errore)
+        Assert.True(D IsNot Nothing, Errore.MessaggioErrore)
+        Assert.True(MMain.FM.AggiungiDettaglioMobile(D, Errore), Errore.MessaggioErrore)
+        Return D
+    End Function
+
+    ''' <summary>Presses the N-th button of the field editor, answering the file dialog it opens (if any) with Percorso.</summary>
+    Private Sub PremiBottone(Editor As Control, N As Integer, Optional Percorso As String = Nothing)
+        Dim T As New Timer With {.Interval = 300}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal)
+                               If F Is Nothing Then Return
+                               T.Stop()
+                               Discendenti(F).OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Percorso
+                               Discendenti(F).OfType(Of Button).First(Function(x) {"Open", "Save"}.Contains(x.Text.Replace("&", ""))).PerformClick()
+                           End Sub
+        If Percorso IsNot Nothing Then T.Start()
+        Dim B = Discendenti(Editor).OfType(Of Button).ToList()
+        Dim Contesto = B.FirstOrDefault(Function(x) TypeOf x.Tag Is DevExpress.Utils.ContextItem AndAlso CInt(CType(x.Tag, DevExpress.Utils.ContextItem).Tag) = N)
+        Call If(Contesto, B(N)).PerformClick()
+        T.Stop()
+    End Sub
+    Private Function Discendenti(C As Control) As List(Of Control)
+        Dim L As New List(Of Control)
+        For Each F As Control In C.Controls
+            L.Add(F) : L.AddRange(Discendenti(F))
+        Next
+        Return L
+    End Function
+
+    <Fact>
+    Public Sub FileAllegatoSalvatoERiletto()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = NuovaTabella(S, "allegati", "documento", CDati.TipoCampo.File)
+        Dim D = NuovaScheda(Tab)
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(Origine, "contenuto del file")
+        PremiBottone(D.ElencoCampi("documento").Controllo, 0, Origine)
+        Dim Errore As New CPocketSell.CErrore
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Tab).Rows(0)
+        Assert.Equal(Path.GetFileName(Origine), R("file_documento"))
+        Dim GG As String = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(R("documento"))("gguidfile").ToString
+        Assert.Equal("contenuto del file", System.Text.Encoding.UTF8.GetString(MMain.DB.RecuperaFile(S, Tab, GG)))
+        D.FORMD.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ImmagineSalvataConMiniatura()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = NuovaTabella(S, "foto", "immagine", CDati.TipoCampo.Immagine)
+        Dim D = NuovaScheda(Tab)
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".png")
+        Using B As New Drawing.Bitmap(800, 600)
+            B.Save(Origine, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        PremiBottone(D.ElencoCampi("immagine").Controllo, 0, Origine)
+        Dim Errore As New CPocketSell.CErrore
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Tab).Rows(0)
+        Using Miniatura = Drawing.Image.FromStream(New MemoryStream(CType(R("thumb_immagine"), Byte())))
+            Assert.True(Math.Max(Miniatura.Width, Miniatura.Height) <= S.DimensioneThumb, Miniatura.Width & "x" & Miniatura.Height)
+        End Using
+        Dim GG As String = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(R("immagine"))("gguidfile").ToString
+        Assert.Equal(800, Drawing.Image.FromStream(New MemoryStream(MMain.DB.RecuperaFile(S, Tab, GG))).Width)
+        D.FORMD.Close()
+    End Sub
+End Class
