@@ -317,6 +317,19 @@ Partial Friend Class CPocketSell
 	End Function
 
 
+	' The image shrunk to fit Altezza x Larghezza keeping its proportions; SfondoBianco centres it on a white canvas of exactly that size.
+	Public Function ScalaImmagine(ByVal ImmagineIniziale As Bitmap, ByVal Altezza As Integer, ByVal Larghezza As Integer, Optional ByVal SfondoBianco As Boolean = False) As Bitmap
+		Dim Fattore As Double = Math.Min(Larghezza / ImmagineIniziale.Width, Altezza / ImmagineIniziale.Height)
+		Dim W As Integer = Math.Max(1, CInt(ImmagineIniziale.Width * Fattore)), H As Integer = Math.Max(1, CInt(ImmagineIniziale.Height * Fattore))
+		Dim Risultato As New Bitmap(If(SfondoBianco, Larghezza, W), If(SfondoBianco, Altezza, H))
+		Using G As Graphics = Graphics.FromImage(Risultato)
+			If SfondoBianco Then G.Clear(Color.White)
+			G.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+			G.DrawImage(ImmagineIniziale, (Risultato.Width - W) \ 2, (Risultato.Height - H) \ 2, W, H)
+		End Using
+		Return Risultato
+	End Function
+
 	Public Function AdattaImmagine(ByVal ImmagineIniziale As Bitmap, ByVal TargetHeight As Integer, ByVal TargetWidth As Integer, Optional ByVal SfondoBianco As Boolean = False) As Bitmap
 
 		Try

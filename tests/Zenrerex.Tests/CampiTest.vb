@@ -70,6 +70,7 @@ Public Class CampiTest
     <Fact>
     Public Sub ImmagineSalvataConMiniatura()
         Dim S = Ambiente.NuovoSistema()
+        S.DimensioneThumb = 120 'as the settings page sets it (a new database copies NT.DimensioneThumb, which nothing sets)
         Dim Tab = NuovaTabella(S, "foto", "immagine", CDati.TipoCampo.Immagine)
         Dim D = NuovaScheda(Tab)
         Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".png")
@@ -81,10 +82,26 @@ Public Class CampiTest
         Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
         Dim R As DataRow = S.Tabella("SELECT * FROM " & Tab).Rows(0)
         Using Miniatura = Drawing.Image.FromStream(New MemoryStream(CType(R("thumb_immagine"), Byte())))
-            Assert.True(Math.Max(Miniatura.Width, Miniatura.Height) <= S.DimensioneThumb, Miniatura.Width & "x" & Miniatura.Height)
+            Assert.Equal({120, 90}, {Miniatura.Width, Miniatura.Height})
         End Using
         Dim GG As String = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(R("immagine"))("gguidfile").ToString
         Assert.Equal(800, Drawing.Image.FromStream(New MemoryStream(MMain.DB.RecuperaFile(S, Tab, GG))).Width)
+        D.FORMD.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PulsanteConFormulaScriveIlCampo()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Tab = NuovaTabella(S, "pulsanti", "qta", CDati.TipoCampo.NumeroVirgola)
+        Dim P As New CDati.CCampo("calcola", Tab, CDati.TipoCampo.Pulsante)
+        P.Parametri("actions") = Newtonsoft.Json.Linq.JArray.Parse("[{""type"":" & CInt(CAzioneCampo.TipoAzione.Formula) & ",""param"":""[qta]=3*2.5""}]")
+        Assert.True(MMain.DB.SalvaCampo(P, S, Errore, False), Errore.MessaggioErrore)
+        Dim D = NuovaScheda(Tab)
+        Discendenti(CType(D.ElencoCampi("calcola").Controllo, Control)).OfType(Of Button).First().PerformClick()
+        Assert.Equal(7.5, CDbl(D.ElencoCampi("qta")(False)))
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Assert.Equal(7.5, CDbl(S.Tabella("SELECT qta FROM " & Tab).Rows(0)(0)))
         D.FORMD.Close()
     End Sub
 End Class
