@@ -104,4 +104,30 @@ Public Class CampiTest
         Assert.Equal(7.5, CDbl(S.Tabella("SELECT qta FROM " & Tab).Rows(0)(0)))
         D.FORMD.Close()
     End Sub
+
+    <Fact>
+    Public Sub CampoSottoTabellaMemorizzaIlRecordScelto()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Clienti = NuovaTabella(S, "clienti", "nome", CDati.TipoCampo.Testo)
+        Dim DC = NuovaScheda(Clienti)
+        DC.ElencoCampi("nome")(False) = "Rossi"
+        Assert.True(DC.Salva(Errore), Errore.MessaggioErrore)
+        DC.FORMD.Close()
+        Dim Tab = NuovaTabella(S, "ordini")
+        Dim C As New CDati.CCampo("cliente", Tab, CDati.TipoCampo.SottoTabella)
+        C.Parametri("ntab") = Clienti
+        C.Parametri("ABBI") = Newtonsoft.Json.Linq.JArray.Parse("[{""FROM"":""[nome]"",""TO"":""[cliente]""}]")
+        Assert.True(MMain.DB.SalvaCampo(C, S, Errore, False), Errore.MessaggioErrore)
+        Dim D = NuovaScheda(Tab)
+        Dim Campo As CSottoTabella = D.ElencoCampi("cliente").Controllo
+        Dim Box As CBOXSottoTabella = MMain.DB.SottoTabelle(Campo.Chiave)
+        Box.PreControllo() : Box.AggiornaSottoTabella(Campo.ElencoCampi) 'as the field's list button opens it
+        Box.SelezionataRiga(Box.VistaGriglia.GetDataRow(0), Campo.Campo.Parametri("ABBI"), Box.Griglia.DataSource) 'a row clicked
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Tab).Rows(0)
+        Assert.Equal(DC.GGUID, R("gguid_cliente"))
+        Assert.Equal("Rossi", R("cliente"))
+        D.FORMD.Close()
+    End Sub
 End Class
