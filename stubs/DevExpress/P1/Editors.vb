@@ -403,6 +403,7 @@ Namespace DevExpress.XtraEditors
     Public Class ColorEdit
         Inherits Control
         Public ReadOnly Property Properties As RepositoryItemColorEdit
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
         Public Event EditValueChanged As EventHandler
         Private _Colore As Color = Color.Empty
         Private ReadOnly _Bottone As New Button With {.Text = "...", .Dock = DockStyle.Right, .Width = 24}
