@@ -67,8 +67,8 @@ Public Class PacchettoTest
         Dim File As String = NuovoFile(MMain.EstensionePacchetto)
         Assert.True(MMain.NT.SalvaPacchetto(File, Pacchetto, E, MMain.DB.ElencoCampiFileXEsportazione(S, New List(Of String) From {"clienti"})), E.MessaggioErrore)
         ' Install into another database as the INSTALLAPACCHETTO verb does, confirming its question.
-        If MMain.FM Is Nothing Then MMain.FM = New FMain
         Dim Altro As CSistema = Ambiente.NuovoSistema()
+        If MMain.FM Is Nothing Then MMain.FM = New FMain
         Rispondi()
         Assert.True(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, Altro, File, E), E.CodiceErrore & " " & E.MessaggioErrore)
         Assert.Equal("Rossi", Altro.Tabella("SELECT nome FROM clienti").Rows(0)("nome"))
