@@ -63,7 +63,7 @@ Partial Friend Class FMain
                 Case "GUIDADB"
                     Process.Start(Uri.EscapeUriString(NT.Sistema.LinkGuida))
                 Case "RICHIEDIASSISTENZA"
-                    Process.Start(Uri.EscapeUriString(LinkSupporto))
+                    InviaRichiesta()
                 Case "ASSISTENZAREMOTA"
                     Process.Start(Uri.EscapeUriString(LinkSupportoOnLine))
                 Case "YOUTUBE"
@@ -71,10 +71,11 @@ Partial Friend Class FMain
                 Case "ACQUISTAASSISTENZA"
                     VaiAECommerce()
                 Case "GUIDAAI"
-                    Dim F As New FChatAI
+                    Dim F As New FGuidaAI With {.TopMost = True}
                     F.Show()
                 Case "INFOPROGRAMMA"
-                    NT.CBOX(NomeProgramma & " " & My.Application.Info.Version.ToString, FMessaggio.TipoPulsanti.OK, FMessaggio.TipoIcona.Info, "OK")
+                    Dim F As New Finfo
+                    F.ShowDialog()
                 Case "PASSSAABASIC"
                     UpgradeVersione()
                 Case "PASSAALCLOUD"
@@ -86,8 +87,8 @@ Partial Friend Class FMain
                 Case "TRASFORMALOCALE"
                     TrasformaInLocale(Errore)
                 Case "SPAZIOCLOUD", "SPAZIOGRATIS"
-                    Dim F As New FSpaziofinito
-                    F.Tipo = If(Tag(0) = "SPAZIOCLOUD", FSpaziofinito.TipoFinito.Cloud, FSpaziofinito.TipoFinito.Gratis)
+                    Dim F As New FSpazio
+                    F.Tipo = If(Tag(0) = "SPAZIOCLOUD", FSpazio.TipoLettura.Cloud, FSpazio.TipoLettura.Gratis)
                     F.ShowDialog()
                 Case "SCRIPTAZIONEPROGRAMMA"
                     ' Tag(1) is the ElencoScript entry: table, type, name, compiled IScript, ...

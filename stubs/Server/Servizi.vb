@@ -196,11 +196,11 @@ Module Servizi
                 Dim l As New JArray
                 For Each pk As JObject In pagati
                     l.Add(New JObject From {{"gguid", pk("gguid")}, {"tid", pk("tid")}, {"type", pk("type")}, {"used", pk("used")}, {"installed", 0}, {"updated", 0}, {"paid", 1},
-                        {"url", "https://app.packages.example/_master/?action=package_key&gguid=" & pk("gguid").ToString}, {"name", pk("name")}, {"seed", ""}})
+                        {"url", "https://app.packages.example/_master/?action=package_key&gguid=" & pk("gguid").ToString}, {"name", pk("name")}, {"seed", ""}, {"released", 1}, {"system", "zenrerex"}, {"product_code", pk("gguid")}})
                 Next
                 For Each f In Directory.GetFiles(Path.Combine(Cartella, "templates"), "*.zenrerex")
                     l.Add(New JObject From {{"gguid", Path.GetFileNameWithoutExtension(f)}, {"tid", 0}, {"type", 1}, {"used", 0}, {"installed", 0}, {"updated", 0}, {"paid", 0},
-                        {"url", "https://app.packages.example/templates/" & Path.GetFileName(f)}, {"name", Path.GetFileNameWithoutExtension(f)}, {"seed", ""}})
+                        {"url", "https://app.packages.example/templates/" & Path.GetFileName(f)}, {"name", Path.GetFileNameWithoutExtension(f)}, {"seed", Path.GetFileNameWithoutExtension(f).ToUpper}, {"released", 1}, {"system", "zenrerex"}, {"product_code", Path.GetFileNameWithoutExtension(f)}})
                 Next
                 Return Ok(New JObject From {{"packages", l}})
             Case "test_mark_paid"
