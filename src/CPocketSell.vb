@@ -45,7 +45,7 @@ Partial Friend Class CPocketSell
     Public PercorsoDataBase As String
     Public PercorsoReport As String
     Public PercorsoTool As String
-    Public SuffissoRighe As String
+    Public SuffissoRighe As String = "_rows"
     Public SuperU As Boolean
 
     Public SuperW As Boolean

@@ -108,6 +108,15 @@ Module Servizi
         Return New JObject From {{"db", DatiDb(d, a)}, {"owner", New JObject From {{"id", a("id")}, {"email", a("email")}}}}
     End Function
 
+    ' The price lists FVendita shows (prices only; nothing here can be bought): prices, empty discounts, empty feature lists.
+    Private Function Prezzi(Voci As String, Sconti As String, Caratteristiche As String) As JObject
+        Dim o As New JObject
+        For Each v In Voci.Split(","c) : o(v) = 10 : Next
+        For Each v In Sconti.Split(","c).Where(Function(x) x <> "") : o(v) = "" : Next
+        For Each v In Caratteristiche.Split(","c).Where(Function(x) x <> "") : o(v) = New JArray : Next
+        Return o
+    End Function
+
     Private Function Master(azione As String, q As Specialized.NameValueCollection, testo As String, url As Uri) As JObject
         Dim b As JObject = If(testo.TrimStart.StartsWith("{"), JObject.Parse(testo), New JObject)
         Dim email As String = If(b("email"), "").ToString.ToLower
@@ -158,7 +167,8 @@ Module Servizi
                 Return Ok(New JObject From {{"groups", New JArray(New JObject From {{"id", 1}, {"name", "Templates"}, {"description", ""}, {"color", "#FFFFFF"}, {"cover_image", ""}})}, {"products", prodotti}})
             Case "product_template_details"
                 Return Ok(New JObject From {{"product", New JObject From {{"seed", If(q("seed"), "")}, {"price_currency_symbol", "€"}, {"price_per_user", False},
-                    {"prices", New JArray}, {"prices_cloud", New JArray}, {"prices_users", New JArray}, {"zero_expire", 0}}}})
+                    {"prices", Prezzi("standard,pro,upg_standard_pro", "discount_standard,discount_pro", "")}, {"prices_cloud", Prezzi("cloud_s,cloud_m,cloud_l,upg_standard_cloud_s,upg_standard_cloud_m,upg_standard_cloud_l,upg_pro_cloud_s,upg_pro_cloud_m,upg_pro_cloud_l",
+                        "discount_cloud_s,discount_cloud_m,discount_cloud_l", "features_cloud_s,features_cloud_m,features_cloud_l")}, {"prices_users", Prezzi("user_1,user_3,user_5", "", "features_user_1,features_user_3,features_user_5")}, {"zero_expire", 0}}}})
             Case "package_key"
                 Return Errore("refused", "Licences are not issued by the stand-in.")
             Case "geocoding"
@@ -195,11 +205,11 @@ Module Servizi
                 Dim pagati As JArray = If(Stato("paid")(acc("email").ToString), New JArray)
                 Dim l As New JArray
                 For Each pk As JObject In pagati
-                    l.Add(New JObject From {{"gguid", pk("gguid")}, {"tid", pk("tid")}, {"type", pk("type")}, {"used", pk("used")}, {"installed", 0}, {"updated", 0}, {"paid", 1},
+                    l.Add(New JObject From {{"gguid", pk("gguid")}, {"tid", pk("tid")}, {"type", pk("type")}, {"used", pk("used")}, {"paid", 1},
                         {"url", "https://app.packages.example/_master/?action=package_key&gguid=" & pk("gguid").ToString}, {"name", pk("name")}, {"seed", ""}, {"released", 1}, {"system", "zenrerex"}, {"product_code", pk("gguid")}})
                 Next
                 For Each f In Directory.GetFiles(Path.Combine(Cartella, "templates"), "*.zenrerex")
-                    l.Add(New JObject From {{"gguid", Path.GetFileNameWithoutExtension(f)}, {"tid", 0}, {"type", 1}, {"used", 0}, {"installed", 0}, {"updated", 0}, {"paid", 0},
+                    l.Add(New JObject From {{"gguid", Path.GetFileNameWithoutExtension(f)}, {"tid", 0}, {"type", 1}, {"used", 0}, {"paid", 0},
                         {"url", "https://app.packages.example/templates/" & Path.GetFileName(f)}, {"name", Path.GetFileNameWithoutExtension(f)}, {"seed", Path.GetFileNameWithoutExtension(f).ToUpper}, {"released", 1}, {"system", "zenrerex"}, {"product_code", Path.GetFileNameWithoutExtension(f)}})
                 Next
                 Return Ok(New JObject From {{"packages", l}})

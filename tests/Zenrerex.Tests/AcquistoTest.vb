@@ -1,0 +1,218 @@
+Imports System.Net
+Imports System.Windows.Forms
+Imports Zenrerex
+
+''' <summary>Upgrade, store, My Zenrerex, templates online, help verbs and reports to the vendor, against the server stand-in (stubs/Server). Nothing here is paid: the licence stays free.</summary>
+Public Class AcquistoTest
+    Private Shared Porta As Integer = 8945
+    Private Cartella As String
+
+    ' Starts the stand-in on its own folder (the repository's authority in ca/, one template in templates/) and points the program at it.
+    Private Function Server() As Process
+        Dim Repo As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/Server"))
+        Cartella = Path.Combine(Path.GetTempPath, "zsrv" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Path.Combine(Cartella, "ca")) : Directory.CreateDirectory(Path.Combine(Cartella, "templates"))
+        For Each f In {"ca.crt", "ca.key"}
+            File.Copy(Path.Combine(Repo, "ca", f), Path.Combine(Cartella, "ca", f))
+        Next
+        Porta += 1
+        Dim P = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Repo, "bin/Debug/net48/Server.exe") & """ " & Porta & " """ & Cartella & """ """ & Path.Combine(Cartella, "data") & """") With {.UseShellExecute = False})
+        Threading.Thread.Sleep(1500)
+        MMain.NT.Proxy = "http://127.0.0.1" : MMain.NT.PortaProxy = Porta.ToString
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & Porta)
+        Return P
+    End Function
+
+    Private Sub Ferma(P As Process)
+        MMain.NT.Proxy = "" : WebRequest.DefaultWebProxy = Nothing
+        P.Kill()
+    End Sub
+
+    ' The reports the stand-in stored (data/log.jsonl) of one type, waiting up to 10 s for the first.
+    Private Function Registro(Tipo As String) As List(Of Newtonsoft.Json.Linq.JObject)
+        Dim File As String = Path.Combine(Cartella, "data", "log.jsonl")
+        For i = 1 To 100
+            Application.DoEvents()
+            If IO.File.Exists(File) Then
+                Dim L = IO.File.ReadAllLines(File).Select(Function(r) Newtonsoft.Json.Linq.JObject.Parse(r)).Where(Function(o) o("type").ToString = Tipo).ToList
+                If L.Count > 0 Then Return L
+            End If
+            Threading.Thread.Sleep(100)
+        Next
+        Return New List(Of Newtonsoft.Json.Linq.JObject)
+    End Function
+
+    ' A local free database and the main window, with the account FSplash leaves current.
+    Private Function Principale() As CSistema
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM = New FMain
+        Return S
+    End Function
+
+    Private Sub Verbo(ParamArray Tag() As Object)
+        Dim B = MMain.FM.AggiungiVocePopMenu("x", Tag, Nothing, True)
+        MMain.FM.PremoBottonePOP(B, New DevExpress.XtraBars.ItemClickEventArgs(B))
+    End Sub
+
+    ' Answers the next message box with Si, or closes the next window of type F after Controllo looked at it.
+    Private Shared Sub Rispondi(Of F As Form)(Optional Controllo As Action(Of F) = Nothing)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim W = Application.OpenForms.OfType(Of F).FirstOrDefault
+                               If W Is Nothing Then Return
+                               T.Stop()
+                               If TypeOf W Is FMessaggio Then CType(CObj(W), FMessaggio).Valore = FMessaggio.TipoMessaggio.Si
+                               If Controllo IsNot Nothing Then Controllo(W)
+                               W.Close()
+                           End Sub
+        T.Start()
+    End Sub
+
+    <Fact>
+    Public Sub RichiestaDiAssistenzaArrivaAlServer()
+        Dim S = Principale()
+        Dim P = Server()
+        Try
+            Verbo("RICHIEDIASSISTENZA")
+            Dim R = Registro("support_request").Single
+            Dim Corpo = Newtonsoft.Json.Linq.JObject.Parse(R("body").ToString)
+            Assert.Equal("admin", Corpo("email").ToString)
+            Assert.Contains(Corpo("info"), Function(i) i("label").ToString = "DB seed" AndAlso i("value").ToString = S.Seme)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TelemetriaMessaggiEErroriArrivanoAlServer()
+        Dim S = Principale()
+        Dim P = Server()
+        Try
+            ' Start-up (FMain.3.vb), the first clock tick after the menu was built, and the errors collected for the close.
+            MMain.NT.InformaAvvio()
+            Assert.Equal("open", Registro("stat").Single()("event").ToString)
+            Dim E As New CPocketSell.CErrore
+            Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+            MMain.FM.ScattoOrologio(Nothing)
+            Assert.Equal(S.Seme, Registro("client_message").Single()("seed").ToString)
+            MMain.NT.ElencoMessaggiErrori.Clear()
+            E.CodiceErrore = "E999T" : E.MessaggioErrore = "prova di errore"
+            MMain.FM.InviaErrori()
+            Dim R = Registro("stat_error").Single
+            Assert.Equal("E999T", R("error_code").ToString)
+            Assert.Contains("prova di errore", R("body").ToString)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VenditaLeggeIPrezziENonDaLicenza()
+        Dim S = Principale()
+        Dim P = Server()
+        Try
+            ' As UpgradeVersione opens it: the prices come from the stand-in; no purchase makes a key.
+            Dim F As New FVendita
+            F.Sistema = S
+            Assert.False(F.ErroreFinestra)
+            Assert.True(F.Sistema Is S, MMain.FM.NavButton2.Caption)
+            F.Dispose()
+            MMain.NT.ControllaChiavi(S)
+            Assert.False(S.VersioneStandard Or S.VersionePRO)
+            Assert.Empty(S.PortaChiavi)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MyZenrerexElencaEInstallaIlPacchettoNonPagato()
+        Dim E As New CPocketSell.CErrore
+        ' The package on the stand-in: an export of a database with table "clienti", named for the seed BASICIT.
+        Dim Origine As CSistema = Ambiente.NuovoSistema()
+        Assert.True(MMain.DB.CreaTabella("clienti", Origine, E), E.MessaggioErrore)
+        Dim P = Server()
+        Try
+            Assert.True(MMain.NT.SalvaPacchetto(Path.Combine(Cartella, "templates", "basicit." & MMain.EstensionePacchetto), New CSincro().EstraiDataBase(Origine, True, E), E, MMain.DB.ElencoCampiFileXEsportazione(Origine, New List(Of String) From {"*"})), E.MessaggioErrore)
+            Dim S = Principale()
+            Dim W As New WebClient
+            W.UploadString("https://app.cloud-service.example/_master/?action=user_signup", "{""email"":""my@example.com"",""password"":""" & MMain.NT.ConvertiPassWordPHP("pw") & """,""no_email_confirmation"":true}")
+            Dim Account = New CSincro().LoginServer("my@example.com", "pw", E)
+            Assert.NotNull(Account)
+            MMain.NT.AccountMCP(Account.NomeAccount) = Account : MMain.NT.AccountAttuale = Account.NomeAccount
+            Dim F As New Form
+            Dim M As New CMyNios With {.Dock = DockStyle.Fill}
+            F.Controls.Add(M) : F.Show()
+            M.Aggiorna()
+            Assert.True(M.CTabella1.TabellaDati.Rows.Count = 1, MMain.FM.NavButton2.Caption & " " & S.Tabella("SELECT * FROM so_my").Rows.Count)
+            Dim Riga As DataRow = M.CTabella1.TabellaDati.Rows.Cast(Of DataRow).Single
+            Assert.Equal("basicit", Riga("name"))
+            Assert.Equal(0, CInt(Riga("used")))
+            Rispondi(Of FMessaggio)()
+            M.InstallaPacchetto()
+            Assert.Equal(1, S.Tabella("SELECT * FROM so_tables WHERE tablename='clienti'").Rows.Count)
+            F.Close()
+            ' An add-on is not a licence: the database stays free.
+            Assert.False(S.VersioneStandard Or S.VersionePRO)
+            Assert.Empty(S.PortaChiavi)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ModelliOnLineDalServer()
+        Dim E As New CPocketSell.CErrore
+        Dim Origine As CSistema = Ambiente.NuovoSistema()
+        Dim P = Server()
+        Try
+            Assert.True(MMain.NT.SalvaPacchetto(Path.Combine(Cartella, "templates", "magazzino." & MMain.EstensionePacchetto), New CSincro().EstraiDataBase(Origine, True, E), E, MMain.DB.ElencoCampiFileXEsportazione(Origine, New List(Of String) From {"*"})), E.MessaggioErrore)
+            ' As FStart.CaricaTemplateOnLine: the list, one group card; the group shows the template, whose pack downloads.
+            Dim C As New CModelliOnLine
+            C.ElencoTemplate = New CSincro().RecuperaTemplate(E)
+            Assert.Equal("", E.MessaggioErrore)
+            Dim Gruppo As Control = C.Contenitore.Controls.Cast(Of Control).Single
+            Premi(Gruppo)
+            Dim Modello As Control = C.Contenitore.Controls.Cast(Of Control).Single
+            Premi(Modello)
+            Assert.Equal("magazzino", C.NomeTemplate)
+            Dim Pacchetto As String = Path.Combine(Cartella, "pack.zip")
+            Dim W As New WebClient
+            W.DownloadFile(C.LinkTemplate, Pacchetto)
+            Using Z = Ionic.Zip.ZipFile.Read(Pacchetto)
+                Assert.True(Z.ContainsEntry("estrazione.txt"))
+            End Using
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
+    Private Sub Premi(C As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub SpazioGratisElencaIGruppi()
+        Dim S = Principale()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,eli,arc) VALUES ('c1',0,0)", E, "T", False), E.MessaggioErrore)
+        Dim Righe As DataRow() = Nothing
+        Rispondi(Of FSpazio)(Sub(F) Righe = CType(F.CTabella1.TabellaDati, DataTable).Select("dati='clienti'"))
+        Verbo("SPAZIOGRATIS")
+        Assert.True(Righe IsNot Nothing, MMain.FM.NavButton2.Caption)
+        Assert.Equal(1.0F, CSng(Righe.Single()("usato")))
+        Assert.Equal("9", Righe.Single()("liberi").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub InformazioniSulProgramma()
+        Principale()
+        Dim Versione As String = Nothing
+        Rispondi(Of Finfo)(Sub(F) Versione = F.Label1.Text)
+        Verbo("INFOPROGRAMMA")
+        Assert.Equal(Application.ProductVersion, Versione)
+    End Sub
+End Class
