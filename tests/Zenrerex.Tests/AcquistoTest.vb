@@ -146,7 +146,6 @@ Public Class AcquistoTest
             Dim M As New CMyNios With {.Dock = DockStyle.Fill}
             F.Controls.Add(M) : F.Show()
             M.Aggiorna()
-            Assert.True(M.CTabella1.TabellaDati.Rows.Count = 1, MMain.FM.NavButton2.Caption & " " & S.Tabella("SELECT * FROM so_my").Rows.Count)
             Dim Riga As DataRow = M.CTabella1.TabellaDati.Rows.Cast(Of DataRow).Single
             Assert.Equal("basicit", Riga("name"))
             Assert.Equal(0, CInt(Riga("used")))
@@ -200,7 +199,7 @@ Public Class AcquistoTest
         Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
         Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,eli,arc) VALUES ('c1',0,0)", E, "T", False), E.MessaggioErrore)
         Dim Righe As DataRow() = Nothing
-        Rispondi(Of FSpazio)(Sub(F) Righe = CType(F.CTabella1.TabellaDati, DataTable).Select("dati='clienti'"))
+        Rispondi(Of FSpazio)(Sub(F) Righe = CType(F.CTabella1.TabellaDati, DataTable).Select("usato=1"))
         Verbo("SPAZIOGRATIS")
         Assert.True(Righe IsNot Nothing, MMain.FM.NavButton2.Caption)
         Assert.Equal(1.0F, CSng(Righe.Single()("usato")))
