@@ -27,7 +27,8 @@ Partial Class CAnagrafica
                 Case "AGGIORNAGRIGLIA"
                     FM.ForzaAggiornaAnagrafica(CTabella1.NomeTabella, Errore)
                 Case "AUTOMATICA", "FISSA"
-                    CTabella1.VistaGriglia.OptionsView.ColumnAutoWidth = (Tag(0) = "AUTOMATICA")
+                    ' As the grid's own menu: the width mode is saved in the table's parameters (CTabella.5.vb:128).
+                    CTabella1.PremoBottonePOP(sender, e)
                 Case "SCELTACOLONNE"
                     CTabella1.VistaGriglia.ColumnsCustomization()
                 Case "ESPORTA"

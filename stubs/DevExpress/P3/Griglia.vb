@@ -350,7 +350,7 @@ Namespace DevExpress.XtraGrid.Columns
             End Get
             Set(value As Boolean)
                 If value = Visible Then Return
-                VisibleIndex = If(value, Integer.MaxValue \ 2, -1)
+                VisibleIndex = If(value, If(View Is Nothing, Integer.MaxValue \ 2, View.ColonneVisibili().Count), -1)
             End Set
         End Property
         Public ReadOnly Property VisibleWidth As Integer
@@ -562,6 +562,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             If t Is Nothing Then Return
             Dim ds = GridControl.DataSource
             _Dati = If(TypeOf ds Is DataView, DirectCast(ds, DataView), If(TypeOf ds Is DataTable, DirectCast(ds, DataTable).DefaultView, Nothing))
+            If nuoviDati AndAlso _Dati IsNot Nothing AndAlso _FiltroColonne <> "" Then _Dati.RowFilter = _FiltroColonne
             If nuoviDati AndAlso Columns.Count = 0 AndAlso _Dati IsNot Nothing Then
                 BeginUpdate()
                 For Each dc As DataColumn In _Dati.Table.Columns
@@ -615,7 +616,7 @@ Namespace DevExpress.XtraGrid.Views.Base
                                                          Dim c = Colonna(e.Column.Index)
                                                          If Tabella Is Nothing OrElse _Blocco > 0 OrElse c Is Nothing Then Return
                                                          c.ImpostaSilenzioso(c.Width, e.Column.DisplayIndex)
-                                                         RaiseEvent ColumnPositionChanged(Me, EventArgs.Empty)
+                                                         ColonnaSpostata(c)
                                                      End Sub
             AddHandler t.Sorted, Sub(s, e)
                                       If Tabella IsNot Nothing Then RaiseEvent EndSorting(Me, EventArgs.Empty)
@@ -894,12 +895,22 @@ Namespace DevExpress.XtraGrid.Views.Base
             _Dati.RowFilter = String.Join(" OR ", ColonneVisibili().Where(Function(c) _Dati.Table.Columns.Contains(c.FieldName)).
                 Select(Function(c) "CONVERT([" & c.FieldName & "], 'System.String') LIKE '%" & t & "%'"))
         End Sub
-        ''' <summary>The filter the user set on the grid; none can be set here.</summary>
+        ''' <summary>The filter the user set in the auto filter row (DataView filter syntax), or Nothing.</summary>
         Public ReadOnly Property ActiveFilterCriteria As Object
             Get
-                Return Nothing
+                Return If(_FiltroColonne = "", Nothing, _FiltroColonne)
             End Get
         End Property
+        Friend ReadOnly FiltriColonne As New Dictionary(Of String, String)
+        Private _FiltroColonne As String = ""
+        ''' <summary>Auto filter row: a column's text keeps the rows whose value begins with it.</summary>
+        Friend Sub FiltraColonna(campo As String, testo As String)
+            FiltriColonne(campo) = testo
+            _FiltroColonne = String.Join(" AND ", FiltriColonne.Where(Function(f) f.Value <> "" AndAlso _Dati IsNot Nothing AndAlso _Dati.Table.Columns.Contains(f.Key)).
+                Select(Function(f) "CONVERT([" & f.Key & "], 'System.String') LIKE '" & f.Value.Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]") & "%'"))
+            If _Dati IsNot Nothing Then _Dati.RowFilter = _FiltroColonne
+            RaiseEvent ColumnFilterChanged(Me, EventArgs.Empty)
+        End Sub
 
         ''' <summary>Lets the user show or hide columns.</summary>
         Public Sub ColumnsCustomization()
@@ -909,11 +920,18 @@ Namespace DevExpress.XtraGrid.Views.Base
             For Each c In cols
                 l.Items.Add(If(c.Caption <> "", c.Caption, c.FieldName), c.Visible)
             Next
-            AddHandler l.ItemCheck, Sub(s, e) cols(e.Index).Visible = (e.NewValue = CheckState.Checked)
+            AddHandler l.ItemCheck, Sub(s, e)
+                                        cols(e.Index).Visible = (e.NewValue = CheckState.Checked)
+                                        ColonnaSpostata(cols(e.Index))
+                                    End Sub
             f.Controls.Add(l)
             f.Show(GridControl)
         End Sub
 
+        ''' <summary>The user moved, hid or showed a column: the event's sender is the column.</summary>
+        Friend Sub ColonnaSpostata(c As GridColumn)
+            RaiseEvent ColumnPositionChanged(c, EventArgs.Empty)
+        End Sub
         Public Sub ExpandAllGroups()
         End Sub
         Public Sub UpdateSummary()
@@ -983,7 +1001,16 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Property
         Public Property HeaderFilterButtonShowMode As DevExpress.XtraEditors.Controls.FilterButtonShowMode
         Public Property RowAutoHeight As Boolean
+        Private _ShowAutoFilterRow As Boolean
         Public Property ShowAutoFilterRow As Boolean
+            Get
+                Return _ShowAutoFilterRow
+            End Get
+            Set(value As Boolean)
+                _ShowAutoFilterRow = value
+                If View IsNot Nothing Then View.Sincronizza()
+            End Set
+        End Property
         Public Property ShowColumnHeaders As Boolean = True
         Public Property ShowFooter As Boolean
         Public Property ShowGroupPanel As Boolean = True
@@ -1067,6 +1094,33 @@ Namespace DevExpress.XtraGrid.Views.Grid
             If Appearance.HeaderPanel.Options.UseFont Then t.ColumnHeadersDefaultCellStyle.Font = Appearance.HeaderPanel.Font
             If Appearance.SelectedRow.Options.UseBackColor Then t.DefaultCellStyle.SelectionBackColor = Color.FromArgb(255, Appearance.SelectedRow.BackColor)
             If Appearance.SelectedRow.Options.UseForeColor Then t.DefaultCellStyle.SelectionForeColor = Appearance.SelectedRow.ForeColor
+            If OptionsView.ShowAutoFilterRow AndAlso RigaFiltro Is Nothing Then
+                RigaFiltro = New Panel With {.Dock = DockStyle.Top, .Height = 22}
+                GridControl.Controls.Add(RigaFiltro)
+                AddHandler t.ColumnWidthChanged, Sub(s, e) PosizionaFiltri(t)
+                AddHandler t.SizeChanged, Sub(s, e) PosizionaFiltri(t)
+            End If
+            If RigaFiltro Is Nothing Then Return
+            RigaFiltro.Visible = OptionsView.ShowAutoFilterRow
+            RigaFiltro.Controls.Clear()
+            For Each dc As DataGridViewColumn In t.Columns
+                Dim campo As String = dc.DataPropertyName, testo As String = ""
+                FiltriColonne.TryGetValue(campo, testo)
+                Dim tb As New TextBox With {.Tag = dc, .Text = testo}
+                AddHandler tb.TextChanged, Sub(s, e) FiltraColonna(campo, tb.Text)
+                RigaFiltro.Controls.Add(tb)
+            Next
+            PosizionaFiltri(t)
+        End Sub
+        ''' <summary>The auto filter row: one text box over each column.</summary>
+        Friend RigaFiltro As Panel
+        Private Sub PosizionaFiltri(t As DataGridView)
+            If RigaFiltro Is Nothing Then Return
+            Dim x As Integer = If(t.RowHeadersVisible, t.RowHeadersWidth, 0) - t.HorizontalScrollingOffset
+            For Each tb In RigaFiltro.Controls.OfType(Of TextBox).OrderBy(Function(c) CType(c.Tag, DataGridViewColumn).DisplayIndex)
+                Dim w As Integer = CType(tb.Tag, DataGridViewColumn).Width
+                tb.SetBounds(x, 0, w, RigaFiltro.Height) : x += w
+            Next
         End Sub
 
         Friend Overrides Sub Formatta2(e As DataGridViewCellFormattingEventArgs)

@@ -101,10 +101,7 @@ Namespace DevExpress.XtraMap
     Public Class LayerBase
         Inherits Component
         Public Property Name As String = ""
-        Public Event DataLoaded()
-        Friend Sub Caricato()
-            RaiseEvent DataLoaded()
-        End Sub
+        Public Event DataLoaded() ' the items are made when read, so there is no load to report
     End Class
     Public Class ImageTilesLayer
         Inherits LayerBase
@@ -159,7 +156,6 @@ Namespace DevExpress.XtraMap
         End Sub
 
         Public Sub ZoomToFitLayerItems()
-            For Each l In Layers : l.Caricato() : Next
             Invalidate()
         End Sub
 

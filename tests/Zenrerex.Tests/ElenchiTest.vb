@@ -1,0 +1,170 @@
+Imports Zenrerex
+Imports System.Windows.Forms
+
+''' <summary>Section pages (lists, editable grids, calendar, map, gallery, views, dashboard, welcome) opened as the main window opens them.</summary>
+Public Class ElenchiTest
+
+    ' A table with a text and a date field, three rows, and a section of the given type on it, opened from the menu.
+    Private Shared Function Apri(Tipo As CDati.TipoModulo, Optional Param As String = "{}", Optional Tabella As String = "clienti") As Control
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        MMain.FM = New FMain
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella(Tabella, S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, Tabella, "nome", "Nome"), S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Data, Tabella, "quando", "Quando"), S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.PosizioneGeografica, Tabella, "sede", "Sede"), S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Immagine, Tabella, "foto", "Foto"), S, E, False, False, False), E.MessaggioErrore)
+        For Each N In {"Rossi", "Bianchi", "Verdi"}
+            Assert.True(S.EseguiSQL("INSERT INTO " & Tabella & " (gguid,nome,quando,lat_sede,lng_sede) VALUES ('" & N & "','" & N & "'," & MMain.NT.NDATASQL(Date.Today.AddHours(10), S.TipoDB) & "," & N.Length & ",11)", E, "T1"), E.MessaggioErrore)
+        Next
+        Dim Editor As New CEditorSezioni
+        Using F As New Form
+            F.Controls.Add(Editor)
+            F.Show()
+            Assert.True(Editor.CaricaModuli(E), E.MessaggioErrore)
+            Dim Righe As Integer = Editor.CTabella4.TabellaDati.Rows.Count
+            Editor.CTabella4.AggiungiRiga()
+            Dim R As DataRow = Editor.CTabella4.TabellaDati.Rows(Righe)
+            R("formlabel") = "Sezione" : R("tablename") = Tabella
+            R("ttipo_modulo") = MMain.DB.TipiModuli.First(Function(t) MMain.DB.TipiModuliTONumero(t(0)) = Tipo)(0)
+            R("tvisualizzabile") = MMain.DB.GeneraStringaCategorieUtenti(S, S.CategoriaUtente)
+            R("ttipo_client") = MMain.DB.GeneraStringaCategorieClient(1)
+            R("param") = Param : R("NN") = True
+            Assert.True(Editor.Salva(E), E.MessaggioErrore)
+        End Using
+        For Each W As DataRow In S.Tabella("SELECT * FROM so_forms").Rows : Console.WriteLine("FORM " & W("formlabel") & "|" & W("displayable") & "|" & W("clienttype") & "|" & W("formtype") & "|" & W("eli") & "|" & S.CategoriaUtente) : Next
+        Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+
+        MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Sezione"))
+        Return MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0)
+    End Function
+
+    ' A popup menu verb pressed on the page, as the page's menu items call it.
+    Private Shared Sub Verbo(P As IPagina, ParamArray Tag() As Object)
+        Dim B = MMain.FM.AggiungiVocePopMenu("x", Tag, Nothing, True)
+        P.PremoBottonePOP(B, New DevExpress.XtraBars.ItemClickEventArgs(B))
+    End Sub
+
+    ' The first control of a type on the page (the calendar, map and gallery are the page's own controls).
+    Private Shared Function Trova(Of T As Control)(C As Control, Optional Vale As Func(Of T, Boolean) = Nothing) As T
+        For Each F As Control In C.Controls
+            If TypeOf F Is T AndAlso (Vale Is Nothing OrElse Vale(F)) Then Return F
+            Dim X As T = Trova(F, Vale)
+            If X IsNot Nothing Then Return X
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function Righe(Sql As String) As DataTable
+        Return MMain.NT.Sistema.Tabella(Sql)
+    End Function
+
+    ' Job 5.1: typing in the list's filter row keeps the rows that begin with the text.
+    <Fact>
+    Public Sub CercaFiltraElenco()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
+        Dim V = A.CTabella1.VistaGriglia
+        Assert.Equal(3, V.RowCount)
+        Dim Filtri = A.CTabella1.Griglia.Controls.OfType(Of Panel).Single().Controls.OfType(Of TextBox)()
+        Filtri.Single(Function(t) CType(t.Tag, DataGridViewColumn).DataPropertyName = "nome").Text = "ro"
+        Assert.Equal("Rossi", V.GetDataRow(0)("nome"))
+        Assert.Equal(1, V.RowCount)
+    End Sub
+
+    ' Job 5.2: a row added and typed in an editable (Tabella) section is saved to the table.
+    <Fact>
+    Public Sub SezioneEditabileSalvaRiga()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)
+        Assert.True(A.Editabile)
+        Dim R As DataRow = A.CTabella1.AggiungiRiga(True)
+        R("nome") = "Neri"
+        Dim E As New CPocketSell.CErrore
+        ' As the SAVE button (CAnagrafica.4.vb:418).
+        Assert.True(MMain.DB.SalvaTabella(MMain.NT.Sistema, A.CTabella1, "", "", "", 0, False, E), E.MessaggioErrore)
+        Assert.Equal(1, Righe("SELECT * FROM clienti WHERE nome='Neri' AND eli=0").Rows.Count)
+    End Sub
+
+    ' Job 5.3: rows with a date are the calendar's appointments; the view chosen is kept in the section.
+    <Fact>
+    Public Sub AgendaMostraAppuntamenti()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Agenda, "{""DSTART"":""[quando]"",""DEND"":""[quando]"",""DOB"":""[nome]"",""DGROUP"":""""}")
+        Dim Lista As ListView = Trova(Of DevExpress.XtraScheduler.SchedulerControl)(A).Controls.OfType(Of ListView).Single()
+        Assert.Equal({"Bianchi", "Rossi", "Verdi"}, Lista.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(2).Text).OrderBy(Function(x) x))
+        Verbo(A, "30GIORNI")
+        Assert.Contains("""VIEW"":", CStr(Righe("SELECT param FROM so_forms WHERE formlabel='Sezione'").Rows(0)(0)))
+    End Sub
+
+    ' Jobs 5.4, 5.5: the map shows a point per row with a position, the gallery shows the rows.
+    <Fact>
+    Public Sub MappaEGalleria()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Mappa, "{""CPGPS"":""[sede]"",""CPTXT"":""[nome]"",""LMAP"":""""}")
+        Assert.Equal(3, CType(Trova(Of DevExpress.XtraMap.MapControl)(A).Layers("punti"), DevExpress.XtraMap.VectorItemsLayer).Data.Count)
+        A = Apri(CDati.TipoModulo.Galleria, "{""CPIM"":""[foto]"",""DOB"":""[nome]""}")
+        Assert.Equal(3, CType(Trova(Of DevExpress.XtraGrid.GridControl)(A, Function(g) TypeOf g.MainView Is DevExpress.XtraGrid.Views.Layout.LayoutView).DataSource, DataTable).Rows.Count)
+    End Sub
+
+    ' Job 5.12: columns hidden and the width mode chosen are saved and come back when the section is opened again.
+    <Fact>
+    Public Sub ColonneSceltePersistono()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
+        Verbo(A, "SCELTACOLONNE")
+        Dim Scelta As CheckedListBox = Application.OpenForms.Cast(Of Form).Last().Controls.OfType(Of CheckedListBox).Single()
+        Scelta.SetItemChecked(Scelta.Items.IndexOf("Nome"), False)
+        Scelta.FindForm().Close()
+        Verbo(A, "FISSA")
+        MMain.FM = New FMain
+        Dim E As New CPocketSell.CErrore
+        MMain.DB.ElencoTabelleDB.Clear()
+        Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+        MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Sezione"))
+        A = MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0)
+        Assert.False(A.CTabella1.VistaGriglia.Columns("nome").Visible)
+        Assert.True(A.CTabella1.VistaGriglia.Columns("quando").Visible)
+        Assert.False(A.CTabella1.VistaGriglia.OptionsView.ColumnAutoWidth)
+    End Sub
+
+    ' Job 5.14: emptying the trash deletes the rows put in it, and only those.
+    <Fact>
+    Public Sub SvuotaCestino()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
+        A.CTabella1.VistaGriglia.SelectRow(0)
+        Verbo(A, "METTIINCESTINO")
+        Assert.Equal(1, Righe("SELECT * FROM clienti WHERE eli<>0").Rows.Count)
+        ' The trash entry as the menu makes it for editions that have one (FMain.4.vb:644).
+        Dim V As FMain.CVoceMenu = A.VoceMenu
+        A.VoceMenu = New FMain.CVoceMenu With {.Voce = V.Voce, .Modulo = V.Modulo, .Cestino = 1, .Etichetta = MMain.NT.TR("GARBAGE"), .StringaSQL = "SELECT * FROM clienti WHERE ELI<>0"}
+        Assert.Equal(1, A.CTabella1.TabellaDati.Rows.Count)
+        Verbo(A, "SVUOTACESTINO")
+        Assert.Equal(0, Righe("SELECT * FROM clienti WHERE eli<>0").Rows.Count)
+        Assert.Equal(2, Righe("SELECT * FROM clienti").Rows.Count)
+    End Sub
+
+    ' Job 5.9: rows copied in one editable list and pasted are new rows once saved.
+    <Fact>
+    Public Sub CopiaIncollaRighe()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)
+        A.CTabella1.VistaGriglia.SelectRow(0)
+        Verbo(A, "COPIARIGHETABELLA")
+        Verbo(A, "INCOLLARIGHETABELLA")
+        Assert.Equal(4, A.CTabella1.TabellaDati.Rows.Count)
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.SalvaTabella(MMain.NT.Sistema, A.CTabella1, "", "", "", 0, False, E), E.MessaggioErrore)
+        Assert.Equal(4, Righe("SELECT DISTINCT gguid FROM clienti").Rows.Count)
+    End Sub
+End Class
+Public Class ElenchiDbg
+    <Fact>
+    Public Sub Dbg()
+        Dim A As CAnagrafica = GetType(ElenchiTest).GetMethod("Apri", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {CDati.TipoModulo.Tabella, "{}", "clienti"})
+        For Each C In A.CTabella1.VistaGriglia.Columns : Console.WriteLine("COL " & C.FieldName & "|" & C.Caption & "|" & C.Visible & "|" & C.VisibleIndex) : Next
+        Console.WriteLine("ROWS " & A.CTabella1.TabellaDati.Rows.Count & " " & A.CTabella1.VistaGriglia.RowCount)
+        For Each P In A.CTabella1.Griglia.Controls.OfType(Of Panel) : For Each T In P.Controls.OfType(Of TextBox) : Console.WriteLine("TB " & CType(T.Tag, DataGridViewColumn).DataPropertyName) : Next : Next
+        Try
+            Dim R = A.CTabella1.AggiungiRiga(True)
+            Console.WriteLine("R " & (R Is Nothing) & " " & MMain.Errore.MessaggioErrore)
+        Catch ex As Exception
+            Console.WriteLine(ex.ToString)
+        End Try
+    End Sub
+End Class
