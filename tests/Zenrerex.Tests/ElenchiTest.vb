@@ -11,10 +11,12 @@ Public Class ElenchiTest
         MMain.FM = New FMain
         Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
         Assert.True(MMain.DB.CreaTabella(Tabella, S, E), E.MessaggioErrore)
-        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, Tabella, "nome", "Nome"), S, E, False, False, False), E.MessaggioErrore)
-        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Data, Tabella, "quando", "Quando"), S, E, False, False, False), E.MessaggioErrore)
-        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.PosizioneGeografica, Tabella, "sede", "Sede"), S, E, False, False, False), E.MessaggioErrore)
-        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Immagine, Tabella, "foto", "Foto"), S, E, False, False, False), E.MessaggioErrore)
+        ' Shown, visible and editable for the user's category, as the field editor saves them.
+        Dim Cat As Double = MMain.DB.GeneraBitWiseCategorieUtenti(S, MMain.DB.GeneraStringaCategorieUtenti(S, S.CategoriaUtente))
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, Tabella, "nome", "Nome") With {.VisualizzaColonna = True, .Visualizzabile = Cat, .Editabile = Cat}, S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Data, Tabella, "quando", "Quando") With {.VisualizzaColonna = True, .Visualizzabile = Cat, .Editabile = Cat}, S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.PosizioneGeografica, Tabella, "sede", "Sede") With {.VisualizzaColonna = True, .Visualizzabile = Cat, .Editabile = Cat}, S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Immagine, Tabella, "foto", "Foto") With {.VisualizzaColonna = True, .Visualizzabile = Cat, .Editabile = Cat}, S, E, False, False, False), E.MessaggioErrore)
         For Each N In {"Rossi", "Bianchi", "Verdi"}
             Assert.True(S.EseguiSQL("INSERT INTO " & Tabella & " (gguid,nome,quando,lat_sede,lng_sede) VALUES ('" & N & "','" & N & "'," & MMain.NT.NDATASQL(Date.Today.AddHours(10), S.TipoDB) & "," & N.Length & ",11)", E, "T1"), E.MessaggioErrore)
         Next
@@ -157,7 +159,7 @@ Public Class ElenchiDbg
     <Fact>
     Public Sub Dbg()
         Dim A As CAnagrafica = GetType(ElenchiTest).GetMethod("Apri", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {CDati.TipoModulo.Tabella, "{}", "clienti"})
-        For Each C In A.CTabella1.VistaGriglia.Columns : Console.WriteLine("COL " & C.FieldName & "|" & C.Caption & "|" & C.Visible & "|" & C.VisibleIndex) : Next
+        For Each C In A.CTabella1.VistaGriglia.Columns : Console.WriteLine("COL " & C.GetHashCode & C.FieldName & "|" & C.Caption & "|" & C.Visible & "|" & C.VisibleIndex) : Next
         Console.WriteLine("ROWS " & A.CTabella1.TabellaDati.Rows.Count & " " & A.CTabella1.VistaGriglia.RowCount)
         For Each P In A.CTabella1.Griglia.Controls.OfType(Of Panel) : For Each T In P.Controls.OfType(Of TextBox) : Console.WriteLine("TB " & CType(T.Tag, DataGridViewColumn).DataPropertyName) : Next : Next
         Try

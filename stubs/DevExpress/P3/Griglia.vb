@@ -415,6 +415,7 @@ Namespace DevExpress.XtraGrid.Columns
             _View.EndUpdate()
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As GridColumn)
+            If Contains(item) Then Return ' a column already in the view is not added twice
             item.View = _View
             MyBase.InsertItem(index, item)
             _View.Sincronizza()
@@ -616,7 +617,7 @@ Namespace DevExpress.XtraGrid.Views.Base
                                                          Dim c = Colonna(e.Column.Index)
                                                          If Tabella Is Nothing OrElse _Blocco > 0 OrElse c Is Nothing Then Return
                                                          c.ImpostaSilenzioso(c.Width, e.Column.DisplayIndex)
-                                                         ColonnaSpostata(c)
+                                                         RaiseEvent ColumnPositionChanged(Me, EventArgs.Empty)
                                                      End Sub
             AddHandler t.Sorted, Sub(s, e)
                                       If Tabella IsNot Nothing Then RaiseEvent EndSorting(Me, EventArgs.Empty)
