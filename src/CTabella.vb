@@ -69,7 +69,7 @@ Partial Friend Class CTabella
 
     Private _AltezzaControllo As Integer
 
-    Public ElencoTEMPFile As Dictionary(Of String, CDati.CTEMPFile)
+    Public ElencoTEMPFile As New Dictionary(Of String, CDati.CTEMPFile)
 
     Public CopiaTabella As DataTable
     Public ValoreARC As Integer
