@@ -31,8 +31,8 @@ Partial Friend Class CPocketSell
     Public CreaThumb As Boolean
     Public BloccaSalvataggioFile As Boolean
 
-    Public RigheCopiate As List(Of System.Data.DataRow)
-    Public RigheTabelleCopiate As List(Of List(Of Dictionary(Of String, Object)))
+    Public RigheCopiate As New List(Of System.Data.DataRow)
+    Public RigheTabelleCopiate As New List(Of List(Of Dictionary(Of String, Object)))
     Public TabellaCopiata As String
 
 
