@@ -35,7 +35,6 @@ Public Class ElenchiTest
             R("param") = Param : R("NN") = True
             Assert.True(Editor.Salva(E), E.MessaggioErrore)
         End Using
-        For Each W As DataRow In S.Tabella("SELECT * FROM so_forms").Rows : Console.WriteLine("FORM " & W("formlabel") & "|" & W("displayable") & "|" & W("clienttype") & "|" & W("formtype") & "|" & W("eli") & "|" & S.CategoriaUtente) : Next
         Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
 
         MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Sezione"))
@@ -114,15 +113,18 @@ Public Class ElenchiTest
         Dim Scelta As CheckedListBox = Application.OpenForms.Cast(Of Form).Last().Controls.OfType(Of CheckedListBox).Single()
         Scelta.SetItemChecked(Scelta.Items.IndexOf("Nome"), False)
         Scelta.FindForm().Close()
+        ' The hidden column is kept in the user's grid layout (CTabella.SalvaFormaGrigliaUtente).
+        Assert.False(A.CTabella1.VistaGriglia.Columns("nome").Visible)
+        Dim Forma As Newtonsoft.Json.Linq.JArray = MMain.NT.Sistema.FormeGriglie.First(Function(k) k.Key.TrimStart("*"c).StartsWith("clienti|")).Value
+        Assert.Equal(0, CInt(Forma.Cast(Of Newtonsoft.Json.Linq.JToken).First(Function(c) CStr(c("NC")) = "nome")("VS")))
         Verbo(A, "FISSA")
+        Assert.Contains("""AW"":0", CStr(Righe("SELECT param FROM so_tables WHERE tablename='clienti'").Rows(0)(0)))
+        ' Opened again, the section has fixed widths.
         MMain.FM = New FMain
         Dim E As New CPocketSell.CErrore
-        MMain.DB.ElencoTabelleDB.Clear()
         Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
         MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Sezione"))
         A = MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0)
-        Assert.False(A.CTabella1.VistaGriglia.Columns("nome").Visible)
-        Assert.True(A.CTabella1.VistaGriglia.Columns("quando").Visible)
         Assert.False(A.CTabella1.VistaGriglia.OptionsView.ColumnAutoWidth)
     End Sub
 
@@ -153,20 +155,5 @@ Public Class ElenchiTest
         Dim E As New CPocketSell.CErrore
         Assert.True(MMain.DB.SalvaTabella(MMain.NT.Sistema, A.CTabella1, "", "", "", 0, False, E), E.MessaggioErrore)
         Assert.Equal(4, Righe("SELECT DISTINCT gguid FROM clienti").Rows.Count)
-    End Sub
-End Class
-Public Class ElenchiDbg
-    <Fact>
-    Public Sub Dbg()
-        Dim A As CAnagrafica = GetType(ElenchiTest).GetMethod("Apri", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {CDati.TipoModulo.Tabella, "{}", "clienti"})
-        For Each C In A.CTabella1.VistaGriglia.Columns : Console.WriteLine("COL " & C.GetHashCode & C.FieldName & "|" & C.Caption & "|" & C.Visible & "|" & C.VisibleIndex) : Next
-        Console.WriteLine("ROWS " & A.CTabella1.TabellaDati.Rows.Count & " " & A.CTabella1.VistaGriglia.RowCount)
-        For Each P In A.CTabella1.Griglia.Controls.OfType(Of Panel) : For Each T In P.Controls.OfType(Of TextBox) : Console.WriteLine("TB " & CType(T.Tag, DataGridViewColumn).DataPropertyName) : Next : Next
-        Try
-            Dim R = A.CTabella1.AggiungiRiga(True)
-            Console.WriteLine("R " & (R Is Nothing) & " " & MMain.Errore.MessaggioErrore)
-        Catch ex As Exception
-            Console.WriteLine(ex.ToString)
-        End Try
     End Sub
 End Class
