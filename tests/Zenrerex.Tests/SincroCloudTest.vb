@@ -67,6 +67,12 @@ Public Class SincroCloudTest
             Assert.Equal("not_logged", E.CodiceErrore)
             Assert.False(SC.MarcaPacchettoMyNiosUsato(Account, "pacchetto-non-pagato", E))
             Assert.Equal("E272", E.CodiceErrore)
+
+            ' The AI chat's request: the stand-in answers in the shape the chat reads.
+            MMain.NT.Sistema = A : MMain.NT.AccountAttuale = Mail
+            Dim Risposta = New COpenAIZenrerex().sendrequest("general", "Quanti clienti?", "")
+            Assert.Equal("OK", Risposta("result").ToString)
+            Assert.Equal("general", Risposta("typeresponse").ToString)
         Finally
             Server.Kill()
             MMain.NT.Proxy = "" : WebRequest.DefaultWebProxy = Proxy
