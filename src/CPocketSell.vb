@@ -31,8 +31,8 @@ Partial Friend Class CPocketSell
     Public CreaThumb As Boolean
     Public BloccaSalvataggioFile As Boolean
 
-    Public RigheCopiate As List(Of System.Data.DataRow)
-    Public RigheTabelleCopiate As List(Of List(Of Dictionary(Of String, Object)))
+    Public RigheCopiate As New List(Of System.Data.DataRow)
+    Public RigheTabelleCopiate As New List(Of List(Of Dictionary(Of String, Object)))
     Public TabellaCopiata As String
 
 
@@ -45,7 +45,7 @@ Partial Friend Class CPocketSell
     Public PercorsoDataBase As String
     Public PercorsoReport As String
     Public PercorsoTool As String
-    Public SuffissoRighe As String
+    Public SuffissoRighe As String = "_rows"
     Public SuperU As Boolean
 
     Public SuperW As Boolean
