@@ -93,7 +93,15 @@ Public Class ImpostazioniTest
         Dim F As New FPromemoria : F.Show() : Application.DoEvents()
         F.row1.Properties.Value = Now.AddDays(2) : F.row2.Properties.Value = Now.AddDays(2)
         F.row3.Properties.Value = "Chiamare" : F.row4.Properties.Value = "il cliente"
+        ' A question the save asks (e.g. a reminder time already past) is answered Yes, as a user would.
+        Dim T As New Timer With {.Interval = 300}
+        AddHandler T.Tick, Sub()
+                               Dim M = Application.OpenForms.OfType(Of FMessaggio).FirstOrDefault
+                               If M IsNot Nothing Then M.Valore = FMessaggio.TipoMessaggio.Si : M.Close()
+                           End Sub
+        T.Start()
         F.SimpleButton4.PerformClick()
+        T.Stop()
         Assert.True(F.PromemoriaCorretto, MMain.FM.NavButton2.Caption)
         Assert.True(MMain.DB.SalvaNotifica(MMain.NT.Sistema, F.Notifica, E), E.MessaggioErrore)
         Assert.True(MMain.FM.CNotifiche1.Aggiorna(E), E.MessaggioErrore)
