@@ -98,4 +98,16 @@ Public Class AvvioTest
         MMain.NT.AccountMCP(Conto) = A
         Return S
     End Function
+    ''' <summary>After a template with an "info" table, the wizard shows its info card (FStart.ConfiguraDataBase).</summary>
+    <Fact>
+    Public Sub SchedaInfoDelPrimoAvvio()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        ' A new database has the table "info"; the template gives it its fields.
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "ragione", .TipoCampo = CDati.TipoCampo.Testo, .NomeTabella = "info", .EtichettaCampo = "Ragione", .EtichettaCampo2 = "Ragione", .Larghezza = 1, .Visualizzabile = 1, .Editabile = 1}, S, E, True, False, False), E.MessaggioErrore)
+        Dim F As New FStart With {.SSistema = S}
+        GetType(FStart).GetMethod("ConfiguraDataBase", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, Nothing)
+        Dim Info = Assert.IsType(Of CDettaglioMobile)(F.PanelControl2.Controls(0))
+        Assert.True(Info.ElencoCampi.ContainsKey("ragione"))
+    End Sub
 End Class
