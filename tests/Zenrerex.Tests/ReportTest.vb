@@ -126,7 +126,7 @@ Public Class ReportTest
     Private Sub RispondiDialogo(Nome As String)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim F = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(X) X.Modal AndAlso X.AcceptButton IsNot Nothing)
+                               Dim F = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(X) X.Modal AndAlso X.Visible AndAlso X.AcceptButton IsNot Nothing)
                                If F Is Nothing Then Return
                                T.Stop()
                                F.ActiveControl.Text = Nome
