@@ -60,7 +60,7 @@ Public Class AcquistoTest
     Private Shared Sub Rispondi(Of F As Form)(Optional Controllo As Action(Of F) = Nothing)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim W = Application.OpenForms.OfType(Of F).FirstOrDefault
+                               Dim W = Application.OpenForms.OfType(Of F).LastOrDefault(Function(x) x.Visible)
                                If W Is Nothing Then Return
                                T.Stop()
                                If TypeOf W Is FMessaggio Then CType(CObj(W), FMessaggio).Valore = FMessaggio.TipoMessaggio.Si

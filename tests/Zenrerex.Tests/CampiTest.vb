@@ -30,7 +30,7 @@ Public Class CampiTest
     Private Sub PremiBottone(Editor As Control, N As Integer, Optional Percorso As String = Nothing)
         Dim T As New Timer With {.Interval = 300}
         AddHandler T.Tick, Sub()
-                               Dim F = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal)
+                               Dim F = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso Discendenti(x).OfType(Of Button).Any(Function(y) {"Open", "Save"}.Contains(y.Text.Replace("&", ""))))
                                If F Is Nothing Then Return
                                T.Stop()
                                Discendenti(F).OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Percorso

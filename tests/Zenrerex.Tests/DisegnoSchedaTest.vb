@@ -24,7 +24,7 @@ Partial Public Class DisegnoSchedaTest
     Private Shared Sub Scegli(Colonna As String, Valore As String, Optional Prima As Action(Of DataTable) = Nothing)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim F As FSceltaSuTabella = Application.OpenForms.OfType(Of FSceltaSuTabella).FirstOrDefault()
+                               Dim F As FSceltaSuTabella = Application.OpenForms.OfType(Of FSceltaSuTabella).LastOrDefault(Function(x) x.Visible)
                                If F Is Nothing Then Return
                                T.Stop()
                                If Prima IsNot Nothing Then Prima(F.CTabella1.TabellaDati)
@@ -73,7 +73,7 @@ Partial Public Class DisegnoSchedaTest
         Dim Coda As New Queue(Of Object)(Risposte)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim F As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) TypeOf x Is FInputBox OrElse TypeOf x Is FMessaggio)
+                               Dim F As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso (TypeOf x Is FInputBox OrElse TypeOf x Is FMessaggio))
                                If F Is Nothing Then Return
                                ' as their OK/Yes/No buttons (NavSI/NavNO_ElementClick) do
                                If TypeOf F Is FInputBox Then CType(F, FInputBox).Valore = Coda.Dequeue() Else CType(F, FMessaggio).Valore = Coda.Dequeue()

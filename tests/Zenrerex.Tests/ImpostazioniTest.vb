@@ -26,7 +26,7 @@ Public Class ImpostazioniTest
         Assert.True(U.CaricaUtenti(E), E.MessaggioErrore)
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim G = Application.OpenForms.OfType(Of FSceltaSuVGriglia).FirstOrDefault()
+                               Dim G = Application.OpenForms.OfType(Of FSceltaSuVGriglia).LastOrDefault(Function(x) x.Visible)
                                If G Is Nothing Then Return
                                T.Stop()
                                For Each V In {({"NOME", Nome}), ({"P1", Password}), ({"P2", Password}), ({"P3", Categoria}), ({"NOME2", Nome & " Rossi"}), ({"INIZIALI", "XY"})}
@@ -96,7 +96,7 @@ Public Class ImpostazioniTest
         ' A question the save asks (e.g. a reminder time already past) is answered Yes, as a user would.
         Dim T As New Timer With {.Interval = 300}
         AddHandler T.Tick, Sub()
-                               Dim M = Application.OpenForms.OfType(Of FMessaggio).FirstOrDefault
+                               Dim M = Application.OpenForms.OfType(Of FMessaggio).LastOrDefault(Function(x) x.Visible)
                                If M IsNot Nothing Then M.Valore = FMessaggio.TipoMessaggio.Si : M.Close()
                            End Sub
         T.Start()

@@ -9,7 +9,7 @@ Public Class PacchettoTest
     Private Shared Sub Rispondi(Optional Percorso As String = "")
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim F = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(x) x.GetType.Name = "DialogForm" OrElse TypeOf x Is FMessaggio)
+                               Dim F = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(x) x.Visible AndAlso (x.GetType.Name = "DialogForm" OrElse TypeOf x Is FMessaggio))
                                If F Is Nothing Then Return
                                T.Stop()
                                If TypeOf F Is FMessaggio Then CType(F, FMessaggio).Valore = FMessaggio.TipoMessaggio.Si : F.Close() : Return

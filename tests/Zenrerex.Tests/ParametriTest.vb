@@ -138,7 +138,7 @@ Public Class ParametriTest
         MMain.NT.SuperU = True
         Dim T As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
-                               Dim F = System.Windows.Forms.Application.OpenForms.OfType(Of FMessaggio).FirstOrDefault
+                               Dim F = System.Windows.Forms.Application.OpenForms.OfType(Of FMessaggio).LastOrDefault(Function(x) x.Visible)
                                If F IsNot Nothing Then T.Stop() : F.Valore = FMessaggio.TipoMessaggio.Si : F.Close()
                            End Sub
         T.Start()
