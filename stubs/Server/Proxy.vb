@@ -36,27 +36,26 @@ Module Proxy
     Private Sub Servi(cliente As TcpClient)
         Try
             Using cliente
-                Dim flusso As Stream = cliente.GetStream()
-                Dim riga As String = LeggiRiga(flusso)
-                If riga Is Nothing Then Return
-                Dim intestazioni = LeggiIntestazioni(flusso)
-                Dim parti() As String = riga.Split(" "c)
-                If parti(0) = "CONNECT" Then
-                    Dim host As String = parti(1).Split(":"c)(0)
-                    Dim ok As Byte() = Encoding.ASCII.GetBytes("HTTP/1.1 200 Connection established" & vbCrLf & vbCrLf)
-                    flusso.Write(ok, 0, ok.Length)
-                    Dim ssl As New SslStream(flusso, False)
-                    ssl.AuthenticateAsServer(Certificato(host), False, SslProtocols.Tls12, False)
-                    riga = LeggiRiga(ssl)
+                ' Connections are kept alive: a client may send more requests on one connection or tunnel.
+                Dim flusso As Stream = cliente.GetStream(), host As String = Nothing
+                Do
+                    Dim riga As String = LeggiRiga(flusso)
                     If riga Is Nothing Then Return
-                    intestazioni = LeggiIntestazioni(ssl)
-                    parti = riga.Split(" "c)
-                    Rispondi(ssl, parti(0), New Uri("https://" & host & parti(1)), intestazioni)
-                    ssl.Close()
-                Else
-                    Dim url As Uri = If(parti(1).StartsWith("/"), New Uri("http://" & intestazioni("host") & parti(1)), New Uri(parti(1)))
-                    Rispondi(flusso, parti(0), url, intestazioni)
-                End If
+                    Dim intestazioni = LeggiIntestazioni(flusso)
+                    Dim parti() As String = riga.Split(" "c)
+                    If parti(0) = "CONNECT" Then
+                        host = parti(1).Split(":"c)(0)
+                        Dim ok As Byte() = Encoding.ASCII.GetBytes("HTTP/1.1 200 Connection established" & vbCrLf & vbCrLf)
+                        flusso.Write(ok, 0, ok.Length)
+                        Dim ssl As New SslStream(flusso, False)
+                        ssl.AuthenticateAsServer(Certificato(host), False, SslProtocols.Tls12, False)
+                        flusso = ssl
+                    ElseIf host IsNot Nothing Then
+                        Rispondi(flusso, parti(0), New Uri("https://" & host & parti(1)), intestazioni)
+                    Else
+                        Rispondi(flusso, parti(0), If(parti(1).StartsWith("/"), New Uri("http://" & intestazioni("host") & parti(1)), New Uri(parti(1))), intestazioni)
+                    End If
+                Loop
             End Using
         Catch ex As Exception
             Console.WriteLine("connection: " & ex.Message)
@@ -87,7 +86,7 @@ Module Proxy
         End Try
         Console.WriteLine(metodo & " " & url.Host & url.PathAndQuery & " -> " & stato)
         Dim testa As String = "HTTP/1.1 " & stato & " " & If(stato = 200, "OK", "Error") & vbCrLf & "Content-Type: " & tipo & vbCrLf &
-            "Content-Length: " & risposta.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf
+            "Content-Length: " & risposta.Length & vbCrLf & vbCrLf
         Dim b As Byte() = Encoding.ASCII.GetBytes(testa)
         flusso.Write(b, 0, b.Length)
         flusso.Write(risposta, 0, risposta.Length)
