@@ -1,0 +1,85 @@
+Imports System.Windows.Forms
+Imports DevExpress.XtraTreeList.Nodes
+Imports Zenrerex
+
+''' <summary>The screens that show trees (users' permissions, Options > Trees, the tree field's picker, the view editor).</summary>
+Public Class AlberiTest
+    Private E As New CPocketSell.CErrore
+
+    ''' <summary>A new database with table "clienti" and its field "nome", and a main window.</summary>
+    Private Function Sistema() As CSistema
+        Dim S = Ambiente.NuovoSistema()
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "clienti", "nome", "Nome"), S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Return S
+    End Function
+
+    Private Shared Function Mostra(Of T As Control)(Editor As T) As T
+        Dim F As New Form With {.Width = 900, .Height = 600}
+        Editor.Dock = DockStyle.Fill : F.Controls.Add(Editor) : F.Show() : Application.DoEvents()
+        Return Editor
+    End Function
+
+    ''' <summary>The next input boxes (NT.CINPUT) that open are answered in turn.</summary>
+    Private Shared Sub Rispondi(ParamArray Risposte As String())
+        Dim Coda As New Queue(Of String)(Risposte)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.OfType(Of FInputBox).LastOrDefault(Function(x) x.Visible)
+                               If F Is Nothing Then Return
+                               F.Valore = Coda.Dequeue() : F.Close()
+                               If Coda.Count = 0 Then T.Stop()
+                           End Sub
+        T.Start()
+    End Sub
+
+    Private Shared Function Discendenti(C As Control) As IEnumerable(Of Control)
+        Return C.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Discendenti(x)))
+    End Function
+
+    ''' <summary>The button of the control's WindowsUIButtonPanel whose Tag is the given one, pressed.</summary>
+    Private Shared Sub Premi(C As Control, Tag As Integer)
+        Discendenti(C).OfType(Of DevExpress.XtraBars.Docking2010.WindowsUIButtonPanel).First().Controls.OfType(Of Button).First(Function(b) CInt(CType(b.Tag, DevExpress.XtraBars.Docking2010.WindowsUIButton).Tag) = Tag).PerformClick()
+    End Sub
+
+    Private Shared Function Testi(Nodi As TreeListNodes) As String()
+        Return Nodi.Select(Function(n) CStr(n.GetValue(0))).ToArray()
+    End Function
+
+    ' 10.7: the Users page builds a node per user table, with a "Campi" group holding its fields, and
+    ' shows the focused user's (the admin's) permission in each node.
+    <Fact>
+    Public Sub PermessiPerTabellaECampo()
+        Sistema()
+        Dim U = Mostra(New CEditorUtenti)
+        Assert.True(U.CaricaUtenti(E), E.MessaggioErrore)
+        Dim Tabella As TreeListNode = U.Albero.Nodes.Single(Function(n) CStr(n.GetValue(0)) = "clienti")
+        Assert.Equal({"Campi"}, Testi(Tabella.Nodes))
+        Assert.Contains("Nome", Testi(Tabella.Nodes(0).Nodes))
+        Dim Si As String = UCase(MMain.NT.TR("YES"))
+        Assert.Equal({Si, Si}, {Tabella.GetValue(1), Tabella.Nodes(0).Nodes(0).GetValue(1)})
+    End Sub
+
+    ' 3.x Options > Trees: a tree added (AggiungiAlbero) and two nodes added under its root (button 1)
+    ' are saved in so_trees; the editor loaded again shows them under the root.
+    <Fact>
+    Public Sub AlberoConIsuoiNodi()
+        Dim S = Sistema()
+        Dim A = Mostra(New CEditorAlberi)
+        Assert.True(A.CaricaAlberi(E), E.MessaggioErrore)
+        Rispondi("Categorie")
+        A.AggiungiAlbero()
+        Assert.Equal({"Categorie"}, Testi(A.CsAlbero1.Albero.Nodes))
+        Rispondi("Libri", "Dischi")
+        Premi(A.CsAlbero1, 1)
+        Premi(A.CsAlbero1, 1)
+        Assert.Equal(3, S.Tabella("SELECT gguid FROM so_trees WHERE eli=0").Rows.Count)
+        Assert.True(A.CaricaAlberi(E), E.MessaggioErrore)
+        Dim Radice As TreeListNode = A.CsAlbero1.Albero.Nodes.Single()
+        Assert.Equal("Categorie", Radice.GetValue(0))
+        Assert.Equal({"Libri", "Dischi"}, Testi(Radice.Nodes))
+    End Sub
+End Class
