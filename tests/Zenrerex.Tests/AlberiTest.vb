@@ -46,7 +46,7 @@ Public Class AlberiTest
     End Sub
 
     Private Shared Function Testi(Nodi As TreeListNodes) As String()
-        Return Nodi.Select(Function(n) CStr(n.GetValue(0))).ToArray()
+        Return Nodi.Select(Function(n) n.GetValue(0).ToString()).ToArray()
     End Function
 
     ' 10.7: the Users page builds a node per user table, with a "Campi" group holding its fields, and
@@ -81,5 +81,31 @@ Public Class AlberiTest
         Dim Radice As TreeListNode = A.CsAlbero1.Albero.Nodes.Single()
         Assert.Equal("Categorie", Radice.GetValue(0))
         Assert.Equal({"Libri", "Dischi"}, Testi(Radice.Nodes))
+    End Sub
+
+    ' 4.33: a tree field's button on a new card opens its picker (CBoxAlbero) with the tree's nodes under the
+    ' root; the node clicked and OK fill the field and its gguid, which the card saves.
+    <Fact>
+    Public Sub SceltaDalCampoAlbero()
+        Dim S = Sistema()
+        For Each N In {({"r", "", "Generi", 1}), ({"a", "r", "Libri", 2}), ({"b", "r", "Dischi", 3}), ({"c", "b", "Jazz", 4})}
+            Assert.True(S.EseguiSQL("INSERT INTO so_trees (gguid,tid,eli,arc,gguidp,ind,nodename,root) VALUES ('" & N(0) & "',1,0,0,'" & N(1) & "'," & N(3) & ",'" & N(2) & "'," & If(N(1) = "", 1, 0) & ")", E, "T1", False), E.MessaggioErrore)
+        Next
+        Dim Campo As New CDati.CCampo(CDati.TipoCampo.Albero, "clienti", "genere", "Genere")
+        Campo.Parametri.Add("TREE", "r")
+        Assert.True(MMain.DB.SalvaCampo(Campo, S, E, False, False, False) AndAlso MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D As IDettaglio = MMain.FM.AggiungiDettaglio(Nothing, "", New CDati.CModulo With {.NomeTabella = "clienti"}, Nothing, Nothing, E)
+        Dim C As CAlbero = D.ElencoCampi("genere").Controllo
+        Discendenti(C.TextEdit1).OfType(Of Button).First().PerformClick()
+        Dim Box As CBoxAlbero = MMain.DB.BoxAlbero(C.Chiave)
+        Assert.True(Box.Contenitore.Visible)
+        Assert.Equal({"Libri", "Dischi"}, Testi(Box.Albero.Nodes))
+        Assert.Equal({"Jazz"}, Testi(Box.Albero.Nodes(1).Nodes))
+        Box.Albero.FocusedNode = Box.Albero.Nodes(1)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Box.Albero, {EventArgs.Empty})
+        Box.SimpleButton4.PerformClick()
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT genere,gguid_genere FROM clienti").Rows(0)
+        Assert.Equal({"Dischi", "b"}, {R(0).ToString, R(1).ToString})
     End Sub
 End Class
