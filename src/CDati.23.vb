@@ -194,7 +194,7 @@ Partial Friend Class CDati
                     BoxAlbero(rg.Chiave).Contenitore.Close()
                 Else
                     BoxAlbero(rg.Chiave).SelezionaGGUID(rg.ElencoCampi("gguid_" + rg.Campo.NomeCampo)(False))
-                    If rg.TextEdit1.Width >= 350 Then BoxAlbero(rg.Chiave).TableLayoutPanel1.Width = rg.TextEdit1.Width
+                    If rg.TextEdit1.Width >= 350 Then BoxAlbero(rg.Chiave).TableLayoutPanel1.Width = rg.TextEdit1.Width : BoxAlbero(rg.Chiave).Width = rg.TextEdit1.Width
                     BoxAlbero(rg.Chiave).Contenitore.Show(rg.TextEdit1.PointToScreen(New Point(0, rg.TextEdit1.Height)))
                 End If
             End If

@@ -40,9 +40,9 @@ Public Class AlberiTest
         Return C.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Discendenti(x)))
     End Function
 
-    ''' <summary>The button of the control's WindowsUIButtonPanel whose Tag is the given one, pressed.</summary>
-    Private Shared Sub Premi(C As Control, Tag As Integer)
-        Discendenti(C).OfType(Of DevExpress.XtraBars.Docking2010.WindowsUIButtonPanel).First().Controls.OfType(Of Button).First(Function(b) CInt(CType(b.Tag, DevExpress.XtraBars.Docking2010.WindowsUIButton).Tag) = Tag).PerformClick()
+    ''' <summary>The button above the tree whose Tag is the given one, pressed.</summary>
+    Private Shared Sub Premi(Albero As DevExpress.XtraTreeList.TreeList, Tag As Integer)
+        Albero.Parent.Controls.OfType(Of DevExpress.XtraBars.Docking2010.WindowsUIButtonPanel).Single().Controls.OfType(Of Button).First(Function(b) CInt(CType(b.Tag, DevExpress.XtraBars.Docking2010.WindowsUIButton).Tag) = Tag).PerformClick()
     End Sub
 
     Private Shared Function Testi(Nodi As TreeListNodes) As String()
@@ -74,8 +74,8 @@ Public Class AlberiTest
         A.AggiungiAlbero()
         Assert.Equal({"Categorie"}, Testi(A.CsAlbero1.Albero.Nodes))
         Rispondi("Libri", "Dischi")
-        Premi(A.CsAlbero1, 1)
-        Premi(A.CsAlbero1, 1)
+        Premi(A.CsAlbero1.Albero, 1)
+        Premi(A.CsAlbero1.Albero, 1)
         Assert.Equal(3, S.Tabella("SELECT gguid FROM so_trees WHERE eli=0").Rows.Count)
         Assert.True(A.CaricaAlberi(E), E.MessaggioErrore)
         Dim Radice As TreeListNode = A.CsAlbero1.Albero.Nodes.Single()
@@ -101,11 +101,57 @@ Public Class AlberiTest
         Assert.True(Box.Contenitore.Visible)
         Assert.Equal({"Libri", "Dischi"}, Testi(Box.Albero.Nodes))
         Assert.Equal({"Jazz"}, Testi(Box.Albero.Nodes(1).Nodes))
+        ' OK lies inside the picker, which is as wide as the field.
+        Assert.InRange(Box.PointToClient(Box.SimpleButton4.PointToScreen(New Drawing.Point(Box.SimpleButton4.Width, 0))).X, 0, Box.Width)
         Box.Albero.FocusedNode = Box.Albero.Nodes(1)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Box.Albero, {EventArgs.Empty})
         Box.SimpleButton4.PerformClick()
         Assert.True(D.Salva(E), E.MessaggioErrore)
         Dim R As DataRow = S.Tabella("SELECT genere,gguid_genere FROM clienti").Rows(0)
         Assert.Equal({"Dischi", "b"}, {R(0).ToString, R(1).ToString})
+    End Sub
+
+    ''' <summary>The view editor of the section "Vista" opened from the menu.</summary>
+    Private Shared Function ApriVista(S As CSistema, E As CPocketSell.CErrore) As CEditorVista
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E) AndAlso MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+        MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Vista"))
+        Return Discendenti(MMain.FM.ContenitoreTAB.SelectedTabPage).OfType(Of CEditorVista).Single()
+    End Function
+
+    ' 3.36/5.15: in a new view page (section of type Vista) the table chosen with the tree's "+" becomes a
+    ' node and its fields are listed; the field ticked and the page saved, the section opened again shows
+    ' the same tree and the table's records.
+    <Fact>
+    Public Sub VistaConLeSueTabelle()
+        Dim S = Sistema()
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", E, "T1", False), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','{}','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            Dim V = ApriVista(S, E)
+            Dim T As New Timer With {.Interval = 200}
+            AddHandler T.Tick, Sub()
+                                   Dim F = Application.OpenForms.OfType(Of FSceltaSuTabella).LastOrDefault(Function(x) x.Visible)
+                                   If F Is Nothing Then Return
+                                   T.Stop()
+                                   F.RigaSelezionata = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).First(Function(r) r("tablename").ToString = "clienti")
+                                   F.SimpleButton4.PerformClick()
+                               End Sub
+            T.Start()
+            Premi(V.Albero, 1)
+            Assert.Equal({"clienti"}, Testi(V.Albero.Nodes))
+            Dim Nome As DataRow = CType(V.Griglia.DataSource, DataTable).Select("fieldname='nome'").Single()
+            Nome("seleziona") = True
+            CType(V.ContenitoreVista, CVista).SimpleButton2.PerformClick()
+            Assert.Contains("""VIEWS""", CStr(S.Tabella("SELECT param FROM so_forms WHERE gguid='sezione-vista'").Rows(0)(0)))
+            MMain.FM.ContenitoreTAB.TabPages.Remove(MMain.FM.ContenitoreTAB.SelectedTabPage)
+            V = ApriVista(S, E)
+            Assert.Equal({"clienti"}, Testi(V.Albero.Nodes))
+            Assert.Equal("Rossi", V.CTabella3.TabellaDati.Rows(0)("clienti.nome"))
+        Finally
+            MMain.FM.Dispose()
+        End Try
     End Sub
 End Class
