@@ -45,6 +45,8 @@ Namespace My
             NT.PercorsoRewind = Documenti & "Rewind" & S
             NT.PercorsoDesktop = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & S
             NT.PercorsoFileStandard = "*"
+            ' Defaults a new database takes (CSistema.LeggiSettaggi), the same as CSistema's own.
+            NT.SalvaFileInDB = True : NT.DimensioneThumb = 120 : NT.CreaThumb = True
             For Each Cartella As String In {NT.PercorsoDataBase, NT.PercorsoTemp, NT.PercorsoTempUpdate, NT.PercorsoReport, NT.PercorsoTool, NT.PercorsoRewind}
                 Directory.CreateDirectory(Cartella)
             Next
