@@ -1,0 +1,93 @@
+Imports System.Windows.Forms
+Imports DevExpress.XtraVerticalGrid.Rows
+Imports Zenrerex
+
+''' <summary>Jobs of the field editor: document states with their moves (FStatoDocumento, FMovStatoDocumento) and field matching (FAbbinamenti).</summary>
+Public Class StatiDocumentoTest
+    Private E As New CPocketSell.CErrore
+
+    Private Function NuovaTabella(S As CSistema, Nome As String, ParamArray Campi() As Object) As String
+        Assert.True(MMain.DB.CreaTabella(Nome, S, E), E.MessaggioErrore)
+        For i = 0 To Campi.Length - 1 Step 2
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CType(Campi(i + 1), CDati.TipoCampo), Nome, CStr(Campi(i)), CStr(Campi(i))), S, E, False), E.MessaggioErrore)
+        Next
+        Return Nome
+    End Function
+
+    ''' <summary>The field editor of an existing field as Options > Fields opens it (ApriParametriCampo).</summary>
+    Private Function EditorCampo(S As CSistema, Tabella As String, Nome As String) As FCampo
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        If MMain.FM.PaginaOpzioni Is Nothing Then MMain.FM.ApriOpzioni()
+        Dim Ed As CEditorCampi = MMain.FM.PaginaOpzioni.CEditorCampi1
+        Assert.True(Ed.CaricaCampi(E), E.MessaggioErrore)
+        Dim F As New FCampo
+        F.Riga = Ed.CTabella3.TabellaDati.Select("tablename='" & Tabella & "' AND fieldname='" & Nome & "'")(0)
+        F.Campo = MMain.DB.CreaCCampo(F.Riga)
+        F.EditorCampi = Ed
+        F.Show()
+        Return F
+    End Function
+
+    ''' <summary>Answers each dialog of type X once, when it shows.</summary>
+    Private Sub Rispondi(Of X As Form)(Azione As Action(Of X))
+        Dim Fatti As New HashSet(Of Form)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.OfType(Of X).LastOrDefault(Function(f1) f1.Visible)
+                               If F Is Nothing OrElse Not Fatti.Add(F) Then Return
+                               Azione(F)
+                           End Sub
+        T.Start()
+        Timers.Add(T)
+    End Sub
+    Private Timers As New List(Of Timer)
+
+    ' 13.6: states, a move and its target defined in the field editor; the card offers the states and saving
+    ' the document in the state with the move takes its rows' quantities off the stock.
+    <Fact>
+    Public Sub StatiDefinitiNelCampoMuovonoLaGiacenza()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "articoli", "giacenza", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "righe", "codart", CDati.TipoCampo.Testo, "qta", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "ordini", "stato", CDati.TipoCampo.StatoDocumento)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""righe""]}' WHERE tablename='ordini'", E, "T1"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO articoli (gguid,giacenza) VALUES ('a1',10)", E, "T2"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+
+        Dim F = EditorCampo(S, "ordini", "stato")
+        Rispondi(Of FMovStatoDocumento)(Sub(M)
+                                            Dim R = M.CTabella1.AggiungiRiga()
+                                            R("tabellaaggiuntiva") = "righe" : R("campogguidta") = "[codart]" : R("campoqtata") = "[qta]"
+                                            R("tabellaarrivo") = "articoli" : R("campoqtaarrivo") = "[giacenza]" : R("movimentazione") = MMain.NT.TR("ONBOTTON")
+                                            M.SimpleButton4.PerformClick()
+                                        End Sub)
+        Rispondi(Of FStatoDocumento)(Sub(D)
+                                         For Each Nome In {"Aperto", "Evaso"}
+                                             D.CTabella1.AggiungiRiga()("nomestato") = Nome
+                                         Next
+                                         D.CTabella1.VistaGriglia.FocusedRowHandle = 1
+                                         D.CTabella1.VistaGriglia.Columns("tmovimentazioni").ColumnEdit.RaiseClick(Nothing, EventArgs.Empty)
+                                         D.SimpleButton4.PerformClick()
+                                     End Sub)
+        F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "statidocumento").Properties.RowEdit.RaiseClick(Nothing, EventArgs.Empty)
+        Timers.ForEach(Sub(T) T.Stop())
+        F.SimpleButton4.PerformClick()
+        Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
+
+        Dim D1 As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("ordini", "", E)
+        Assert.True(D1 IsNot Nothing AndAlso MMain.FM.AggiungiDettaglioMobile(D1, E), E.MessaggioErrore)
+        Dim Stato As CStatoDocumento = D1.ElencoCampi("stato").Controllo
+        Assert.Equal({"Aperto", "Evaso"}, Stato.TextEdit1.Properties.Items.Cast(Of Object).Select(Function(i) CStr(i.Value)))
+        Assert.Equal("Aperto", D1.ElencoCampi("stato")(False))
+        Dim Riga = D1.TabelleAggiuntive("righe").AggiungiRiga()
+        Riga("codart") = "a1" : Riga("qta") = 3
+        Stato.TextEdit1.SelectedIndex = 1
+        Assert.True(D1.Salva(E), E.MessaggioErrore)
+        Assert.Equal("Evaso", S.Tabella("SELECT stato FROM ordini").Rows(0)(0))
+        Assert.Equal(7.0, CDbl(S.Tabella("SELECT giacenza FROM articoli").Rows(0)(0)))
+        D1.FORMD.Close()
+    End Sub
+End Class
