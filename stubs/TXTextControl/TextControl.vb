@@ -509,6 +509,9 @@ Namespace TXTextControl
         Public Sub Load(data As Byte(), type As BinaryStreamType)
             O.Inserisci(data, type, O.SelectionStart)
         End Sub
+        Public Sub Load(data As String, type As StringStreamType)
+            O.Inserisci(Encoding.UTF8.GetBytes(If(data, "")), If(type = StringStreamType.HTMLFormat, BinaryStreamType.HTMLFormat, BinaryStreamType.RichTextFormat), O.SelectionStart)
+        End Sub
     End Class
 
     ''' <summary>A TextControl used without a window.</summary>

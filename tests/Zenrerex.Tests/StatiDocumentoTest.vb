@@ -76,6 +76,7 @@ Public Class StatiDocumentoTest
         Timers.ForEach(Sub(T) T.Stop())
         F.SimpleButton4.PerformClick()
         Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
+        F.Close()
 
         Dim D1 As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("ordini", "", E)
         Assert.True(D1 IsNot Nothing AndAlso MMain.FM.AggiungiDettaglioMobile(D1, E), E.MessaggioErrore)
@@ -89,5 +90,47 @@ Public Class StatiDocumentoTest
         Assert.Equal("Evaso", S.Tabella("SELECT stato FROM ordini").Rows(0)(0))
         Assert.Equal(7.0, CDbl(S.Tabella("SELECT giacenza FROM articoli").Rows(0)(0)))
         D1.FORMD.Close()
+    End Sub
+
+    ' 13.7: a matching set in the lookup field's editor (FAbbinamenti, the value picked in FEditorAbbinamento);
+    ' picking the linked record on the card fills the matched field.
+    <Fact>
+    Public Sub AbbinamentoRiempieIlCampoDalRecordScelto()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "clienti", "nome", CDati.TipoCampo.Testo, "citta", CDati.TipoCampo.Testo)
+        NuovaTabella(S, "ordini", "citta", CDati.TipoCampo.Testo)
+        Dim C As New CDati.CCampo(CDati.TipoCampo.SottoTabella, "ordini", "cliente", "cliente")
+        C.Parametri("ntab") = "clienti"
+        Assert.True(MMain.DB.SalvaCampo(C, S, E, False), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,eli,nome,citta) VALUES ('c1',0,'Rossi','Roma')", E, "T1"), E.MessaggioErrore)
+
+        Dim F = EditorCampo(S, "ordini", "cliente")
+        Rispondi(Of FEditorAbbinamento)(Sub(Ed)
+                                            Dim V = Ed.CSelettoreCampo1.VistaGriglia
+                                            V.FocusedRowHandle = Enumerable.Range(0, V.RowCount).First(Function(i) V.GetDataRow(i)("campo2") = "citta")
+                                            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ed.CSelettoreCampo1.Griglia.Controls.OfType(Of DataGridView).First, {EventArgs.Empty})
+                                            Ed.SimpleButton2.PerformClick()
+                                        End Sub)
+        Rispondi(Of FAbbinamenti)(Sub(A)
+                                      A.CTabella1.AggiungiRiga()("nomecampo") = "[citta]"
+                                      A.CTabella1.VistaGriglia.FocusedRowHandle = 0
+                                      Dim B As DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit = A.CTabella1.VistaGriglia.Columns("valori").ColumnEdit
+                                      B.RaiseButtonClick(Nothing, New DevExpress.XtraEditors.Controls.ButtonPressedEventArgs(B.Buttons(0)))
+                                      A.SimpleButton4.PerformClick()
+                                  End Sub)
+        F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "abbinamenti").Properties.RowEdit.RaiseClick(Nothing, EventArgs.Empty)
+        Timers.ForEach(Sub(T) T.Stop())
+        F.SimpleButton4.PerformClick()
+        Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
+        F.Close()
+
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("ordini", "", E)
+        Assert.True(D IsNot Nothing AndAlso MMain.FM.AggiungiDettaglioMobile(D, E), E.MessaggioErrore)
+        Dim Campo As CSottoTabella = D.ElencoCampi("cliente").Controllo
+        Dim Box As CBOXSottoTabella = MMain.DB.SottoTabelle(Campo.Chiave)
+        Box.PreControllo() : Box.AggiornaSottoTabella(Campo.ElencoCampi) 'as the field's list button opens it
+        Box.SelezionataRiga(Box.VistaGriglia.GetDataRow(0), Campo.Campo.Parametri("ABBI"), Box.Griglia.DataSource) 'a row clicked
+        Assert.Equal("Roma", D.ElencoCampi("citta")(False))
+        D.FORMD.Close()
     End Sub
 End Class
