@@ -294,7 +294,7 @@ Partial Class CDati
                                     ' the save. Either way, the rows are already marked with CC=4.
                                     If CInt(condTMP("TSAV")) = 0 Then
                                         errore.CodiceErrore = "E000"
-                                        errore.MessaggioErrore = condTMP("MESS").ToString
+                                        errore.MessaggioErrore = condTMP("MES").ToString
                                         ' Returning here skips all remaining conditions and
                                         ' movement checks, so only the first failing condition is
                                         ' reported.

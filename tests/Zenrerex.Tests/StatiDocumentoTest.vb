@@ -45,10 +45,8 @@ Public Class StatiDocumentoTest
     End Sub
     Private Timers As New List(Of Timer)
 
-    ' 13.6: states, a move and its target defined in the field editor; the card offers the states and saving
-    ' the document in the state with the move takes its rows' quantities off the stock.
-    <Fact>
-    Public Sub StatiDefinitiNelCampoMuovonoLaGiacenza()
+    ''' <summary>Orders with detail rows (righe) and an article in stock (a1, 10); the state field's editor defines Aperto and Evaso, Evaso set up by Evaso (with the row focused).</summary>
+    Private Function Ordini(Evaso As Action(Of FStatoDocumento)) As CSistema
         Dim S = Ambiente.NuovoSistema()
         NuovaTabella(S, "articoli", "giacenza", CDati.TipoCampo.NumeroVirgola)
         NuovaTabella(S, "righe", "codart", CDati.TipoCampo.Testo, "qta", CDati.TipoCampo.NumeroVirgola)
@@ -56,20 +54,13 @@ Public Class StatiDocumentoTest
         Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""righe""]}' WHERE tablename='ordini'", E, "T1"), E.MessaggioErrore)
         Assert.True(S.EseguiSQL("INSERT INTO articoli (gguid,giacenza) VALUES ('a1',10)", E, "T2"), E.MessaggioErrore)
         Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
-
         Dim F = EditorCampo(S, "ordini", "stato")
-        Rispondi(Of FMovStatoDocumento)(Sub(M)
-                                            Dim R = M.CTabella1.AggiungiRiga()
-                                            R("tabellaaggiuntiva") = "righe" : R("campogguidta") = "[codart]" : R("campoqtata") = "[qta]"
-                                            R("tabellaarrivo") = "articoli" : R("campoqtaarrivo") = "[giacenza]" : R("movimentazione") = MMain.NT.TR("ONBOTTON")
-                                            M.SimpleButton4.PerformClick()
-                                        End Sub)
         Rispondi(Of FStatoDocumento)(Sub(D)
                                          For Each Nome In {"Aperto", "Evaso"}
                                              D.CTabella1.AggiungiRiga()("nomestato") = Nome
                                          Next
                                          D.CTabella1.VistaGriglia.FocusedRowHandle = 1
-                                         D.CTabella1.VistaGriglia.Columns("tmovimentazioni").ColumnEdit.RaiseClick(Nothing, EventArgs.Empty)
+                                         Evaso(D)
                                          D.SimpleButton4.PerformClick()
                                      End Sub)
         F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "statidocumento").Properties.RowEdit.RaiseClick(Nothing, EventArgs.Empty)
@@ -77,18 +68,58 @@ Public Class StatiDocumentoTest
         F.SimpleButton4.PerformClick()
         Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
         F.Close()
+        Return S
+    End Function
 
-        Dim D1 As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("ordini", "", E)
-        Assert.True(D1 IsNot Nothing AndAlso MMain.FM.AggiungiDettaglioMobile(D1, E), E.MessaggioErrore)
-        Dim Stato As CStatoDocumento = D1.ElencoCampi("stato").Controllo
+    ''' <summary>A new order's card with a row of Qta pieces of a1, its state picked as Evaso.</summary>
+    Private Function OrdineEvaso(Qta As Double) As CDettaglioMobile
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("ordini", "", E)
+        Assert.True(D IsNot Nothing AndAlso MMain.FM.AggiungiDettaglioMobile(D, E), E.MessaggioErrore)
+        Dim Stato As CStatoDocumento = D.ElencoCampi("stato").Controllo
         Assert.Equal({"Aperto", "Evaso"}, Stato.TextEdit1.Properties.Items.Cast(Of Object).Select(Function(i) CStr(i.Value)))
-        Assert.Equal("Aperto", D1.ElencoCampi("stato")(False))
-        Dim Riga = D1.TabelleAggiuntive("righe").AggiungiRiga()
-        Riga("codart") = "a1" : Riga("qta") = 3
+        Assert.Equal("Aperto", D.ElencoCampi("stato")(False))
+        Dim Riga = D.TabelleAggiuntive("righe").AggiungiRiga()
+        Riga("codart") = "a1" : Riga("qta") = Qta
         Stato.TextEdit1.SelectedIndex = 1
+        Return D
+    End Function
+
+    Private Function Giacenza(S As CSistema) As Double
+        Return CDbl(S.Tabella("SELECT giacenza FROM articoli").Rows(0)(0))
+    End Function
+
+    ' 13.6: states and a move defined in the field editor; the card offers the states and saving the
+    ' document in the state with the move takes its rows' quantities off the stock.
+    <Fact>
+    Public Sub StatiDefinitiNelCampoMuovonoLaGiacenza()
+        Rispondi(Of FMovStatoDocumento)(Sub(M)
+                                            Dim R = M.CTabella1.AggiungiRiga()
+                                            R("tabellaaggiuntiva") = "righe" : R("campogguidta") = "codart" : R("campoqtata") = "qta"
+                                            R("tabellaarrivo") = "articoli" : R("campoqtaarrivo") = "giacenza" : R("movimentazione") = MMain.NT.TR("ONBOTTON")
+                                            M.SimpleButton4.PerformClick()
+                                        End Sub)
+        Dim S = Ordini(Sub(D) D.CTabella1.VistaGriglia.Columns("tmovimentazioni").ColumnEdit.RaiseClick(Nothing, EventArgs.Empty))
+        Dim D1 = OrdineEvaso(3)
         Assert.True(D1.Salva(E), E.MessaggioErrore)
         Assert.Equal("Evaso", S.Tabella("SELECT stato FROM ordini").Rows(0)(0))
-        Assert.Equal(7.0, CDbl(S.Tabella("SELECT giacenza FROM articoli").Rows(0)(0)))
+        Assert.Equal(7.0, Giacenza(S))
+        D1.FORMD.Close()
+    End Sub
+
+    ' A condition of the state (FConStatoDocumento) that stops the save refuses it with the condition's own message.
+    <Fact>
+    Public Sub CondizioneDelloStatoFermaIlSalvataggio()
+        Rispondi(Of FConStatoDocumento)(Sub(C)
+                                            Dim R = C.CTabella1.AggiungiRiga()
+                                            R("tabellaaggiuntiva") = "righe" : R("campoqtata") = "qta" : R("regola") = MMain.NT.TR("MIN")
+                                            R("valore1") = 5 : R("messaggio") = "Troppi pezzi"
+                                            C.SimpleButton4.PerformClick()
+                                        End Sub)
+        Dim S = Ordini(Sub(D) D.CTabella1.VistaGriglia.Columns("tcontrolli").ColumnEdit.RaiseClick(Nothing, EventArgs.Empty))
+        Dim D1 = OrdineEvaso(8)
+        Assert.False(D1.Salva(E))
+        Assert.Equal("Troppi pezzi", E.MessaggioErrore)
+        Assert.Equal(0, S.Tabella("SELECT * FROM ordini").Rows.Count)
         D1.FORMD.Close()
     End Sub
 
