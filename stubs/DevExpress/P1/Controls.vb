@@ -145,7 +145,7 @@ Namespace DevExpress.XtraEditors
 
         ''' <summary>Vertical mode: the width stays, the height follows the wrapped text.</summary>
         Private Sub AdattaAltezza()
-            If _AutoSizeMode <> LabelAutoSizeMode.Vertical OrElse Width <= 0 Then Return
+            If _AutoSizeMode <> LabelAutoSizeMode.Vertical OrElse Width <= 0 OrElse Dock = DockStyle.Fill Then Return
             Dim h As Integer = TextRenderer.MeasureText(Text, Font, New Size(Width, Integer.MaxValue), TextFormatFlags.WordBreak).Height + Padding.Vertical
             If h <> Height Then Height = h
         End Sub

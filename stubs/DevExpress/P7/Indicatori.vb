@@ -151,7 +151,7 @@ Namespace DevExpress.XtraGauges.Win.Gauges.Circular
 
         ''' <summary>Draws the range bars as arcs on their scale (model space 250 x 250) and the labels.</summary>
         Friend Sub Disegna(g As Graphics, area As Rectangle)
-            If Bounds.Width > 0 Then area = Bounds
+            If Bounds.Width > 0 Then area.Inflate(-Bounds.Left, -Bounds.Top)
             Dim k As Single = Math.Min(area.Width, area.Height) / 250.0F
             Dim o As New PointF(area.Left + (area.Width - 250 * k) / 2, area.Top + (area.Height - 250 * k) / 2)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
