@@ -78,6 +78,7 @@ Friend Class CDGraficoTorta
     Set(ByVal value As JObject)
       _Parametri = value
       If _Parametri.Count > 0 Then
+        Titolo = _Parametri("TITLE").ToString
         LabelControl1.Text = _Parametri("TITLE").ToString
       End If
     End Set
