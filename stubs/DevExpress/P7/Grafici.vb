@@ -124,7 +124,7 @@ Namespace DevExpress.XtraCharts
         Public Property ArgumentScaleType As ScaleType = ScaleType.Auto
         Public Property ValueScaleType As ScaleType = ScaleType.Numerical
         Public Property Label As SeriesLabelBase = New SeriesLabelBase
-        Public Property View As SeriesViewBase
+        Public Property View As SeriesViewBase = New SeriesViewBase
         Public ReadOnly Property Points As New ListaGrafico(Of SeriesPoint)
         Public Sub New()
             Points.Cambiato = Sub() Owner?.Invalidate()
