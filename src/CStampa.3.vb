@@ -162,7 +162,7 @@ Partial Friend Class CStampa
 
             Dim buf() As Byte = System.Convert.FromBase64String(Template("corpo").ToString)
 
-            tf.PageUnit = MeasuringUnit.Centimeter
+            tf.PageUnit = MeasuringUnit.Millimeter
             tf.PageMargins.Top = MargineSuperiore
             tf.PageMargins.Left = MargineSinistro
             tf.PageMargins.Right = MargineDestro
@@ -175,8 +175,8 @@ Partial Friend Class CStampa
                 tf.PageSize.Width = AltezzaPagina
             End If
 
-            Dim Larghezza As Long = LarghezzaPagina - MargineSinistro - MargineDestro
-            Dim Altezza As Long = AltezzaPagina - MargineSuperiore - MargineInferiore
+            Dim Larghezza As Long = If(InOrizzontale, AltezzaPagina, LarghezzaPagina) - MargineSinistro - MargineDestro
+            Dim Altezza As Long = If(InOrizzontale, LarghezzaPagina, AltezzaPagina) - MargineSuperiore - MargineInferiore
             Dim XNumeroEtichetteInOrizzontale As Integer = 0
             Dim SpaciaturaX As Single = 0
             Dim YNumeroEtichetteInVerticale As Integer = 0

@@ -221,16 +221,17 @@ Namespace TXTextControl
         Public Property Cancel As Boolean
     End Class
 
-    ''' <summary>A frame whose contents are placed in the document when it is added.</summary>
+    ''' <summary>A frame whose contents are placed in the document when it is added; loaded later, they go to its place there.</summary>
     Public Class TextFrame
         Friend ReadOnly Contenuto As New TextControl
+        Friend Documento As TextControl
         Public Sub New(s As Size)
         End Sub
         Public Property BorderWidth As Integer
         Public Property InternalMargins As Integer()
         Public ReadOnly Property Selection As Selection
             Get
-                Return Contenuto.Selection
+                Return If(Documento, Contenuto).Selection
             End Get
         End Property
     End Class
@@ -242,7 +243,11 @@ Namespace TXTextControl
         Public Function Add(f As TextFrame, location As Point, page As Integer, mode As TextFrameInsertionMode) As Boolean
             Dim b As Byte() = Nothing
             f.Contenuto.Save(b, BinaryStreamType.InternalUnicodeFormat)
-            Owner.Append(b, BinaryStreamType.InternalUnicodeFormat, AppendSettings.AutoFormat)
+            ' Frames follow one another in the text, each from a new line.
+            Owner.Selection.Start = Owner.TextLength
+            If Owner.TextLength > 0 AndAlso Not Owner.Text.EndsWith(vbLf) AndAlso Not Owner.Text.EndsWith(ChrW(12)) Then Owner.Selection.Text = vbLf
+            Owner.Selection.Load(b, BinaryStreamType.InternalUnicodeFormat)
+            f.Documento = Owner
             Return True
         End Function
     End Class

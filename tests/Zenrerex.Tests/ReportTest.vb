@@ -221,4 +221,50 @@ Public Class ReportTest
         Assert.DoesNotContain("BARCODE", Img.Name)
         Assert.True(Img.Size.Width > 0)
     End Sub
+    ''' <summary>6.5: a label template made with its button over a table, its SQL given every row (6.9), saved, printed from a record
+    ''' as the list's print verb does (CAnagrafica.10.vb) and shown in the preview; returns the preview's text.</summary>
+    Private Function StampaEtichette(Valori As String(), Imposta As Action(Of CEditorEtichetta)) As TXTextControl.TextControl
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "clienti", "ragione", CDati.TipoCampo.Testo)
+        Dim G = Valori.Select(Function(V) NuovaRiga(S, "clienti", "ragione", V)).ToArray
+        Dim EL As New CElencoStampe
+        Rispondi(Of FSceltaSuTabella)(Sub(F)
+                                          F.RigaSelezionata = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).First(Function(R) R("tablename") = "clienti")
+                                          F.SimpleButton4.PerformClick()
+                                      End Sub)
+        EL.BarButtonItem13.PerformClick()
+        Dim ED = CType(EL.ContenitoreTAB.SelectedTabPage.Controls(0), CEditorEtichetta)
+        ED.StringheSQL(0)("stringasql") = "SELECT * FROM clienti WHERE eli=0 ORDER BY ragione"
+        ED.StringheSQL(0)("copy") = 0
+        Imposta(ED)
+        Assert.True(EL.InserisciCampo(ED.Testo, MMain.DB.CreaCTabellaDB(S, "clienti").Campi("ragione"), 1, Errore), Errore.MessaggioErrore)
+        Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
+        Dim D As New CDettaglioMobile With {.NomeTabella = "clienti", .GGUID = G(0)}
+        D.ElencoCampi("gguid")(False) = G(0)
+        Dim TX = (New CStampa).Stampa(S, ED.GGUID, D, New Dictionary(Of String, Object), False, Errore, True)
+        Assert.True(TX IsNot Nothing, Errore.MessaggioErrore)
+        Dim P As New FAnteprimaStampa With {.Dettaglio = D, .NomeTabella = D.NomeTabella}
+        P.Show()
+        P.Testo = TX
+        Return P.Testo
+    End Function
+
+    ''' <summary>A4 with 100 mm labels holds two a page: three rows give three labels on two pages, in the template's margins.</summary>
+    <Fact>
+    Public Sub EtichettePerRiga()
+        Dim T = StampaEtichette({"ROSSI", "VERDI", "BIANCHI"}, Sub(ED)
+                                                                End Sub)
+        Assert.Equal({"BIANCHI", "ROSSI", "VERDI"}, T.Text.Split({vbLf, ChrW(12)}, StringSplitOptions.RemoveEmptyEntries))
+        Assert.Equal({2, 10}, {T.Pages, CInt(T.PageMargins.Top)})
+    End Sub
+
+    ''' <summary>A4 landscape holds four 60 mm labels across and one row: five rows take two pages.</summary>
+    <Fact>
+    Public Sub EtichetteInOrizzontale()
+        Dim T = StampaEtichette({"ANNA", "BICE", "CARLO", "DINO", "ELIO"}, Sub(ED)
+                                                            ED.InOrizzontale = True
+                                                            ED.LarghezzaEtichetta = 60
+                                                        End Sub)
+        Assert.Equal(2, T.Pages)
+    End Sub
 End Class
