@@ -221,9 +221,10 @@ Public Class ReportTest
         Assert.DoesNotContain("BARCODE", Img.Name)
         Assert.True(Img.Size.Width > 0)
     End Sub
+
     ''' <summary>6.5: a label template made with its button over a table, its SQL given every row (6.9), saved, printed from a record
     ''' as the list's print verb does (CAnagrafica.10.vb) and shown in the preview; returns the preview's text.</summary>
-    Private Function StampaEtichette(Valori As String(), Imposta As Action(Of CEditorEtichetta)) As TXTextControl.TextControl
+    Private Function StampaEtichette(Valori As String(), Optional Imposta As Action(Of CEditorEtichetta) = Nothing) As TXTextControl.TextControl
         Dim S = Ambiente.NuovoSistema()
         NuovaTabella(S, "clienti", "ragione", CDati.TipoCampo.Testo)
         Dim G = Valori.Select(Function(V) NuovaRiga(S, "clienti", "ragione", V)).ToArray
@@ -236,7 +237,7 @@ Public Class ReportTest
         Dim ED = CType(EL.ContenitoreTAB.SelectedTabPage.Controls(0), CEditorEtichetta)
         ED.StringheSQL(0)("stringasql") = "SELECT * FROM clienti WHERE eli=0 ORDER BY ragione"
         ED.StringheSQL(0)("copy") = 0
-        Imposta(ED)
+        Imposta?.Invoke(ED)
         Assert.True(EL.InserisciCampo(ED.Testo, MMain.DB.CreaCTabellaDB(S, "clienti").Campi("ragione"), 1, Errore), Errore.MessaggioErrore)
         Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
         Dim D As New CDettaglioMobile With {.NomeTabella = "clienti", .GGUID = G(0)}
@@ -252,8 +253,7 @@ Public Class ReportTest
     ''' <summary>A4 with 100 mm labels holds two a page: three rows give three labels on two pages, in the template's margins.</summary>
     <Fact>
     Public Sub EtichettePerRiga()
-        Dim T = StampaEtichette({"ROSSI", "VERDI", "BIANCHI"}, Sub(ED)
-                                                                End Sub)
+        Dim T = StampaEtichette({"ROSSI", "VERDI", "BIANCHI"})
         Assert.Equal({"BIANCHI", "ROSSI", "VERDI"}, T.Text.Split({vbLf, ChrW(12)}, StringSplitOptions.RemoveEmptyEntries))
         Assert.Equal({2, 10}, {T.Pages, CInt(T.PageMargins.Top)})
     End Sub
@@ -262,9 +262,9 @@ Public Class ReportTest
     <Fact>
     Public Sub EtichetteInOrizzontale()
         Dim T = StampaEtichette({"ANNA", "BICE", "CARLO", "DINO", "ELIO"}, Sub(ED)
-                                                            ED.InOrizzontale = True
-                                                            ED.LarghezzaEtichetta = 60
-                                                        End Sub)
+                                                                              ED.InOrizzontale = True
+                                                                              ED.LarghezzaEtichetta = 60
+                                                                          End Sub)
         Assert.Equal(2, T.Pages)
     End Sub
 End Class
