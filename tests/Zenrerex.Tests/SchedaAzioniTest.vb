@@ -1,0 +1,98 @@
+Imports DevExpress.XtraBars
+Imports System.Windows.Forms
+Imports Zenrerex
+
+''' <summary>Jobs of a record card not walked in SchedaTest: history of linked records, archives, modifiers and standard comments on detail rows.</summary>
+Public Class SchedaAzioniTest
+    Private E As New CPocketSell.CErrore
+
+    Private Sub Tabella(S As CSistema, Nome As String, ParamArray Campi() As Object)
+        Assert.True(MMain.DB.CreaTabella(Nome, S, E), E.MessaggioErrore)
+        For i = 0 To Campi.Length - 1 Step 2
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CType(Campi(i + 1), CDati.TipoCampo), Nome, CStr(Campi(i)), CStr(Campi(i))) With {.VisualizzaColonna = True}, S, E, False), E.MessaggioErrore)
+        Next
+    End Sub
+
+    ''' <summary>Closes the next window of type X that shows, after Azione answered it.</summary>
+    Private Shared Sub Rispondi(Of X As Form)(Azione As Action(Of X))
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.OfType(Of X).LastOrDefault(Function(f1) f1.Visible)
+                               If F Is Nothing Then Return
+                               T.Stop()
+                               Azione(F)
+                               F.Close()
+                           End Sub
+        T.Start()
+    End Sub
+
+    ''' <summary>The item of a verb in the popup menu just built (submenus included), Nothing if not offered.</summary>
+    Private Function VoceMenu(Verbo As String) As BarItem
+        Dim Cerca As Func(Of IEnumerable(Of BarItem), BarItem) =
+            Function(Voci) Voci.Select(Function(B) If(TypeOf B Is BarSubItem, Cerca(CType(B, BarSubItem).LinksPersistInfo.Select(Function(L) L.Item)), If(TypeOf B.Tag Is Object() AndAlso CStr(B.Tag(1)) = Verbo, B, Nothing))).FirstOrDefault(Function(B) B IsNot Nothing)
+        Return Cerca(MMain.FM.BottoniMenuPop)
+    End Function
+
+    ' 4.36: the card's history tab (CStorico, CERCA) lists the records of other tables that link to the record;
+    ' one double-clicked opens in its own card window.
+    <Fact>
+    Public Sub StoricoElencaEApreIRecordCollegati()
+        Dim S = Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        Tabella(S, "clienti", "nome", CDati.TipoCampo.Testo)
+        Tabella(S, "ordini", "numero", CDati.TipoCampo.Testo)
+        Dim Cliente As New CDati.CCampo(CDati.TipoCampo.SottoTabella, "ordini", "cliente", "cliente")
+        Cliente.Parametri.Add("ntab", "clienti")
+        Assert.True(MMain.DB.SalvaCampo(Cliente, S, E, False), E.MessaggioErrore)
+        Dim Schema As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "Scheda"}
+        Assert.True(Schema.Salva(E), E.MessaggioErrore)
+        For Each V In {"clienti (gguid,nome) VALUES ('s1','Rossi')", "ordini (gguid,numero,cliente,gguid_cliente) VALUES ('o1','7','Rossi','s1')", "ordini (gguid,numero,cliente,gguid_cliente) VALUES ('o2','8','Rossi','s1')", "ordini (gguid,numero) VALUES ('o3','9')"}
+            Assert.True(S.EseguiSQL("INSERT INTO " & V, E, "T1"), E.MessaggioErrore)
+        Next
+        Dim Scheda As IDettaglio = MMain.FM.AggiungiDettaglio(Nothing, "s1", New CDati.CModulo With {.NomeTabella = "clienti"}, Nothing, Nothing, E)
+        Assert.IsType(Of CDettaglio)(Scheda)
+        Dim St As CStorico = Scheda.Storico
+        GetType(CStorico).GetMethod("CTabella1_EventoBottonePremuto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(St, {Nothing, Nothing, "CERCA"})
+        Assert.Equal({"o1", "o2"}, St.CTabella1.TabellaDati.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("gguidd"))).OrderBy(Function(g) g))
+        St.CTabella1.VistaGriglia.FocusedRowHandle = St.CTabella1.TabellaDati.Rows.IndexOf(St.CTabella1.TabellaDati.Select("gguidd='o2'")(0))
+        Dim Numero As String = Nothing
+        Rispondi(Of FDettaglioA)(Sub(F) Numero = CType(F.Controls.OfType(Of CDettaglioMobile).Single, IDettaglio).ElencoCampi("numero")(False))
+        St.CTabella1.DoppioClickRepository()
+        Assert.Equal("8", Numero)
+        Assert.True(Scheda.ChiudiDettaglio(E), E.MessaggioErrore)
+    End Sub
+
+    ' 4.9: archives are refused at FREE (the card's Actions offer only the upgrade); as super user a new archive
+    ' takes the saved record out of the section's list and into the archive's.
+    <Fact>
+    Public Sub NuovoArchivioTogliELaSchedaDallElenco()
+        Dim S = Ambiente.NuovoSistema()
+        Tabella(S, "clienti", "nome", CDati.TipoCampo.Testo)
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-clienti',1,1,'7',31,'clienti','{}','Clienti',2,'',0,0)", E, "T1", False), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", E, "T1"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Dim Voce As Func(Of FMain.CVoceMenu) = Function() MMain.FM.VociMenu.First(Function(V) V.Modulo.NomeTabella = "clienti" AndAlso V.Cestino = 0 AndAlso V.NumeroArchivio = 0)
+        Dim D As CDettaglioMobile = MMain.FM.AggiungiDettaglio(Nothing, "c1", New CDati.CModulo With {.NomeTabella = "clienti"}, Nothing, Nothing, E)
+        MMain.NT.PulsanteAzioniDettaglio(D, D)
+        Assert.Null(VoceMenu("NUOVOARCHIVIO"))
+        Assert.NotNull(VoceMenu("PASSSAABASIC"))
+        Try
+            MMain.NT.SuperU = True
+            MMain.NT.PulsanteAzioniDettaglio(D, D)
+            Rispondi(Of FInputBox)(Sub(F) F.Valore = "Vecchi")
+            VoceMenu("NUOVOARCHIVIO").PerformClick()
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+            Dim Arc As Integer = CInt(S.Tabella("SELECT arcindex FROM so_archives WHERE archivename='Vecchi' AND tablename='clienti'").Rows(0)(0))
+            Assert.Equal(Arc, CInt(S.Tabella("SELECT arc FROM clienti").Rows(0)(0)))
+            Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+            MMain.FM.SelezioneVoceMenu(Voce())
+            Assert.Equal(0, CType(MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0), CAnagrafica).CTabella1.VistaGriglia.RowCount)
+            MMain.FM.SelezioneVoceMenu(Voce().Archivi.Values.Single(Function(A) A.NumeroArchivio = Arc))
+            Assert.Equal(1, CType(MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0), CAnagrafica).CTabella1.VistaGriglia.RowCount)
+        Finally
+            MMain.NT.SuperU = False
+            D.ChiudiDettaglio(E)
+        End Try
+    End Sub
+End Class
