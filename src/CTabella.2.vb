@@ -345,7 +345,7 @@ Partial Class CTabella
                 For Each colonna As GridColumn In VistaGriglia.Columns
                     Select Case CType(colonna.Tag, CDati.CCampoControllo).TipoCampo
                         Case CDati.TipoCampo.Email, CDati.TipoCampo.Testo, CDati.TipoCampo.File
-                            CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.HideTextEditor
+                            If TypeOf colonna.ColumnEdit Is RepositoryItemButtonEdit Then CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.HideTextEditor Else colonna.OptionsColumn.AllowEdit = False
                         Case Else
                             colonna.OptionsColumn.AllowEdit = False
                     End Select

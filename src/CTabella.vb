@@ -140,7 +140,7 @@ Partial Friend Class CTabella
     Public GGUIDListaColori As String
     Public CampiStati As New Dictionary(Of String, CDati.CCampoControllo)
     Public ModificatoriValori As JArray
-    Public Commenti As JArray
+    Public Commenti As New JArray
     Public ListaModificatori As New Dictionary(Of String, String)
     Public ChiaviModificatori As New List(Of String)
     Public CampiNONDuplicabili As New List(Of String)

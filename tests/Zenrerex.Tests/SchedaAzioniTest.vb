@@ -21,7 +21,7 @@ Public Class SchedaAzioniTest
                                If F Is Nothing Then Return
                                T.Stop()
                                Azione(F)
-                               F.Close()
+                               If F.Visible Then F.Close()
                            End Sub
         T.Start()
     End Sub
@@ -94,5 +94,60 @@ Public Class SchedaAzioniTest
             MMain.NT.SuperU = False
             D.ChiudiDettaglio(E)
         End Try
+    End Sub
+
+    ''' <summary>A new order's card whose detail table "righe" (listino, prezzo = [listino], sconto, descrizione) has the modifier and comment Parametri.</summary>
+    Private Function Ordine(Parametri As String) As CDettaglioMobile
+        Dim S = Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        Tabella(S, "frasi", "testo", CDati.TipoCampo.Testo)
+        Tabella(S, "righe", "listino", CDati.TipoCampo.NumeroVirgola, "prezzo", CDati.TipoCampo.NumeroVirgola, "sconto", CDati.TipoCampo.Testo, "descrizione", CDati.TipoCampo.Testo)
+        Tabella(S, "ordini", "numero", CDati.TipoCampo.Testo)
+        For Each Q In {"so_tables SET param='{""additionals_tables"":[""righe""]}' WHERE tablename='ordini'", "so_tables SET param='" & Parametri & "',expressions='[{""key"":""[prezzo]"",""exp"":""[listino]""}]' WHERE tablename='righe'"}
+            Assert.True(S.EseguiSQL("UPDATE " & Q, E, "T1"), E.MessaggioErrore)
+        Next
+        For Each T In {"Consegna urgente", "Fragile"}
+            Assert.True(S.EseguiSQL("INSERT INTO frasi (gguid,testo) VALUES ('" & T & "','" & T & "')", E, "T2"), E.MessaggioErrore)
+        Next
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("ordini", "", E)
+        Assert.True(D IsNot Nothing AndAlso MMain.FM.AggiungiDettaglioMobile(D, E), E.MessaggioErrore)
+        For Each L In {100, 200}
+            D.TabelleAggiuntive("righe").AggiungiRiga()("listino") = L
+        Next
+        D.TabelleAggiuntive("righe").VistaGriglia.SelectRow(0)
+        Return D
+    End Function
+
+    ' 4.19: the modifiers of a detail table (+%, -%, zero, reset from its Modificatori button) change the selected
+    ' row's modifier cell and its price is recalculated from it; the other row stays.
+    <Fact>
+    Public Sub ModificatoriSulleRigheSelezionate()
+        Dim D = Ordine("{""MOD"":[{""DESC"":""Sconto"",""CPVAL"":""[prezzo]"",""CPMOD"":""[sconto]""}]}")
+        Dim Righe = D.TabelleAggiuntive("righe").TabellaDati.Rows
+        For Each P In {({"MOD_AUMENTAPER", "10", "PP10", 110.0}), ({"MOD_DIMINUISCIPER", "50", "PP10 PM50", 55.0}), ({"MOD_AZZERA", FMessaggio.TipoMessaggio.Si, "PP10 PM50 VV0", 0.0}), ({"MOD_RESET", FMessaggio.TipoMessaggio.Si, "", 100.0})}
+            MMain.NT.PulsanteModificatoriTabella(D.TabelleAggiuntive("righe"))
+            Rispondi(Of Form)(Sub(F) If TypeOf F Is FInputBox Then CType(F, FInputBox).Valore = P(1) Else CType(F, FMessaggio).Valore = P(1))
+            VoceMenu(P(0)).PerformClick()
+            Assert.Equal({P(2), P(3)}, {CStr(Righe(0)("sconto")), CDbl(Righe(0)("prezzo"))})
+        Next
+        Assert.Equal(200.0, CDbl(Righe(1)("prezzo")))
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
+    End Sub
+
+    ' 4.20: the table's standard comment (its Commenti button, one comment so no menu) lists the rows of the comment's
+    ' table; the one clicked is copied into the selected detail row.
+    <Fact>
+    Public Sub CommentoStandardNellaRigaSelezionata()
+        Dim D = Ordine("{""NOTE"":[{""DESC"":""Frasi"",""TAB"":""frasi"",""ABBI"":[{""FROM"":""[testo]"",""TO"":""[descrizione]""}]}]}")
+        Rispondi(Of FSceltaCommenti)(Sub(F)
+                                         Dim G As DataGridView = F.CTabella1.Griglia.Controls.OfType(Of DataGridView).First
+                                         Dim R As Drawing.Rectangle = G.GetCellDisplayRectangle(0, G.Rows.Cast(Of DataGridViewRow).First(Function(x) CType(x.DataBoundItem, DataRowView)("testo") = "Fragile").Index, False)
+                                         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(G, {New MouseEventArgs(MouseButtons.Left, 1, R.X + 2, R.Y + 2, 0)})
+                                     End Sub)
+        MMain.NT.PulsanteCommentiTabella(D.TabelleAggiuntive("righe"))
+        Dim Righe = D.TabelleAggiuntive("righe").TabellaDati.Rows
+        Assert.Equal({"Fragile", ""}, {CStr(Righe(0)("descrizione")), CStr(Righe(1)("descrizione"))})
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
     End Sub
 End Class
