@@ -63,7 +63,7 @@ Public Class SchedaAzioniTest
     End Sub
 
     ' 4.9: archives are refused at FREE (the card's Actions offer only the upgrade); as super user a new archive
-    ' takes the saved record out of the section's list and into the archive's.
+    ' takes the saved record out of the section's list and into the archive's; removed from it, it has no archive again.
     <Fact>
     Public Sub NuovoArchivioTogliELaSchedaDallElenco()
         Dim S = Ambiente.NuovoSistema()
@@ -90,6 +90,11 @@ Public Class SchedaAzioniTest
             Assert.Equal(0, CType(MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0), CAnagrafica).CTabella1.VistaGriglia.RowCount)
             MMain.FM.SelezioneVoceMenu(Voce().Archivi.Values.Single(Function(A) A.NumeroArchivio = Arc))
             Assert.Equal(1, CType(MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0), CAnagrafica).CTabella1.VistaGriglia.RowCount)
+            ' Taken out of it (REMOVETOARC: archive "0", the first ARCHIVIO item) and saved, it is back in no archive.
+            MMain.NT.PulsanteAzioniDettaglio(D, D)
+            VoceMenu("ARCHIVIO").PerformClick()
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+            Assert.Equal(0, CInt(S.Tabella("SELECT arc FROM clienti").Rows(0)(0)))
         Finally
             MMain.NT.SuperU = False
             D.ChiudiDettaglio(E)
