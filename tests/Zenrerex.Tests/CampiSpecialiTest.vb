@@ -1,0 +1,135 @@
+Imports System.Windows.Forms
+Imports Zenrerex
+
+''' <summary>Signature, rich HTML, file and image fields: filled through their own dialogs, saved with the card and shown again when it is reopened.</summary>
+Public Class CampiSpecialiTest
+    Private E As New CPocketSell.CErrore
+
+    ''' <summary>A new table with the given fields (name, kind...), made as the table designer makes it.</summary>
+    Private Function Tabella(S As CSistema, ParamArray Campi() As Object) As String
+        Dim Nome = "t" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Assert.True(MMain.DB.CreaTabella(Nome, S, E), E.MessaggioErrore)
+        For i = 0 To Campi.Length - 1 Step 2
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(Campi(i), Nome, Campi(i + 1)), S, E, False), E.MessaggioErrore)
+        Next
+        Return Nome
+    End Function
+
+    ''' <summary>The card of a record (new if G is empty) as the main window opens it, in its own window.</summary>
+    Private Function Scheda(Tab As String, Optional G As String = "") As CDettaglioMobile
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        Dim D = MMain.FM.CaricaDettaglioMobile(Tab, G, E)
+        Assert.True(D IsNot Nothing, E.MessaggioErrore)
+        Assert.True(MMain.FM.AggiungiDettaglioMobile(D, E), E.MessaggioErrore)
+        Return D
+    End Function
+
+    ''' <summary>Runs Risposta on the dialog Trova picks once it shows (the dialog's own message loop runs the timer).</summary>
+    Private Function Rispondi(Trova As Func(Of Form, Boolean), Risposta As Action(Of Form)) As Timer
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso Trova(x))
+                               If F Is Nothing Then Return
+                               T.Stop() : Risposta(F)
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
+    ''' <summary>Answers the file dialog (open or save) with Percorso.</summary>
+    Private Function RispondiFile(Percorso As String) As Timer
+        Dim Bottone = Function(F As Form) Discendenti(F).OfType(Of Button).FirstOrDefault(Function(x) {"Open", "Save"}.Contains(x.Text.Replace("&", "")))
+        Return Rispondi(Function(F) F.Modal AndAlso Bottone(F) IsNot Nothing,
+                        Sub(F)
+                            Discendenti(F).OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Percorso
+                            Bottone(F).PerformClick()
+                        End Sub)
+    End Function
+
+    ''' <summary>Presses the field editor's button N (a button of its ButtonEdit or its context button tagged N).</summary>
+    Private Sub Premi(Editor As Control, N As Integer)
+        Dim B = Discendenti(Editor).OfType(Of Button).ToList()
+        Call If(B.FirstOrDefault(Function(x) TypeOf x.Tag Is DevExpress.Utils.ContextItem AndAlso CInt(CType(x.Tag, DevExpress.Utils.ContextItem).Tag) = N), B(N)).PerformClick()
+    End Sub
+
+    Private Function Discendenti(C As Control) As List(Of Control)
+        Dim L As New List(Of Control)
+        For Each F As Control In C.Controls
+            L.Add(F) : L.AddRange(Discendenti(F))
+        Next
+        Return L
+    End Function
+
+    Private Sub Mouse(C As Control, Evento As String, X As Integer, Y As Integer)
+        GetType(Control).GetMethod(Evento, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub FirmaDisegnataTornaAllaRiapertura()
+        Dim Tab = Tabella(Ambiente.NuovoSistema(), "firma", CDati.TipoCampo.Firma)
+        Dim D = Scheda(Tab)
+        Rispondi(Function(F) TypeOf F Is FFirma, Sub(F)
+                                                     Dim P As Control = CType(F, FFirma).PictureEdit1
+                                                     Mouse(P, "OnMouseDown", 20, 40)
+                                                     For X = 20 To 120 Step 5 : Mouse(P, "OnMouseMove", X, 40) : Next
+                                                     CType(F, FFirma).SimpleButton4.PerformClick()
+                                                 End Sub)
+        Premi(D.ElencoCampi("firma").Controllo, 0)
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        D.FORMD.Close()
+        Dim R = Scheda(Tab, D.GGUID)
+        Dim Firma As Drawing.Bitmap = CType(R.ElencoCampi("firma").Controllo, CFirma).TextEdit1.Image
+        Assert.Equal(Drawing.Color.Black.ToArgb, Firma.GetPixel(70, 40).ToArgb)
+        Assert.Equal(Drawing.Color.White.ToArgb, Firma.GetPixel(70, 80).ToArgb)
+        R.FORMD.Close()
+    End Sub
+
+    <Fact>
+    Public Sub HtmlModificatoSalvatoNelRecord()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = Tabella(S, "testo", CDati.TipoCampo.Html)
+        Dim D = Scheda(Tab)
+        Rispondi(Function(F) TypeOf F Is FHtml, Sub(F)
+                                                    Dim H As FHtml = F
+                                                    H.TextEdit1.Text = "Ciao mondo & co"
+                                                    H.BarButtonItem2.PerformClick()
+                                                    H.Close()
+                                                End Sub)
+        CType(D.ElencoCampi("testo").Controllo, CHtml).barButtonItem1.PerformClick()
+        Assert.True(D.MODATT)
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Assert.Contains("Ciao mondo &amp; co", CStr(S.Tabella("SELECT testo FROM " & Tab).Rows(0)(0)))
+        D.FORMD.Close()
+        Dim R = Scheda(Tab, D.GGUID)
+        Assert.Equal("Ciao mondo & co", CType(R.ElencoCampi("testo").Controllo, CHtml).TextEdit1.Text)
+        R.FORMD.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FileEImmagineTornanoAllaRiapertura()
+        Dim Tab = Tabella(Ambiente.NuovoSistema(), "documento", CDati.TipoCampo.File, "foto", CDati.TipoCampo.Immagine)
+        Dim D = Scheda(Tab)
+        Dim Cartella = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Cartella)
+        File.WriteAllText(Path.Combine(Cartella, "nota.txt"), "contenuto")
+        Using B As New Drawing.Bitmap(300, 200)
+            B.Save(Path.Combine(Cartella, "foto.png"), Drawing.Imaging.ImageFormat.Png)
+        End Using
+        RispondiFile(Path.Combine(Cartella, "nota.txt"))
+        Premi(D.ElencoCampi("documento").Controllo, 0)
+        RispondiFile(Path.Combine(Cartella, "foto.png"))
+        Premi(D.ElencoCampi("foto").Controllo, 0)
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        D.FORMD.Close()
+
+        Dim R = Scheda(Tab, D.GGUID)
+        Assert.Equal("nota.txt", CType(R.ElencoCampi("documento").Controllo, CFile).TextEdit1.Text)
+        Assert.Equal(300, CType(R.ElencoCampi("foto").Controllo, CImmagine).TextEdit1.Image.Width)
+        ' "save as" writes the stored file back out
+        Dim Copia = Path.Combine(Cartella, "copia.txt")
+        RispondiFile(Copia)
+        Premi(R.ElencoCampi("documento").Controllo, 2)
+        Assert.Equal("contenuto", File.ReadAllText(Copia))
+        R.FORMD.Close()
+    End Sub
+End Class
