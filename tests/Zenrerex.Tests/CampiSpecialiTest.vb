@@ -107,7 +107,8 @@ Public Class CampiSpecialiTest
 
     <Fact>
     Public Sub FileEImmagineTornanoAllaRiapertura()
-        Dim Tab = Tabella(Ambiente.NuovoSistema(), "documento", CDati.TipoCampo.File, "foto", CDati.TipoCampo.Immagine)
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = Tabella(S, "documento", CDati.TipoCampo.File, "foto", CDati.TipoCampo.Immagine)
         Dim D = Scheda(Tab)
         Dim Cartella = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Cartella)
@@ -130,6 +131,13 @@ Public Class CampiSpecialiTest
         RispondiFile(Copia)
         Premi(R.ElencoCampi("documento").Controllo, 2)
         Assert.Equal("contenuto", File.ReadAllText(Copia))
+        ' both removed: the record is emptied and the stored files deleted
+        Dim Salvati = {"documento", "foto"}.Select(Function(C) Newtonsoft.Json.Linq.JObject.Parse(R.ElencoCampi(C)(False))("gguidfile").ToString).ToList
+        Premi(R.ElencoCampi("documento").Controllo, 1)
+        Premi(R.ElencoCampi("foto").Controllo, 1)
+        Assert.True(R.Salva(E), E.MessaggioErrore)
+        Assert.Equal({"", ""}, {CStr(S.Tabella("SELECT documento FROM " & Tab).Rows(0)(0)), CStr(S.Tabella("SELECT foto FROM " & Tab).Rows(0)(0))})
+        Assert.All(Salvati, Sub(G) Assert.Null(MMain.DB.RecuperaFile(S, Tab, G)))
         R.FORMD.Close()
     End Sub
 End Class
