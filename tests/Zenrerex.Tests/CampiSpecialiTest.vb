@@ -10,7 +10,7 @@ Public Class CampiSpecialiTest
         Dim Nome = "t" & Guid.NewGuid.ToString("N").Substring(0, 6)
         Assert.True(MMain.DB.CreaTabella(Nome, S, E), E.MessaggioErrore)
         For i = 0 To Campi.Length - 1 Step 2
-            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(Campi(i), Nome, Campi(i + 1)), S, E, False), E.MessaggioErrore)
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(Campi(i), Nome, Campi(i + 1)) With {.VisualizzaColonna = True}, S, E, False), E.MessaggioErrore)
         Next
         Return Nome
     End Function
@@ -139,5 +139,35 @@ Public Class CampiSpecialiTest
         Assert.Equal({"", ""}, {CStr(S.Tabella("SELECT documento FROM " & Tab).Rows(0)(0)), CStr(S.Tabella("SELECT foto FROM " & Tab).Rows(0)(0))})
         Assert.All(Salvati, Sub(G) Assert.Null(MMain.DB.RecuperaFile(S, Tab, G)))
         R.FORMD.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FileCaricatoNellaRigaDellaScheda()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Righe = Tabella(S, "allegato", CDati.TipoCampo.File)
+        Dim Tab = Tabella(S, "nome", CDati.TipoCampo.Testo)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""" & Righe & """]}' WHERE tablename='" & Tab & "'", E, "T1"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D = Scheda(Tab)
+        Dim T = D.TabelleAggiuntive(Righe)
+        T.AggiungiRiga()
+        Dim Pagina As Control = T
+        While Not TypeOf Pagina Is DevExpress.XtraTab.XtraTabPage : Pagina = Pagina.Parent : End While
+        D.ContenitoreTAB.SelectedTabPage = Pagina
+        ' the file cell clicked: its menu's "load file" answered with a file
+        Dim Griglia = Discendenti(T).OfType(Of DataGridView).First
+        Griglia.CurrentCell = Griglia.Rows(0).Cells(Griglia.Columns.Cast(Of DataGridViewColumn).First(Function(C) C.DataPropertyName = "file_allegato").Index)
+        Griglia.BeginEdit(False)
+        Dim Cella = Discendenti(T).OfType(Of DevExpress.XtraEditors.ButtonEdit).First
+        Mouse(Discendenti(Cella).OfType(Of TextBox).First, "OnClick", 5, 5)
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(Origine, "riga")
+        RispondiFile(Origine)
+        MMain.FM.BottoniMenuPop.First(Function(B) TypeOf B.Tag Is Object() AndAlso CStr(B.Tag(0)) = "CARICAFILE").PerformClick()
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Righe).Rows(0)
+        Assert.Equal(Path.GetFileName(Origine), R("file_allegato"))
+        Assert.Equal("riga", System.Text.Encoding.UTF8.GetString(MMain.DB.RecuperaFile(S, Righe, Newtonsoft.Json.Linq.JObject.Parse(R("allegato"))("gguidfile").ToString)))
+        D.FORMD.Close()
     End Sub
 End Class

@@ -751,7 +751,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             CloseEditor()
             Dim r = GetDataRow(e.RowIndex)
             _EditorRiga = e.RowIndex : _EditorColonna = c
-            _Editor = New DevExpress.XtraGrid.EditorInCella(t, t.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False), c.ColumnEdit,
+            Dim rc = t.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False) : rc.Offset(t.Location) ' in the GridControl, as the callers take the editor's Parent
+            _Editor = New DevExpress.XtraGrid.EditorInCella(t.Parent, rc, c.ColumnEdit,
                 If(r IsNot Nothing AndAlso r.Table.Columns.Contains(c.FieldName), r(c.FieldName), Nothing), AddressOf TastoEditor)
             AddHandler _Editor.Controllo.Leave, Sub(s, a) CloseEditor()
         End Sub
