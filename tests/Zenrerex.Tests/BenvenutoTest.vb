@@ -1,0 +1,81 @@
+Imports System.Windows.Forms
+Imports DevExpress.XtraVerticalGrid.Rows
+Imports Zenrerex
+
+''' <summary>The welcome page configured in Options (Settings D-One) and its action boxes, as the main window shows them.</summary>
+Public Class BenvenutoTest
+
+    ''' <summary>A database with a section on table info, the main window shown, and the welcome page
+    ''' set in the Options page's welcome rows: a title and box 1 acting on table info.</summary>
+    Private Function Configura(Azione As CBoxBenvenuto.TipoAzione) As FMain
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Using C = S.CN.CreateCommand()
+            C.CommandText = "INSERT INTO so_forms (gguid,tid,eli,arc,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton,ut,uta,exp,gguidp,tap,dsp,dsc,utc) VALUES (?,0,0,0,1,7,7,'info','',?,?,'',1,0,'','','','','','','','')"
+            C.Parameters.AddWithValue("g", Guid.NewGuid.ToString) : C.Parameters.AddWithValue("l", "Clienti") : C.Parameters.AddWithValue("t", CInt(CDati.TipoModulo.Anagrafica))
+            C.ExecuteNonQuery()
+        End Using
+        ' The welcome rows (Settings D-One tab) are shown to a distributor's account, whose custom data from the server lists the database's seed.
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountMCP("locale").CustomData("SEED") = New Newtonsoft.Json.Linq.JArray(S.Seme)
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM = New FMain
+        MMain.FM.Show() : Application.DoEvents()
+        MMain.FM.ApriOpzioni()
+        Dim O As COpzioni = MMain.FM.PaginaOpzioni
+        O.ContenitoreTAB.SelectedTabPage = O.XtraTabPage18
+        Application.DoEvents()
+        Dim Righe = O.CEditorSettaggi2.category1.ChildRows
+        Righe.First(Function(R) R.Tag Is Nothing AndAlso R.Properties.Caption = MMain.NT.TR("TITLE")).Properties.Value = "Benvenuti"
+        For Each R In Righe.Where(Function(X) TypeOf X.Tag Is Object() AndAlso X.Tag(0) = 1)
+            Select Case R.Tag(1)
+                Case "1" : R.Properties.Value = "Nuovo cliente"
+                Case "4" : R.Properties.Value = MMain.DB.ElencoAzioniBenvenuto(Azione)
+                Case "5" : R.Properties.Value = "info"
+            End Select
+        Next
+        O.SimpleButton4.PerformClick()
+        Application.DoEvents()
+        Return MMain.FM
+    End Function
+
+    ' Job 9.9 + 9.8: the title and box set in Options are saved, read back at the next login, and shown by the welcome entry.
+    <Fact>
+    Public Sub BenvenutoConfiguratoMostraTitoloEBox()
+        Dim F = Configura(CBoxBenvenuto.TipoAzione.NuovaScheda)
+        Try
+            Dim S2 As New CSistema With {.NomeSistema = MMain.NT.Sistema.NomeSistema, .StringaDataBase = MMain.NT.Sistema.StringaDataBase, .PercorsoDataBase = MMain.NT.Sistema.PercorsoDataBase}
+            Dim E As New CPocketSell.CErrore
+            Assert.True(S2.ApriSistema("admin", "admin", E), E.MessaggioErrore)
+            Assert.Equal("Benvenuti", S2.TitoloBenvenuto)
+            Assert.Equal("Nuovo cliente", S2.BoxBenvenuto(0)("T").ToString)
+            S2.CN.Close()
+            ' The save rebuilt the menu with the welcome entry first and opened it.
+            Assert.Equal(MMain.NT.TR("WELCOME"), F.VociMenu.First.Etichetta)
+            Dim B = Assert.IsType(Of CBenvenuto)(F.ContenitoreTAB.SelectedTabPage.Controls(0))
+            Assert.Equal("Benvenuti", B.Label1.Text)
+            Assert.True(B.PanelControl3.Visible)
+            Assert.False(B.PanelControl2.Visible)
+            Assert.Equal("Nuovo cliente", B.CBoxBenvenuto1.Label1.Text)
+        Finally
+            F.Dispose()
+        End Try
+    End Sub
+
+    ' Job 9.8: clicking a "new card" box opens a new card of its table.
+    <Fact>
+    Public Sub BoxNuovaSchedaApreScheda()
+        Dim F = Configura(CBoxBenvenuto.TipoAzione.NuovaScheda)
+        Try
+            Dim Prima As Integer = MMain.FormAttivi.Count
+            Dim B As CBenvenuto = F.ContenitoreTAB.SelectedTabPage.Controls(0)
+            B.CBoxBenvenuto1.Label1.GetType.GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(B.CBoxBenvenuto1.Label1, {EventArgs.Empty})
+            Application.DoEvents()
+            Assert.Equal(Prima + 1, MMain.FormAttivi.Count)
+            Assert.Equal("info", Assert.IsType(Of CDettaglioMobile)(MMain.FormAttivi.Last.Controls(0)).TabellaDB.NomeTabella)
+        Finally
+            For Each D In MMain.FormAttivi.ToList : D.Dispose() : Next
+            MMain.FormAttivi.Clear()
+            F.Dispose()
+        End Try
+    End Sub
+End Class
