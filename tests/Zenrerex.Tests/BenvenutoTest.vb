@@ -53,7 +53,8 @@ Public Class BenvenutoTest
             Assert.Equal(MMain.NT.TR("WELCOME"), F.VociMenu.First.Etichetta)
             Dim B = Assert.IsType(Of CBenvenuto)(F.ContenitoreTAB.SelectedTabPage.Controls(0))
             Assert.Equal("Benvenuti", B.Label1.Text)
-            Assert.True(B.PanelControl3.Visible)
+            ' Box 1 is shown in the strip's first column, which takes the whole width; box 2 is empty and hidden.
+            Assert.True(B.PanelControl3.Visible AndAlso B.PanelControl3.Width > B.Width / 2, B.PanelControl3.Bounds.ToString)
             Assert.False(B.PanelControl2.Visible)
             Assert.Equal("Nuovo cliente", B.CBoxBenvenuto1.Label1.Text)
         Finally
