@@ -1,13 +1,12 @@
 Imports System.Windows.Forms
-Imports DevExpress.XtraVerticalGrid.Rows
 Imports Zenrerex
 
 ''' <summary>The welcome page configured in Options (Settings D-One) and its action boxes, as the main window shows them.</summary>
 Public Class BenvenutoTest
 
     ''' <summary>A database with a section on table info, the main window shown, and the welcome page
-    ''' set in the Options page's welcome rows: a title and box 1 acting on table info.</summary>
-    Private Function Configura(Azione As CBoxBenvenuto.TipoAzione) As FMain
+    ''' set in the Options page's welcome rows: a title and box 1, a new card of table info.</summary>
+    Private Function Configura() As FMain
         Dim S As CSistema = Ambiente.NuovoSistema()
         Using C = S.CN.CreateCommand()
             C.CommandText = "INSERT INTO so_forms (gguid,tid,eli,arc,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton,ut,uta,exp,gguidp,tap,dsp,dsc,utc) VALUES (?,0,0,0,1,7,7,'info','',?,?,'',1,0,'','','','','','','','')"
@@ -29,7 +28,7 @@ Public Class BenvenutoTest
         For Each R In Righe.Where(Function(X) TypeOf X.Tag Is Object() AndAlso X.Tag(0) = 1)
             Select Case R.Tag(1)
                 Case "1" : R.Properties.Value = "Nuovo cliente"
-                Case "4" : R.Properties.Value = MMain.DB.ElencoAzioniBenvenuto(Azione)
+                Case "4" : R.Properties.Value = MMain.DB.ElencoAzioniBenvenuto(CBoxBenvenuto.TipoAzione.NuovaScheda)
                 Case "5" : R.Properties.Value = "info"
             End Select
         Next
@@ -41,7 +40,7 @@ Public Class BenvenutoTest
     ' Job 9.9 + 9.8: the title and box set in Options are saved, read back at the next login, and shown by the welcome entry.
     <Fact>
     Public Sub BenvenutoConfiguratoMostraTitoloEBox()
-        Dim F = Configura(CBoxBenvenuto.TipoAzione.NuovaScheda)
+        Dim F = Configura()
         Try
             Dim S2 As New CSistema With {.NomeSistema = MMain.NT.Sistema.NomeSistema, .StringaDataBase = MMain.NT.Sistema.StringaDataBase, .PercorsoDataBase = MMain.NT.Sistema.PercorsoDataBase}
             Dim E As New CPocketSell.CErrore
@@ -65,7 +64,7 @@ Public Class BenvenutoTest
     ' Job 9.8: clicking a "new card" box opens a new card of its table.
     <Fact>
     Public Sub BoxNuovaSchedaApreScheda()
-        Dim F = Configura(CBoxBenvenuto.TipoAzione.NuovaScheda)
+        Dim F = Configura()
         Try
             Dim Prima As Integer = MMain.FormAttivi.Count
             Dim B As CBenvenuto = F.ContenitoreTAB.SelectedTabPage.Controls(0)
@@ -73,6 +72,7 @@ Public Class BenvenutoTest
             Application.DoEvents()
             Assert.Equal(Prima + 1, MMain.FormAttivi.Count)
             Assert.Equal("info", Assert.IsType(Of CDettaglioMobile)(MMain.FormAttivi.Last.Controls(0)).TabellaDB.NomeTabella)
+            Assert.True(MMain.FormAttivi.Last.Visible)
         Finally
             For Each D In MMain.FormAttivi.ToList : D.Dispose() : Next
             MMain.FormAttivi.Clear()
