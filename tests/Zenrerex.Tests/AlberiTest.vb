@@ -36,10 +36,6 @@ Public Class AlberiTest
         T.Start()
     End Sub
 
-    Private Shared Function Discendenti(C As Control) As IEnumerable(Of Control)
-        Return C.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Discendenti(x)))
-    End Function
-
     ''' <summary>The button above the tree whose Tag is the given one, pressed.</summary>
     Private Shared Sub Premi(Albero As DevExpress.XtraTreeList.TreeList, Tag As Integer)
         Albero.Parent.Controls.OfType(Of DevExpress.XtraBars.Docking2010.WindowsUIButtonPanel).Single().Controls.OfType(Of Button).First(Function(b) CInt(CType(b.Tag, DevExpress.XtraBars.Docking2010.WindowsUIButton).Tag) = Tag).PerformClick()

@@ -25,4 +25,9 @@ Friend Module Ambiente
         MMain.FM = Nothing
         Return S
     End Function
+
+    ''' <summary>Every control inside C, at any depth.</summary>
+    Friend Function Discendenti(C As Windows.Forms.Control) As IEnumerable(Of Windows.Forms.Control)
+        Return C.Controls.Cast(Of Windows.Forms.Control).SelectMany(Function(x) {x}.Concat(Discendenti(x)))
+    End Function
 End Module

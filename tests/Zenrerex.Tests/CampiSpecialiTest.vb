@@ -52,14 +52,6 @@ Public Class CampiSpecialiTest
         Call If(B.FirstOrDefault(Function(x) TypeOf x.Tag Is DevExpress.Utils.ContextItem AndAlso CInt(CType(x.Tag, DevExpress.Utils.ContextItem).Tag) = N), B(N)).PerformClick()
     End Sub
 
-    Private Function Discendenti(C As Control) As List(Of Control)
-        Dim L As New List(Of Control)
-        For Each F As Control In C.Controls
-            L.Add(F) : L.AddRange(Discendenti(F))
-        Next
-        Return L
-    End Function
-
     Private Sub Mouse(C As Control, Evento As String, X As Integer, Y As Integer)
         GetType(Control).GetMethod(Evento, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
     End Sub

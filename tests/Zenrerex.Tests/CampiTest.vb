@@ -42,13 +42,6 @@ Public Class CampiTest
         Call If(Contesto, B(N)).PerformClick()
         T.Stop()
     End Sub
-    Private Function Discendenti(C As Control) As List(Of Control)
-        Dim L As New List(Of Control)
-        For Each F As Control In C.Controls
-            L.Add(F) : L.AddRange(Discendenti(F))
-        Next
-        Return L
-    End Function
 
     <Fact>
     Public Sub FileAllegatoSalvatoERiletto()
