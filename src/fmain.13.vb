@@ -426,8 +426,13 @@ Partial Friend Class FMain
     End Sub
 
     Private Sub NavButton17_ElementClick(sender As Object, e As NavElementEventArgs) Handles NavButton17.ElementClick
-        ' Opens the support page in the current UI language, scrolled to the #cta anchor.
-        Process.Start("https://vendor.example/s/support?lang=" & MMain.NT.Lingua & "#cta")
+        ' Opens the support page in the current UI language, scrolled to the #cta anchor. A
+        ' failure to launch is shown to the user rather than thrown.
+        Try
+            Process.Start("https://vendor.example/s/support?lang=" & MMain.NT.Lingua & "#cta")
+        Catch ex As Exception
+            MMain.FM.VisualizzaErrore(ex.Message)
+        End Try
     End Sub
 
     Private Sub NavButton19_ElementClick(sender As Object, e As NavElementEventArgs) Handles NavButton19.ElementClick
