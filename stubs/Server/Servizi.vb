@@ -128,7 +128,7 @@ Module Servizi
                 Dim n As Integer = Stato("nextid") : Stato("nextid") = n + 1
                 Dim codice As String = New Random().Next(100000, 999999).ToString
                 Stato("accounts")(email) = New JObject From {{"id", n}, {"email", email}, {"hash", b("password")}, {"token", Guid.NewGuid.ToString("N")},
-                    {"confirmed", b("no_email_confirmation") IsNot Nothing}, {"code", codice}}
+                    {"confirmed", b("no_email_confirmation") IsNot Nothing}, {"code", codice}, {"privacy_flags", b("privacy_flags")}}
                 Salva()
                 Registra("mail", q, "Confirmation code for " & email & ": " & codice)
                 Return Ok()

@@ -127,6 +127,41 @@ Public Class AcquistoTest
         End Try
     End Sub
 
+    ''' <summary>"Activate cloud space", its free row: the terms page shows, accept is enabled once it is read to its end, and accepting turns the database into a free cloud one.</summary>
+    <Fact>
+    Public Sub CondizioniDelCloudAccettate()
+        Dim S = Principale()
+        Dim P = Server()
+        Try
+            Dim W As New WebClient
+            W.UploadString("https://app.cloud-service.example/_master/?action=user_signup", "{""email"":""cloud@example.com"",""password"":""" & MMain.NT.ConvertiPassWordPHP("pw") & """,""no_email_confirmation"":true}")
+            Dim E As New CPocketSell.CErrore
+            Dim Account = New CSincro().LoginServer("cloud@example.com", "pw", E)
+            MMain.NT.AccountMCP(Account.NomeAccount) = Account : MMain.NT.AccountAttuale = Account.NomeAccount
+            Using F As New FVendita
+                F.Show()
+                F.CaricaCondizioniCloud()
+                Assert.Contains(Ambiente.Discendenti(F.WebBrowser1).OfType(Of Label), Function(L) L.Text.Contains("cloud"))
+                Assert.False(F.SimpleButton1.Enabled)
+                GetType(FVendita).GetMethod("Timer2_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {Nothing, EventArgs.Empty})
+                Assert.True(F.SimpleButton1.Enabled)
+                Rispondi(Of FMessaggio)()
+                F.SimpleButton1.PerformClick()
+            End Using
+            Assert.True(S.Cloud)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
+    ''' <summary>"Assistance time" in the status bar: no desktop browser can be reached here, so the status bar says why and the program goes on.</summary>
+    <Fact>
+    Public Sub OrarioAssistenzaSenzaBrowser()
+        Principale()
+        GetType(FMain).GetMethod("NavButton17_ElementClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MMain.FM, {Nothing, Nothing})
+        Assert.Equal(New System.ComponentModel.Win32Exception(2).Message, MMain.FM.NavButton2.Caption)
+    End Sub
+
     <Fact>
     Public Sub MyZenrerexElencaEInstallaIlPacchettoNonPagato()
         Dim E As New CPocketSell.CErrore

@@ -144,6 +144,19 @@ Public Class ElenchiTest
         Assert.Equal(2, Righe("SELECT * FROM clienti").Rows.Count)
     End Sub
 
+    ' Job 5.16: a web page section shows a record's HTML field; a link on it runs the program's own link handling.
+    <Fact>
+    Public Sub PaginaWebDelCampoHtml()
+        Dim W As CWebView = Apri(CDati.TipoModulo.WebView, "{""webview_htmlfield"":""[nome]"",""webview_recordgguid"":""Rossi""}")
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.NT.Sistema.EseguiSQL("UPDATE clienti SET nome='<h3>Rossi</h3><p>Vedi <a href=""nios://{&quot;type&quot;:2,&quot;menu&quot;:[{&quot;type&quot;:1,&quot;note&quot;:&quot;ok&quot;}]}"">la nota</a>.</p>' WHERE gguid='Rossi'", E, "T1"), E.MessaggioErrore)
+        W.Aggiorna("clienti")
+        Dim Link As LinkLabel = Trova(Of LinkLabel)(W)
+        Assert.Equal("Vedi la nota.", Link.Text)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})
+        Assert.Equal(MMain.NT.TR("NOTE"), MMain.FM.BottoniMenuPop.Single.Caption)
+    End Sub
+
     ' Job 5.9: rows copied in one editable list and pasted are new rows once saved.
     <Fact>
     Public Sub CopiaIncollaRighe()

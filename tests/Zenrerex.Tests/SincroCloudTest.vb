@@ -8,7 +8,7 @@ Imports Zenrerex
 Public Class SincroCloudTest
     Implements IDisposable
     Private E As New CPocketSell.CErrore
-    Private Server As Process, Proxy As IWebProxy = WebRequest.DefaultWebProxy
+    Private Server As Process, Proxy As IWebProxy = WebRequest.DefaultWebProxy, Dati As String = Path.Combine(Path.GetTempPath, "zsrv" & Guid.NewGuid.ToString("N"))
     Private SC As New CSincro, Mail As String = "t" & Guid.NewGuid.ToString("N").Substring(0, 8) & "@example.com"
 
     ''' <summary>Starts the stand-in and points the program's proxy settings at it.</summary>
@@ -18,7 +18,7 @@ Public Class SincroCloudTest
         L.Start() : Dim Porta As Integer = CType(L.LocalEndpoint, IPEndPoint).Port : L.Stop()
         Dim Cartella As String = Path.GetFullPath("../../../../../stubs/Server")
         Server = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Cartella, "bin/Debug/net48/Server.exe") & """ " & Porta & " """ & Cartella & """ """ &
-            Path.Combine(Path.GetTempPath, "zsrv" & Guid.NewGuid.ToString("N")) & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dati & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Server.StandardOutput.ReadLine() ' the stand-in says it listens
         Task.Run(Function() Server.StandardOutput.ReadToEnd())
         MMain.NT.Proxy = "http://127.0.0.1" : MMain.NT.PortaProxy = Porta.ToString
@@ -44,6 +44,40 @@ Public Class SincroCloudTest
         Assert.True(S.Cloud)
         Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
         Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "nome", .NomeTabella = "clienti", .EtichettaCampo = "nome", .TipoCampo = CDati.TipoCampo.Testo}, S, E, False), E.MessaggioErrore)
+    End Sub
+
+    ''' <summary>
+    ''' The wizard's "Create a new account": the privacy page (FStart page 16) shows the notice's check boxes; Forward is
+    ''' enabled once the notice is read to its end; the account is made with the two consents ticked as 1, the rest 0.
+    ''' </summary>
+    <Fact>
+    Public Sub NuovoAccountDalWizardConIConsensi()
+        Using F As New FStart With {.Storia = FStart.TipoStoria.NuovaInstallazione}
+            F.Show()
+            F.XtraTabControl1.SelectedTabPage = F.XtraTabPage5
+            F.RadioGroup1.SelectedIndex = 2
+            Chiama(F, "Avanti")
+            F.CTestone5.TestoInserito = Mail : F.CTestone4.TestoInserito = "segreta" : F.CTestone6.TestoInserito = "segreta"
+            F.CheckEdit1.Checked = True : F.CheckEdit2.Checked = True
+            Chiama(F, "Avanti")
+            Assert.Same(F.XtraTabPage16, F.XtraTabControl1.SelectedTabPage)
+            Dim Caselle = Ambiente.Discendenti(F.WebBrowser1).OfType(Of Windows.Forms.CheckBox).ToList
+            Assert.Equal(9, Caselle.Count)
+            Caselle(0).Checked = True : Caselle(8).Checked = True
+            ' The notice fits the wizard's page (its smallest size): Forward is enabled at the first check of the scroll.
+            Assert.False(F.NavAvanti.Enabled)
+            Chiama(F, "Timer2_Tick", Nothing, EventArgs.Empty)
+            Assert.True(F.NavAvanti.Enabled)
+            Chiama(F, "Avanti")
+            Assert.NotSame(F.XtraTabPage16, F.XtraTabControl1.SelectedTabPage)
+        End Using
+        Dim Consensi = Newtonsoft.Json.Linq.JObject.Parse(File.ReadAllText(Path.Combine(Dati, "state.json")))("accounts")(Mail)("privacy_flags")
+        Assert.Equal({"informazioni_promozionali", "subfornitori"}, Consensi.Cast(Of Newtonsoft.Json.Linq.JProperty).Where(Function(c) CInt(c.Value) = 1).Select(Function(c) c.Name))
+        Assert.Equal(9, Consensi.Count)
+    End Sub
+
+    Private Shared Sub Chiama(F As FStart, Nome As String, ParamArray Argomenti() As Object)
+        GetType(FStart).GetMethod(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, Argomenti)
     End Sub
 
     <Fact>
