@@ -58,7 +58,6 @@ Namespace Global.StandIn
                              If T <> "" OrElse Casella IsNot Nothing Then
                                  Dim Blocco As Control = If(CType(Casella, Control), If(Links.Count > 0, New LinkLabel, New Label))
                                  Blocco.Text = T : Blocco.AutoSize = True : Blocco.Margin = New Padding(8, 4, 8, 4)
-                                 If Titolo Then Blocco.Font = New Font(Font, FontStyle.Bold)
                                  If TypeOf Blocco Is LinkLabel Then
                                      Dim LL As LinkLabel = CType(Blocco, LinkLabel)
                                      LL.Links.Clear()
@@ -68,6 +67,7 @@ Namespace Global.StandIn
                                      AddHandler LL.LinkClicked, Sub(s, e) RaiseEvent Collegamento(Assoluto(CStr(e.Link.LinkData)))
                                  End If
                                  Controls.Add(Blocco)
+                                 If Titolo Then Blocco.Font = New Font(Blocco.Font, FontStyle.Bold)
                              End If
                              Testo.Clear() : Links.Clear() : Mete.Clear() : Casella = Nothing
                          End Sub
