@@ -48,6 +48,8 @@ Friend Class CEditorCampi
                     ' typed.
                     .VisualizzaBottone(CTabella.TipoBottone.Aggiungi) = True
                     .VisualizzaBottone(CTabella.TipoBottone.Elimina) = True
+                    CTabella3(CTabella.TipoBottone.Aggiungi) = True
+                    CTabella3(CTabella.TipoBottone.Elimina) = True
                     .VisualizzaBottone(CTabella.TipoBottone.Su) = False
                     .VisualizzaBottone(CTabella.TipoBottone.Giu) = False
                     .SelezioneMultipla = True

@@ -471,6 +471,8 @@ Partial Class CEditorScript
                 CTabella1.SelezioneMultipla = True
                 CTabella1.VisualizzaBottone(CTabella.TipoBottone.Aggiungi) = True
                 CTabella1.VisualizzaBottone(CTabella.TipoBottone.Elimina) = True
+                CTabella1(CTabella.TipoBottone.Aggiungi) = True
+                CTabella1(CTabella.TipoBottone.Elimina) = True
                 CTabella1.VisualizzaBottone(CTabella.TipoBottone.Giu) = False
                 CTabella1.VisualizzaBottone(CTabella.TipoBottone.Su) = False
                 CTabella1.AggiungiBottone(NT.TR(""), "ESPORTASCRIPT", My.Resources.esporta16)

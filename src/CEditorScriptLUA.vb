@@ -222,6 +222,8 @@ Partial Friend Class CEditorScriptLUA
                 Me.CTabella1.SelezioneMultipla = True
                 Me.CTabella1.AbilitaBottone(CTabella.TipoBottone.Aggiungi) = True
                 Me.CTabella1.AbilitaBottone(CTabella.TipoBottone.Elimina) = True
+                Me.CTabella1(CTabella.TipoBottone.Aggiungi) = True
+                Me.CTabella1(CTabella.TipoBottone.Elimina) = True
                 Me.CTabella1.VisualizzaBottone(CTabella.TipoBottone.Giu) = True
                 Me.CTabella1.VisualizzaBottone(CTabella.TipoBottone.Su) = True
                 Me.CTabella1.VisualizzaBottoniSettaggi = True

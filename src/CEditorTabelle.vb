@@ -40,6 +40,8 @@ Partial Friend Class CEditorTabelle
 
                     .VisualizzaBottone(CTabella.TipoBottone.Aggiungi) = True
                     .VisualizzaBottone(CTabella.TipoBottone.Elimina) = True
+                    Me.CTabella2(CTabella.TipoBottone.Aggiungi) = True
+                    Me.CTabella2(CTabella.TipoBottone.Elimina) = True
                     .VisualizzaBottone(CTabella.TipoBottone.Su) = False
                     .VisualizzaBottone(CTabella.TipoBottone.Giu) = False
                     .SelezioneMultipla = True

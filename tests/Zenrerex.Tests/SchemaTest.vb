@@ -101,7 +101,7 @@ Public Class SchemaTest
     End Function
 
     ' A button of a CTabella pressed as the user presses it.
-    Private Shared Sub Premi(T As CTabella, Tipo As CTabella.TipoBottone)
+    Friend Shared Sub Premi(T As CTabella, Tipo As CTabella.TipoBottone)
         Dim Coda As New Queue(Of Control)({T})
         While Coda.Count > 0
             Dim C As Control = Coda.Dequeue()
@@ -111,6 +111,55 @@ Public Class SchemaTest
             Next
         End While
         Throw New InvalidOperationException("button " & Tipo.ToString)
+    End Sub
+
+    ' The next modal windows are answered in turn: a String fills an input box, a TipoMessaggio a message, any other is closed.
+    Private Shared Function Rispondi(ParamArray Risposte As Object()) As List(Of Form)
+        Dim Coda As New Queue(Of Object)(Risposte), Chiuse As New List(Of Form)
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+                               If F Is Nothing Then Return
+                               Dim R = Coda.Dequeue()
+                               If TypeOf F Is FInputBox Then CType(F, FInputBox).Valore = R
+                               If TypeOf F Is FMessaggio Then CType(F, FMessaggio).Valore = R
+                               Chiuse.Add(F) : F.Close()
+                               If Coda.Count = 0 Then T.Stop()
+                           End Sub
+        T.Start()
+        Return Chiuse
+    End Function
+
+    ' Issue 23: "+" and "-" of Options > Tables and Fields reach the editors: a forbidden name asked again, the table made
+    ' and its first field's window opened, the new-field window opened, field and table dropped once confirmed.
+    <Fact>
+    Public Sub PiuEMenoSuTabelleECampi()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        MMain.FM = New FMain
+        Dim T As New CEditorTabelle, C As New CEditorCampi
+        Using F As New Form
+            F.Controls.Add(T) : F.Controls.Add(C) : F.Show()
+            Assert.True(T.CaricaTabelle(E), E.MessaggioErrore)
+            Dim Chiuse = Rispondi("so_x", "clienti", "")
+            Premi(T.CTabella2, CTabella.TipoBottone.Aggiungi)
+            Assert.True(MMain.DB.EsisteTabella("clienti", S) And Not MMain.DB.EsisteTabella("so_x", S))
+            Assert.IsType(Of FCampo)(Chiuse.Last)
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "clienti", "nome", "Nome"), S, E, False, False, False), E.MessaggioErrore)
+            Assert.True(C.CaricaCampi(E), E.MessaggioErrore)
+            Chiuse = Rispondi("")
+            Premi(C.CTabella3, CTabella.TipoBottone.Aggiungi)
+            Assert.Same(C, CType(Chiuse.Single, FCampo).EditorCampi)
+
+            C.CTabella3.VistaGriglia.FocusedRowHandle = C.CTabella3.TabellaDati.Rows.IndexOf(C.CTabella3.TabellaDati.Select("fieldname='nome'")(0))
+            Rispondi(FMessaggio.TipoMessaggio.Si)
+            Premi(C.CTabella3, CTabella.TipoBottone.Elimina)
+            Assert.False(MMain.DB.EsisteCampo("clienti", "nome", S))
+            T.CTabella2.VistaGriglia.FocusedRowHandle = T.CTabella2.TabellaDati.Rows.IndexOf(T.CTabella2.TabellaDati.Select("tablename='clienti'")(0))
+            Rispondi(FMessaggio.TipoMessaggio.Si)
+            Premi(T.CTabella2, CTabella.TipoBottone.Elimina)
+            Assert.False(MMain.DB.EsisteTabella("clienti", S))
+        End Using
     End Sub
 
     ' Names a normal user may not give a table; an existing field is reported, not made twice.
