@@ -34,8 +34,18 @@ Friend Class CBloccoEditor
   Private Sub Testo_Enter(sender As Object, e As EventArgs) Handles Testo.Enter
     If IsNothing(ContenitorePadre) Then Exit Sub
     ContenitorePadre.BloccoSelezionato = Me
+    ContenitorePadre.TestoSelezionato = Testo
     Testo.ButtonBar = ContenitorePadre.ButtonBar1
     Testo.RulerBar = ContenitorePadre.RulerBar1
     Testo.StatusBar = ContenitorePadre.StatusBar1
+  End Sub
+
+  Private Sub Testo_MouseUp(sender As Object, e As MouseEventArgs) Handles Testo.MouseUp
+    If e.Button <> MouseButtons.Right OrElse IsNothing(ContenitorePadre) Then Exit Sub
+    If IsNothing(Testo.Tables.GetItem()) Then
+      ContenitorePadre.ElencoStampe.ImpostaMenuPOP(Testo, CElencoStampe.TipoPop.Normale, Nothing)
+    Else
+      ContenitorePadre.ElencoStampe.ImpostaMenuPOP(Testo, CElencoStampe.TipoPop.Tabella, Nothing)
+    End If
   End Sub
 End Class
