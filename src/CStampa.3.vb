@@ -224,6 +224,12 @@ Partial Friend Class CStampa
                             tf.TextFrames.Add(tfn, New Point(X, Y), -1, TextFrameInsertionMode.AboveTheText)
                             FM.TInizioReport.Load(buf, BinaryStreamType.InternalUnicodeFormat)
                             GiraCampi(FM.TInizioReport, EtichettaCorrente, errore, False)
+                            'controllo data e ora
+                            For Each Campo As TXTextControl.TextField In FM.TInizioReport.TextFields
+                                If Campo.Name = "<D>" Then Campo.Text = FormatDateTime(Now, DateFormat.ShortDate)
+                                If Campo.Name = "<DH>" Then Campo.Text = Now.ToString
+                                If Campo.Name = "<H>" Then Campo.Text = FormatDateTime(Now, DateFormat.ShortTime)
+                            Next
 
                             Dim binaryData(0) As Byte
                             FM.TInizioReport.Save(binaryData, BinaryStreamType.InternalUnicodeFormat)
