@@ -1405,7 +1405,7 @@ Friend Class CElencoStampe
 
         Dim CError As New Dictionary(Of String, Object)
 
-        Dim TEX As TextControl = C.Stampa(NT.Sistema, FILEWIN, CError, True, Errore)
+        Dim TEX As TextControl = C.Stampa(NT.Sistema, FILEWIN, Report.StringheSQL(0).Item("tablename"), PK, CError, True, Errore)
 
         If IsNothing(TEX) Then
             FM.VisualizzaErrore(Errore.MessaggioErrore)
