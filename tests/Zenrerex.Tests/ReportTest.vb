@@ -222,6 +222,72 @@ Public Class ReportTest
         Assert.True(Img.Size.Width > 0)
     End Sub
 
+    ''' <summary>A right click on a template's text, then the item of the given verb in the menu that opens.</summary>
+    Private Sub VoceDelMenu(Testo As TXTextControl.TextControl, Verbo As String)
+        Premi(Testo, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        MMain.FM.PM.Hide()
+        MMain.FM.BM.Items.Cast(Of DevExpress.XtraBars.BarItem).Last(Function(B) TypeOf B.Tag Is Object() AndAlso B.Tag(0) = Verbo).PerformClick()
+    End Sub
+
+    ''' <summary>File › New print over "clienti" (rows ROSSI, VERDI), its table chosen in the list; returns the editor.</summary>
+    Private Function NuovoDocumento(ByRef EL As CElencoStampe, ByRef G As String()) As CEditorStampa
+        Dim S = Ambiente.NuovoSistema()
+        EL = New CElencoStampe
+        NuovaTabella(S, "clienti", "ragione", CDati.TipoCampo.Testo)
+        G = {NuovaRiga(S, "clienti", "ragione", "ROSSI"), NuovaRiga(S, "clienti", "ragione", "VERDI")}
+        Rispondi(Of FSceltaSuTabella)(Sub(F)
+                                          F.RigaSelezionata = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).First(Function(R) R("tablename") = "clienti")
+                                          F.SimpleButton4.PerformClick()
+                                      End Sub)
+        EL.BarButtonItem1.PerformClick()
+        Return CType(EL.ContenitoreTAB.SelectedTabPage.Controls(0), CEditorStampa)
+    End Function
+
+    ''' <summary>Issue 23: a field double-clicked in the list goes into the band last entered, whose right-click menu inserts
+    ''' the page number and the date; the record printed shows its own value, the date and the page.</summary>
+    <Fact>
+    Public Sub CampoEMenuNellaFascia()
+        Dim EL As CElencoStampe = Nothing, G As String() = Nothing
+        Dim ED = NuovoDocumento(EL, G)
+        Dim Fascia = Function(T As CEditorStampa.TipoBlocco) ED.Blocchi.First(Function(B) B.TipoBlocco = T).Testo
+        Premi(Fascia(CEditorStampa.TipoBlocco.Dettagli), "OnEnter", EventArgs.Empty)
+        Dim Elenco = CType(ED.CSelettoreCampo1.Griglia.DataSource, DataTable)
+        Using F As New Form
+            F.Controls.Add(EL) : F.Show()
+            ED.CSelettoreCampo1.VistaGriglia.FocusedRowHandle = Elenco.Rows.IndexOf(Elenco.Select("campo2='ragione'")(0))
+            Premi(ED.CSelettoreCampo1, "VistaGriglia_DoubleClick", Nothing, EventArgs.Empty)
+        End Using
+        VoceDelMenu(Fascia(CEditorStampa.TipoBlocco.InizioReport), "INSPAGCOR")
+        VoceDelMenu(Fascia(CEditorStampa.TipoBlocco.InizioReport), "INSDATA")
+        Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
+        Dim D As New CDettaglioMobile With {.NomeTabella = "clienti", .GGUID = G(1)}
+        D.ElencoCampi("gguid")(False) = G(1)
+        Dim TX = (New CStampa).Stampa(MMain.NT.Sistema, ED.GGUID, D, New Dictionary(Of String, Object), False, Errore, True)
+        Assert.True(TX IsNot Nothing, Errore.MessaggioErrore)
+        Assert.Contains("1" & FormatDateTime(Now, DateFormat.ShortDate) & "VERDI", TX.Text)
+        Assert.DoesNotContain("ROSSI", TX.Text)
+    End Sub
+
+    ''' <summary>Issue 23: File › Print preview of a new template, its SQL the default one of a record, shows the first record.</summary>
+    <Fact>
+    Public Sub AnteprimaDiProvaColPrimoRecord()
+        Dim EL As CElencoStampe = Nothing, G As String() = Nothing
+        Dim ED = NuovoDocumento(EL, G)
+        Assert.True(EL.InserisciCampo(ED.Blocchi.First(Function(B) B.TipoBlocco = CEditorStampa.TipoBlocco.Dettagli).Testo, MMain.DB.CreaCTabellaDB(MMain.NT.Sistema, "clienti").Campi("ragione"), 1, Errore), Errore.MessaggioErrore)
+        EL.BarButtonItem10.PerformClick()
+        Using P = Application.OpenForms.OfType(Of FAnteprimaStampa).Last
+            Assert.Contains("ROSSI", P.Testo.Text)
+        End Using
+    End Sub
+
+    ''' <summary>Issue 23: a label's current-date field, inserted from its right-click menu, prints as today's date.</summary>
+    <Fact>
+    Public Sub EtichettaConLaData()
+        Dim T = StampaEtichette({"ROSSI"}, Sub(ED) VoceDelMenu(ED.Testo, "INSDATA"))
+        Assert.Contains(FormatDateTime(Now, DateFormat.ShortDate), T.Text)
+        Assert.DoesNotContain("<D>", T.Text)
+    End Sub
+
     ''' <summary>6.5: a label template made with its button over a table, its SQL given every row (6.9), saved, printed from a record
     ''' as the list's print verb does (CAnagrafica.10.vb) and shown in the preview; returns the preview's text.</summary>
     Private Function StampaEtichette(Valori As String(), Optional Imposta As Action(Of CEditorEtichetta) = Nothing) As TXTextControl.TextControl
