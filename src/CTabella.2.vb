@@ -321,12 +321,12 @@ Partial Class CTabella
                     Select Case CType(colonna.Tag, CDati.CCampoControllo).TipoCampo
                         Case CDati.TipoCampo.Email, CDati.TipoCampo.Testo, CDati.TipoCampo.File
                             If MMain.NT.NPER(CType(colonna.Tag, CDati.CCampoControllo).Editabile) Then
-                                ' Text-like columns stay editable through their ButtonEdit.
+                                ' Text-like columns with a ButtonEdit stay editable through it.
                                 ' HideTextEditor blocks typing but leaves the buttons usable, so
-                                ' AllowEdit is not touched for them.
-                                CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.Standard
+                                ' AllowEdit is touched only for columns without one.
+                                If TypeOf colonna.ColumnEdit Is RepositoryItemButtonEdit Then CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.Standard Else colonna.OptionsColumn.AllowEdit = True
                             Else
-                                CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.HideTextEditor
+                                If TypeOf colonna.ColumnEdit Is RepositoryItemButtonEdit Then CType(colonna.ColumnEdit, RepositoryItemButtonEdit).TextEditStyle = TextEditStyles.HideTextEditor Else colonna.OptionsColumn.AllowEdit = False
                             End If
                         Case Else
                             colonna.OptionsColumn.AllowEdit = MMain.NT.NPER(CType(colonna.Tag, CDati.CCampoControllo).Editabile)

@@ -78,6 +78,7 @@ Public Class ElenchiTest
     Public Sub SezioneEditabileSalvaRiga()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)
         Assert.True(A.Editabile)
+        Assert.Equal(MMain.NT.TR("SAVE"), A.SimpleButton2.Text)
         Dim R As DataRow = A.CTabella1.AggiungiRiga(True)
         R("nome") = "Neri"
         Dim E As New CPocketSell.CErrore
