@@ -431,7 +431,8 @@ Partial Friend Class FMain
     End Sub
 
     Private Sub NavButton19_ElementClick(sender As Object, e As NavElementEventArgs) Handles NavButton19.ElementClick
-
+        Dim F As New FChatAI
+        F.Show()
     End Sub
 
 End Class

@@ -90,9 +90,11 @@ Public Class SincroCloudTest
         NuovoAccount()
         MMain.NT.AccountAttuale = Mail
         S.ModelloAI = MMain.ModelloAI_LANVEBEX : S.ChiaveAI = "chiave"
-        ' As NavButton19 opens the chat: Shown gives it the service, Enter sends the text.
-        Using F As New FChatAI
-            F.Show() : Windows.Forms.Application.DoEvents()
+        ' The top bar's AI button opens the chat: Shown gives it the service, Enter sends the text.
+        MMain.FM = New FMain
+        GetType(FMain).GetMethod("NavButton19_ElementClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MMain.FM, {Nothing, Nothing})
+        Using F As FChatAI = Windows.Forms.Application.OpenForms.OfType(Of FChatAI).Single
+            Windows.Forms.Application.DoEvents()
             F.CChatAI1.InviaMessaggio("quanti clienti?")
             Dim R As Newtonsoft.Json.Linq.JObject = F.CChatAI1.Contenitore.Controls.OfType(Of CChatAIQuadro).Last.Risposta
             Assert.Equal("OK", R("result").ToString)
