@@ -42,7 +42,7 @@ Partial Class FMain
 
             Dim Az As New List(Of Object())
             For Each Scri In MMain.NT.Sistema.ElencoScript
-                If Mid(Scri(0), 1, 2) = "**" & MMain.NomeProgramma And Scri(1) = CPocketSell.TipoScript.AzioneProgramma Then
+                If Mid(Scri(0), 1, Len(MMain.NomeProgramma) + 2) = "**" & MMain.NomeProgramma And Scri(1) = CPocketSell.TipoScript.AzioneProgramma Then
                     Az.Add(Scri)
                 End If
             Next

@@ -7,11 +7,11 @@ Public Class ScriptTest
     Private ReadOnly Apertura As String = "**" & MMain.NomeProgramma & "-" & CInt(CPocketSell.TipoScript.AperturaDataBase)
 
     ''' <summary>A script row as the script editors save it (body encrypted by NT.CRIPTA), enabled for every user.</summary>
-    Private Sub SalvaScript(S As CSistema, NomeTab As String, Corpo As String)
+    Private Sub SalvaScript(S As CSistema, NomeTab As String, Corpo As String, Optional Tipo As CPocketSell.TipoScript = CPocketSell.TipoScript.AperturaDataBase)
         Dim c = S.CN.CreateCommand()
         c.CommandText = "INSERT INTO " & NomeTab & "(gguid,eli,ind,tablename,scriptname,scripttype,scriptenable,scriptbody" &
             If(NomeTab = "so_scriptslua", ",scriptclient) VALUES (?,0,0,?,?,?,1,?,1)", ") VALUES (?,0,0,?,?,?,1,?)")
-        For Each v In {Guid.NewGuid.ToString, "**" & MMain.NomeProgramma, "prova", CInt(CPocketSell.TipoScript.AperturaDataBase), MMain.NT.CRIPTA(Corpo, "")}
+        For Each v In {Guid.NewGuid.ToString, "**" & MMain.NomeProgramma, "prova", CInt(Tipo), MMain.NT.CRIPTA(Corpo, "")}
             c.Parameters.AddWithValue("?", v)
         Next
         c.ExecuteNonQuery()
@@ -38,6 +38,43 @@ Public Class ScriptTest
         Assert.True(S.CaricaElencoScript(True, Errore), Errore.MessaggioErrore)
         Assert.True(S.IndiceScript(Apertura).Execute(MMain.FM, MMain.NT, MMain.DB, Errore), Errore.MessaggioErrore)
         Assert.Equal("dallo script", S.Etichetta)
+    End Sub
+
+    ' Issue 23: "+" on the LUA and on the VB script tab opens the Card / Table / Program menu, whose Program item makes the script.
+    <Fact>
+    Public Sub PiuApreIlMenuEFaLoScript()
+        Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        MMain.FM = New FMain
+        Dim L As New CEditorScriptLUA, V As New CEditorScript
+        Using F As New Windows.Forms.Form
+            F.Controls.Add(L) : F.Controls.Add(V) : F.Show()
+            Assert.True(L.CaricaScript(Errore) AndAlso V.CaricaScript(Errore), Errore.MessaggioErrore)
+            For Each T In {L.CTabella1, V.CTabella1}
+                SchemaTest.Premi(T, CTabella.TipoBottone.Aggiungi)
+                MMain.FM.PM.Hide()
+                Assert.Equal({"CARD", "TABLE", "PROGRAM"}.Select(Function(k) MMain.NT.TR(k)), MMain.FM.BottoniMenuPop.Select(Function(b) b.Caption))
+                MMain.FM.BM.Items.Cast(Of DevExpress.XtraBars.BarItem).Last(Function(b) TypeOf b.Tag Is Object() AndAlso b.Tag(0) = "SCRIPTPROGRAMMA").PerformClick()
+                Assert.Equal("**" & MMain.NomeProgramma, T.TabellaDati.Rows(T.TabellaDati.Rows.Count - 1)("tablename"))
+            Next
+        End Using
+    End Sub
+
+    ' Issue 23: the actions button of the top bar lists the VB program action with the LUA one.
+    <Fact>
+    Public Sub AzioniVBeLUAnelMenuAzioni()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        SalvaScript(S, "so_scripts", Global.Zenrerex.My.Resources.Script_Program, CPocketSell.TipoScript.AzioneProgramma)
+        SalvaScript(S, "so_scriptslua", JsonConvert.SerializeObject(New Dictionary(Of String, String) From {{"D-ONE", "0"}, {"BODY", ""}}), CPocketSell.TipoScript.AzioneProgramma)
+        Assert.True(S.CaricaElencoScript(True, Errore), Errore.MessaggioErrore)
+        MMain.FM = New FMain
+        MMain.FM.VisualizzaPulsanteScript()
+        Dim P = MMain.FM.TileNavPane2
+        Windows.Forms.Cursor.Position = P.PointToScreen(Enumerable.Range(0, P.Width).Select(Function(x) New Drawing.Point(x, P.Height \ 2)).First(Function(q) P.ViewInfo.CalcHitInfo(q).ButtonInfo.Button Is MMain.FM.NavButton6))
+        GetType(FMain).GetMethod("NavButton6_ElementClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MMain.FM, {Nothing, Nothing})
+        MMain.FM.PM.Hide()
+        Assert.Equal({"SCRIPTAZIONEPROGRAMMA", "SCRIPTAZIONEPROGRAMMALUA"}, MMain.FM.BottoniMenuPop.Select(Function(b) CStr(b.Tag(0))))
     End Sub
 
     <Fact>
