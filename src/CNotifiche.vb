@@ -17,6 +17,7 @@ Friend Class CNotifiche : Inherits UserControl
     Friend WithEvents Elenco As New ListBox With {.Dock = DockStyle.Fill, .BorderStyle = BorderStyle.None, .IntegralHeight = False}
 
     Public Sub New()
+        Me.BackColor = MMain.NT.ColoreSfondo
         Controls.Add(Elenco)
         Controls.Add(Titolo)
     End Sub
