@@ -34,9 +34,9 @@ Partial Friend Class CSincro
                 Avanzamento(NavEtichetta, BarraEtichetta, NomeTabella)
                 If Not DB.EsisteTabella(NomeTabella, Sistema) Then
                     If Not DB.CreaTabella(NomeTabella, Sistema, errore, True) Then Return False
-                    ' CreaTabella writes its own so_tables row; the package's row replaces it.
-                    If Not EseguiParametri(Sistema, "DELETE FROM so_tables WHERE tablename=?", {NomeTabella}) Then Return False
                 End If
+                ' The table's own so_tables row (CreaTabella's, or the one a new database already has) gives way to the package's.
+                If Not EseguiParametri(Sistema, "DELETE FROM so_tables WHERE tablename=? AND gguid<>?", {NomeTabella, T("gguid").ToString}) Then Return False
                 If Not InstallaRiga(Sistema, "so_tables", T, NuovoTID, Tid, False) Then Return False
             Next
             For Each C As JObject In ElencoPacchetto(Pacchetto, "fields")
@@ -44,6 +44,7 @@ Partial Friend Class CSincro
                 If DB.EsisteTabella(NomeTabella, Sistema) AndAlso Not DB.EsisteCampo(NomeTabella, C("fieldname").ToString, Sistema) Then
                     If Not DB.CreaCampoInTabella(CType(CInt(C("fieldtype")), CDati.TipoCampo), NomeTabella, C("fieldname").ToString, Sistema, errore) Then Return False
                 End If
+                If Not EseguiParametri(Sistema, "DELETE FROM so_fields WHERE tablename=? AND fieldname=? AND gguid<>?", {C("tablename").ToString, C("fieldname").ToString, C("gguid").ToString}) Then Return False
                 If Not InstallaRiga(Sistema, "so_fields", C, NuovoTID, Tid, False) Then Return False
             Next
             For Each U As JObject In ElencoPacchetto(Pacchetto, "users")
@@ -79,7 +80,7 @@ Partial Friend Class CSincro
                         "DWE:DescrizioneBenvenuto TBWE:TestoPulsanteBenvenuto TBWE2:TestoPulsanteBenvenuto2 LBWE:LinkPulsanteBenvenuto " &
                         "ABWE:AzionePulsanteBenvenuto ABWE2:AzionePulsanteBenvenuto2 PBWE:ParametroPulsanteBenvenuto PBWE2:ParametroPulsanteBenvenuto2 " &
                         "IMWE:IndiceImmagineBenvenuto").Split(" "c).Select(Function(x) x.Split(":"c))
-                    If Not IsNothing(D(Voce(0))) Then CallByName(Sistema, Voce(1), CallType.Let, CType(D(Voce(0)), JValue).Value)
+                    If Not IsNothing(D(Voce(0))) Then CallByName(Sistema, Voce(1), CallType.Let, If(D(Voce(0)).Type = JTokenType.Array, D(Voce(0)), CType(D(Voce(0)), JValue).Value))
                 Next
                 For Each Voce As String() In ("CSWE:ColoreSfondoBenvenuto TCWE:ColoreTitoloBenvenuto DCWE:ColoreDescrizioneBenvenuto BCWE:ColorePulsanteBenvenuto " &
                         "BCWE2:ColorePulsanteBenvenuto2 BFCWE:ColoreTestoPulsanteBenvenuto BFCWE2:ColoreTestoPulsanteBenvenuto2 CSDB:ColoreSfondoFasciaDB " &
