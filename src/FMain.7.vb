@@ -74,9 +74,9 @@ Partial Friend Class FMain
 
             ' Scripts registered under 36 run before the sync. A failing script shows its error
             ' and restores the layout, but the sync still goes ahead.
-            If NT.Sistema.IndiceScript.ContainsKey("**" + MMain.NomeProgramma + "-" + 36) Then
+            If NT.Sistema.IndiceScript.ContainsKey("**" & MMain.NomeProgramma & "-" & 36) Then
                 Dim SUSC As IScript
-                SUSC = NT.Sistema.IndiceScript("**" + MMain.NomeProgramma + "-" + 36)
+                SUSC = NT.Sistema.IndiceScript("**" & MMain.NomeProgramma & "-" & 36)
                 If SUSC.Execute(FM, NT, DB, errore) = False Then
                     FM.VisualizzaErrore(errore.MessaggioErrore)
 
@@ -87,8 +87,8 @@ Partial Friend Class FMain
 
             End If
 
-            If NT.Sistema.IndiceScriptLUA.ContainsKey("**" + MMain.NomeProgramma + "-" + 36) Then
-                For Each SUSC As CScriptLUA In NT.Sistema.IndiceScriptLUA("**" + MMain.NomeProgramma + "-" + 36)
+            If NT.Sistema.IndiceScriptLUA.ContainsKey("**" & MMain.NomeProgramma & "-" & 36) Then
+                For Each SUSC As CScriptLUA In NT.Sistema.IndiceScriptLUA("**" & MMain.NomeProgramma & "-" & 36)
                     If LUA.Esegui(SUSC, errore, True) = False Then
                         FM.VisualizzaErrore(errore.MessaggioErrore)
 
@@ -334,9 +334,9 @@ Partial Friend Class FMain
 
                 ' Scripts registered under 37 run after the page is reopened. A failure only shows
                 ' the error.
-                If NT.Sistema.IndiceScript.ContainsKey("**" + MMain.NomeProgramma + "-" + 37) Then
+                If NT.Sistema.IndiceScript.ContainsKey("**" & MMain.NomeProgramma & "-" & 37) Then
                     Dim SUSC As IScript
-                    SUSC = NT.Sistema.IndiceScript("**" + MMain.NomeProgramma + "-" + 37)
+                    SUSC = NT.Sistema.IndiceScript("**" & MMain.NomeProgramma & "-" & 37)
                     If SUSC.Execute(FM, NT, DB, errore) = False Then
                         FM.VisualizzaErrore(errore.MessaggioErrore)
 
@@ -347,8 +347,8 @@ Partial Friend Class FMain
 
                 End If
 
-                If NT.Sistema.IndiceScriptLUA.ContainsKey("**" + MMain.NomeProgramma + "-" + 37) Then
-                    For Each SUSC As CScriptLUA In NT.Sistema.IndiceScriptLUA("**" + MMain.NomeProgramma + "-" + 37)
+                If NT.Sistema.IndiceScriptLUA.ContainsKey("**" & MMain.NomeProgramma & "-" & 37) Then
+                    For Each SUSC As CScriptLUA In NT.Sistema.IndiceScriptLUA("**" & MMain.NomeProgramma & "-" & 37)
                         If LUA.Esegui(SUSC, errore, True) = False Then
                             FM.VisualizzaErrore(errore.MessaggioErrore)
 
