@@ -253,7 +253,7 @@ Partial Friend Class FMain
         errore.Reset()
         Try
             Dim S As New CSincro
-            If S.TrasformaSistemaInLocale(MMain.NT.AccountMCP(MMain.NT.AccountAttuale), MMain.NT.Sistema, errore) = False Then
+            If S.TrasformaSistemaInLocale(MMain.NT.AccountMCP(MMain.NT.AccountAttuale), MMain.NT.Sistema, errore, False) = False Then
                 Return False
             End If
             MMain.NT.Sistema.PortaChiavi.Clear()
