@@ -87,8 +87,8 @@ Friend Class FChiaveCifratura
 
 			Sistema.ChiaveCifratura = Me.TextEdit1.Text
 
-			' The tid update runs only on first setup; if it fails, nothing is queued for sync and
-			' the settings are not saved.
+			' The tid update and the sync queue of the table's rows run only on first setup (entering a
+			' key names no table); if the update fails, nothing is queued and the settings are not saved.
 			If _Tipo = Tipo.PrimaVolta Then
 				If Not Me.Sistema.EseguiSQL("UPDATE " & Me.NomeTabella & " SET tid=" & MMain.NT.NTID, MMain.Errore, "K1", False) Then
 					VisualizzaErrore(MMain.Errore.MessaggioErrore)
@@ -96,7 +96,7 @@ Friend Class FChiaveCifratura
 				End If
 			End If
 
-			MMain.DB.SalvaMultiInSyncBox(MMain.NT.Sistema, Me.NomeTabella, "SELECT gguid FROM " & Me.NomeTabella, 0) 'Mettiamo tutti in sync-box
+			If _Tipo = Tipo.PrimaVolta Then MMain.DB.SalvaMultiInSyncBox(MMain.NT.Sistema, Me.NomeTabella, "SELECT gguid FROM " & Me.NomeTabella, 0) 'Mettiamo tutti in sync-box
 
 			If Not MMain.NT.SalvaSettaggiMCP(MMain.NT.AccountMCP, MMain.NT.CNMCP, MMain.Errore) Then
 				VisualizzaErrore(MMain.Errore.MessaggioErrore)

@@ -40,6 +40,30 @@ Public Class ParametriTest
         Return New CDettaglioMobile With {.NomeTabella = Tabella, .GGUID = ""}
     End Function
 
+    ''' <summary>Options › Databases › Edit › Enter encryption key, on a database with an encrypted field and no key yet:
+    ''' the key is kept and nothing reports an error (the dialog queues no table's rows on this path).</summary>
+    <Fact>
+    Public Sub ChiaveDiCifraturaInserita()
+        Dim S = Sistema()
+        Assert.True(S.EseguiSQL("UPDATE so_fields SET param='{""CRIPTDATA"":1}' WHERE tablename='clienti' AND fieldname='nome'", E, "T", False), E.MessaggioErrore)
+        S.ChiaveCifratura = ""
+        Dim Errore As String = Nothing
+        Dim T As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim F = Windows.Forms.Application.OpenForms.OfType(Of FChiaveCifratura).FirstOrDefault(Function(x) x.Visible)
+                               If F Is Nothing Then Return
+                               T.Stop()
+                               F.TextEdit1.Text = "abcdefghijklmnopqrstuvwx"
+                               GetType(FChiaveCifratura).GetMethod("NavSI_ElementClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {Nothing, Nothing})
+                               Errore = S.ErroreTabella
+                           End Sub
+        T.Start()
+        Dim B = MMain.FM.AggiungiVocePopMenu("x", {"INSERISCICHIAVECIFRATURA", Nothing}, Nothing, True)
+        Call New CEditorDataBase().PremoBottonePOP(B, New DevExpress.XtraBars.ItemClickEventArgs(B))
+        Assert.Equal("", Errore)
+        Assert.Equal("abcdefghijklmnopqrstuvwx", S.ChiaveCifratura)
+    End Sub
+
     <Fact>
     Public Sub TriggerLetturaRiempieIlCampo()
         Dim S = Sistema()
