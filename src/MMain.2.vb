@@ -31,7 +31,7 @@ Module MMain
     Public LinkDescUpgrade As String = ""
     Public LinkManuale As String = ""
     Public LinkInfoCloud As String = ""
-    Public LinkEcommerce As String = ""
+    Public LinkEcommerce As String = "https://store.vendor.example/?page=product_redirect"
     Public SchermateIniziali As Integer = 3
 
     Public LinkPrivacy As String = "http://www.distributor.example/privacy-policy"

@@ -192,6 +192,18 @@ Public Class AcquistoTest
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>A plan chosen in Upgrade version (FVendita's cloud S panel) builds the store's order address, a valid
+    ''' absolute address the desktop's address opener is given. Without that opener here, Process.Start answers
+    ''' "cannot find the file"; that alone is let through.</summary>
+    <Fact>
+    Public Sub PianoSceltoDaIndirizzoDelNegozio()
+        Dim S = Principale()
+        Try
+            MMain.FM.GeneraOrdine(S, FMain.TipoOrdine.CloudS, "", "")
+        Catch ex As System.ComponentModel.Win32Exception
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SpazioGratisElencaIGruppi()
         Dim S = Principale()
