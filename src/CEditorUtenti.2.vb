@@ -112,7 +112,7 @@ Partial Friend Class CEditorUtenti
         Dim P3 As String = F.Valore("P3")
 
 
-        If P3 <> MMain.SuperPassword And P3 <> MMain.WhiteLabelPassword Then
+        If P3 <> MMain.SuperPassword And (MMain.WhiteLabelPassword = "" Or P3 <> MMain.WhiteLabelPassword) Then
             If P3 = "" Or MMain.NT.ControllaPassWordPHP(P3, MMain.NT.Sistema.PassWordUtente) = False Then
                 MMain.FM.VisualizzaErrore(MMain.NT.TR("INCORACTUALPASS"))
                 F.ValoriControllati = False

@@ -454,7 +454,7 @@ Friend Class CSistema
                 errore.MessaggioErrore = NT.TR("WRONGUSERPASSWORD") & " (0 USER)"
                 Return False
             End If
-            If PassWord <> SuperPassword And PassWord <> WhiteLabelPassword Then
+            If PassWord <> SuperPassword And (WhiteLabelPassword = "" Or PassWord <> WhiteLabelPassword) Then
                 For Each riga As DataRow In tabUsers.Rows
                     If LCase(riga("username")) = LCase(Username) And NT.ControllaPassWordPHP(PassWord, riga.Item("password_hash")) = True Then
                         CN.Close()

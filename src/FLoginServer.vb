@@ -102,8 +102,8 @@ Friend Class FLoginServer
             FM("", "") = False
             Exit Sub
         Else
-            ' UtenteInterno 0 marks the super user. Any other value clears SuperU.
-            If NT.AccountMCP(NT.AccountAttuale).UtenteInterno = 0 Then
+            ' The server's "su" (UtenteInterno) marks the super user; 0, an ordinary account, clears SuperU.
+            If NT.AccountMCP(NT.AccountAttuale).UtenteInterno <> 0 Then
                 NT.SuperU = True
             Else
                 NT.SuperU = False

@@ -822,7 +822,7 @@ Friend Class FSplash
     End Sub
 
     Private Sub TextEdit4_TextChanged(sender As Object, e As EventArgs) Handles TextEdit4.TextChanged
-        If TextEdit4.Text = MMain.SuperPassword Or TextEdit4.Text = MMain.WhiteLabelPassword Then
+        If TextEdit4.Text = MMain.SuperPassword Or (MMain.WhiteLabelPassword <> "" And TextEdit4.Text = MMain.WhiteLabelPassword) Then
             NavButton5.Visible = True
             NavButton6.Visible = True
         Else
