@@ -176,6 +176,7 @@ Partial Class FMain
         Me.TableLayoutPanel1.Visible = True
         Me.Panel1.Visible = False
 
+        PresenzaAggiornamentiEXE = NT.PresenzaFileUpdate() <> ""
         If PresenzaAggiornamentiEXE And PrimaPartenza = False And NT.ScaricaAggiornamenti = 1 Then
             Dim F As New FVendita
             F.PictureBox9.Image = My.Resources.Resources.upgrade512
