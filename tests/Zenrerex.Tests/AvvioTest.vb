@@ -86,6 +86,79 @@ Public Class AvvioTest
         End Try
     End Sub
 
+    ''' <summary>The database menu's "Create local database" from the current one (welcome boxes and all): the wizard ends,
+    ''' the copy is in the settings database and has each system table and field once.</summary>
+    <Fact>
+    Public Sub NuovoDataBaseCopiatoDalCorrente()
+        Dim S As CSistema = NuovoSistemaNelConto("Copie")
+        S.BoxBenvenuto.Add(New Newtonsoft.Json.Linq.JObject From {{"T", "box"}})
+        MMain.NT.AccountAttuale = "Copie"
+        Using F As New FStart With {.SAccount = MMain.NT.AccountMCP("Copie"), .Storia = FStart.TipoStoria.AggiungiDataBase}
+            F.Show()
+            F.RadioGroup2.SelectedIndex = 0
+            Avanti(F)
+            F.RadioGroup3.SelectedIndex = 1
+            Avanti(F)
+            F.CTestone7.TestoInserito = "Filiale"
+            Avanti(F)
+        End Using
+        Dim Errore As New CPocketSell.CErrore
+        Dim Copia As CSistema = MMain.NT.CaricaSettaggiMCP(MMain.NT.CNMCP, Errore)("Copie").Sistemi.Single(Function(x) x.Etichetta = "Filiale")
+        Assert.True(Copia.ApriSistema("admin", "admin", Errore), Errore.MessaggioErrore)
+        Assert.Equal(0, Copia.Tabella("SELECT tablename FROM so_tables GROUP BY tablename HAVING COUNT(*)>1").Rows.Count)
+        Assert.Equal(0, Copia.Tabella("SELECT tablename FROM so_fields GROUP BY tablename,fieldname HAVING COUNT(*)>1").Rows.Count)
+    End Sub
+
+    ''' <summary>Change user with a database open: a cleared password box shows no AI or LUA button and opens no user,
+    ''' while a white-label password, where one is set, still does both.</summary>
+    <Fact>
+    Public Sub PasswordVuotaNonPassaIlControlloLicenza()
+        Dim S As CSistema = NuovoSistemaNelConto("Bianca")
+        Using F As New FSplash
+            F.TextEdit4.Text = "x"
+            F.TextEdit4.Text = ""
+            Assert.False(F.NavButton5.Visible Or F.NavButton6.Visible)
+            Dim Errore As New CPocketSell.CErrore
+            Assert.False(S.ControllaUtente("admin", "", Errore))
+            MMain.WhiteLabelPassword = "bianca"
+            Try
+                F.TextEdit4.Text = "bianca"
+                Assert.True(F.NavButton5.Visible And F.NavButton6.Visible)
+                Assert.True(S.ControllaUtente("admin", "bianca", Errore), Errore.MessaggioErrore)
+            Finally
+                MMain.WhiteLabelPassword = ""
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>With downloads on, an update file in the update folder is offered when the main window starts.</summary>
+    <Fact>
+    Public Sub AggiornamentoScaricatoOffertoAllAvvio()
+        Ambiente.NuovoSistema()
+        Dim File As String = Path.Combine(MMain.NT.PercorsoTempUpdate, "zenrerex_update.exe")
+        IO.File.WriteAllText(File, "")
+        MMain.NT.ScaricaAggiornamenti = 1
+        MMain.PrimaPartenza = False
+        Dim Offerto As Boolean = False
+        Dim T As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim V = Windows.Forms.Application.OpenForms.OfType(Of FVendita).FirstOrDefault(Function(x) x.Visible)
+                               If V Is Nothing Then Return
+                               T.Stop()
+                               Offerto = V.XtraTabControl1.SelectedTabPage Is V.XtraTabPage4
+                               V.Close()
+                           End Sub
+        Try
+            T.Start()
+            MMain.FM = New FMain
+            MMain.FM.Show()
+            Assert.True(Offerto)
+        Finally
+            T.Stop() : MMain.FM.Close()
+            IO.File.Delete(File) : MMain.NT.ScaricaAggiornamenti = 0
+        End Try
+    End Sub
+
     Private Shared Sub Avanti(F As FStart)
         GetType(FStart).GetMethod("Avanti", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, Nothing)
     End Sub

@@ -71,6 +71,57 @@ Public Class SincroCloudTest
         Assert.Equal(0, A.Tabella("SELECT nome FROM clienti WHERE gguid='" & G & "'").Rows.Count)
     End Sub
 
+    ''' <summary>The main window's sync of a cloud database with two new records ends with no error and runs the
+    ''' script hooked before the sync (36), found under the same key the scripts are loaded with.</summary>
+    <Fact>
+    Public Sub SincronizzazioneDallaFinestraPrincipaleEseguiLoScriptDiSincro()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        CopiaLocale(A, Account)
+        MMain.NT.AccountAttuale = Account.NomeAccount : MMain.NT.Sistema = A
+        For Each G In {"g1", "g2"}
+            Assert.True(A.EseguiSQL("INSERT INTO clienti (gguid,tid,eli,arc,ut,uta,ind,nome) VALUES ('" & G & "'," & MMain.NT.NTID & ",0,0,'','',1,'Rossi')", E, "T"), E.MessaggioErrore)
+            MMain.DB.SalvainSyncBOX(A, "clienti", G, 0)
+        Next
+        Dim Script As CLUA.CScriptLUA = MMain.LUA.GeneraScript("s36", MMain.NT.CRIPTA("fatto = 36", ""), 36, E)
+        A.IndiceScriptLUA("**" & MMain.NomeProgramma & "-" & 36) = New List(Of CLUA.CScriptLUA) From {Script}
+        MMain.FM = New FMain
+        Threading.Thread.Sleep(1100)
+        Assert.True(MMain.FM.SincronizzaMAIN(E, MMain.FM.NavButton2, MMain.FM.TileNavPane1), E.MessaggioErrore)
+        Assert.Equal("E000", E.CodiceErrore)
+        Assert.Equal(36.0, Script.Script.Globals.Get("fatto").Number)
+    End Sub
+
+    ''' <summary>A cloud database turned local (11.6) from the main window stays open as a local one (keys, account and menu updated).</summary>
+    <Fact>
+    Public Sub DataBaseCloudTrasformatoInLocale()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        CopiaLocale(A, Account)
+        Assert.True(MMain.DB.CreatabelleMinime(A, E), E.MessaggioErrore) ' as the login dialog opens it
+        MMain.NT.AccountAttuale = Account.NomeAccount : MMain.NT.Sistema = A
+        MMain.FM = New FMain
+        Assert.True(MMain.FM.TrasformaInLocale(E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.False(A.Cloud)
+        Assert.Equal(ConnectionState.Open, A.CN.State)
+    End Sub
+
+    ''' <summary>Logging in to an ordinary (free) account from the main window's login dialog makes no super user.</summary>
+    <Fact>
+    Public Sub AccessoAlContoNonDaSuperUtente()
+        NuovoAccount()
+        Ambiente.NuovoSistema()
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM = New FMain
+        Using F As New FLoginServer
+            F.CTestone1.TestoInserito = Mail : F.CTestone2.TestoInserito = "segreta"
+            F.LoginUtente()
+            Assert.True(F.UtenteConfermato, MMain.FM.NavButton2.Caption)
+        End Using
+        Assert.False(MMain.NT.SuperU)
+    End Sub
+
     <Fact>
     Public Sub AccessoRifiutatoConPasswordSbagliata()
         NuovoAccount()
