@@ -212,7 +212,12 @@ Partial Friend Class FMain
             ' New Uri throws on a malformed link. AbsoluteUri escapes characters such as spaces in
             ' the label before the browser gets it.
             Dim uriex As Uri = New Uri(Link)
-            Process.Start(uriex.AbsoluteUri)
+            ' A failure to launch is shown to the user rather than thrown.
+            Try
+                Process.Start(uriex.AbsoluteUri)
+            Catch ex As Exception
+                MMain.FM.VisualizzaErrore(ex.Message)
+            End Try
         End If
 
     End Sub

@@ -228,15 +228,13 @@ Public Class AcquistoTest
     End Sub
 
     ''' <summary>A plan chosen in Upgrade version (FVendita's cloud S panel) builds the store's order address, a valid
-    ''' absolute address the desktop's address opener is given. Without that opener here, Process.Start answers
-    ''' "cannot find the file"; that alone is let through.</summary>
+    ''' absolute address the desktop's address opener is given. No opener can be reached here (README): the status
+    ''' bar shows why, and the program goes on.</summary>
     <Fact>
     Public Sub PianoSceltoDaIndirizzoDelNegozio()
         Dim S = Principale()
-        Try
-            MMain.FM.GeneraOrdine(S, FMain.TipoOrdine.CloudS, "", "")
-        Catch ex As System.ComponentModel.Win32Exception
-        End Try
+        MMain.FM.GeneraOrdine(S, FMain.TipoOrdine.CloudS, "", "")
+        Assert.Equal(New System.ComponentModel.Win32Exception(2).Message, MMain.FM.NavButton2.Caption)
     End Sub
 
     <Fact>
