@@ -149,10 +149,7 @@ Namespace DevExpress.XtraEditors.Repository
             Return False
         End Function
         Public Overrides Function CreaEditor() As Control
-            Dim c As New CheckBox With {.Enabled = Not [ReadOnly], .CheckAlign = ContentAlignment.MiddleCenter}
-            AddHandler c.CheckedChanged, Sub(s, e)
-                                             RaiseCheckedChanged(s, e) : RaiseEditValueChanged(s, e)
-                                         End Sub
+            Dim c As New DevExpress.XtraEditors.CheckEdit(Me) With {.Enabled = Not [ReadOnly], .CheckAlign = ContentAlignment.MiddleCenter}
             AddHandler c.DoubleClick, AddressOf RaiseDoubleClick
             Return c
         End Function
@@ -240,7 +237,9 @@ Namespace DevExpress.XtraEditors
     ''' <summary>A CheckBox whose EditValue is Properties.ValueChecked/ValueUnchecked.</summary>
     Public Class CheckEdit
         Inherits CheckBox
-        Public ReadOnly Property Properties As New RepositoryItemCheckEdit
+        Public ReadOnly Property Properties As RepositoryItemCheckEdit
+        ''' <summary>True while a grid cell's editor is given the value it opens with (no change to report).</summary>
+        Friend Muto As Boolean
         Public Event EditValueChanged As EventHandler
         Public Property BorderStyle As Controls.BorderStyles
             Get
@@ -252,8 +251,12 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Public Sub New()
-            Properties.OwnerEdit = Me
+            Me.New(New RepositoryItemCheckEdit)
             AddHandler Properties.Appearance.Changed, Sub() Properties.Appearance.ApplicaA(Me)
+        End Sub
+        ''' <summary>The editor of a grid cell, with the column's settings.</summary>
+        Friend Sub New(p As RepositoryItemCheckEdit)
+            Properties = p : p.OwnerEdit = Me
         End Sub
 
         Public Property EditValue As Object
@@ -267,6 +270,7 @@ Namespace DevExpress.XtraEditors
 
         Protected Overrides Sub OnCheckedChanged(e As EventArgs)
             MyBase.OnCheckedChanged(e)
+            If Muto Then Return
             Properties.RaiseCheckedChanged(Me, e)
             Properties.RaiseEditValueChanged(Me, e)
             RaiseEvent EditValueChanged(Me, e)

@@ -744,9 +744,10 @@ Namespace DevExpress.XtraEditors
             AddHandler Spin.ValueChanged, Sub(s, e)
                                               If Not Muto Then ImpostaValore(Spin.Value, False)
                                           End Sub
+            AddHandler Spin.Enter, Sub(s, e) Spin.Select(0, Spin.Text.Length) ' a number typed takes the place of the one shown
         End Sub
         Protected Overrides Function CreaCasella() As Control
-            Return New NumericUpDown With {.Minimum = Decimal.MinValue, .Maximum = Decimal.MaxValue, .TextAlign = HorizontalAlignment.Right}
+            Return New NumericUpDown With {.Minimum = Decimal.MinValue, .Maximum = Decimal.MaxValue}
         End Function
         Private ReadOnly Property Spin As NumericUpDown
             Get

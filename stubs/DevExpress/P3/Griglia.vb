@@ -195,7 +195,8 @@ Namespace DevExpress.XtraGrid
             Controllo.BringToFront()
             Imposta(valore)
             Aggancia(Controllo, tasto)
-            Controllo.Focus()
+            ' A text editor is a wrapper: its own Focus gives the focus to the box that takes the keys.
+            If TypeOf Controllo Is DevExpress.XtraEditors.TextEdit Then CType(Controllo, DevExpress.XtraEditors.TextEdit).Focus() Else Controllo.Focus()
         End Sub
         Private Sub Aggancia(c As Control, tasto As KeyEventHandler)
             AddHandler c.KeyDown, tasto
@@ -204,7 +205,10 @@ Namespace DevExpress.XtraGrid
             Next
         End Sub
         Public Sub Imposta(v As Object)
+            Dim spunta = TryCast(Controllo, DevExpress.XtraEditors.CheckEdit)
+            If spunta IsNot Nothing Then spunta.Muto = True
             Scrivi(Controllo, v)
+            If spunta IsNot Nothing Then spunta.Muto = False
             Originale = Valore()
         End Sub
         Public Function Valore() As Object
@@ -581,8 +585,12 @@ Namespace DevExpress.XtraGrid.Views.Base
         Friend Overrides Sub Aggancia(t As DataGridView)
             AddHandler t.CellFormatting, AddressOf Formatta
             AddHandler t.CellBeginEdit, AddressOf InizioModifica
+            AddHandler t.CellPainting, AddressOf DisegnaSpunta
             AddHandler t.CellClick, Sub(s, e)
-                                         If Tabella IsNot Nothing AndAlso e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso Not t.Columns(e.ColumnIndex).ReadOnly Then t.BeginEdit(True)
+                                         If Tabella Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse t.Columns(e.ColumnIndex).ReadOnly Then Return
+                                         t.BeginEdit(True)
+                                         ' A click on a tick cell ticks or unticks it.
+                                         If _Editor IsNot Nothing AndAlso TypeOf _Editor.Controllo Is CheckBox Then CType(_Editor.Controllo, CheckBox).Checked = Not CType(_Editor.Controllo, CheckBox).Checked
                                      End Sub
             AddHandler t.CellValueChanged, Sub(s, e)
                                                 If Tabella IsNot Nothing AndAlso _Blocco = 0 AndAlso e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
@@ -623,7 +631,11 @@ Namespace DevExpress.XtraGrid.Views.Base
                                       If Tabella IsNot Nothing Then RaiseEvent EndSorting(Me, EventArgs.Empty)
                                   End Sub
             AddHandler t.DoubleClick, Sub(s, e)
-                                           If Tabella IsNot Nothing Then RaiseEvent DoubleClick(Me, e)
+                                           If Tabella Is Nothing Then Return
+                                           ' The handlers take the click as a DXMouseEventArgs (button and place of the click).
+                                           Dim p = t.PointToClient(Control.MousePosition)
+                                           Dim m = If(TryCast(e, MouseEventArgs), New MouseEventArgs(MouseButtons.Left, 2, p.X, p.Y, 0))
+                                           RaiseEvent DoubleClick(Me, New DXMouseEventArgs(m.Button, m.Clicks, m.X, m.Y, m.Delta))
                                        End Sub
             AddHandler t.MouseLeave, Sub(s, e)
                                           If Tabella IsNot Nothing Then RaiseEvent MouseLeave(Me, e)
@@ -738,9 +750,23 @@ Namespace DevExpress.XtraGrid.Views.Base
                 Dim a As New CustomColumnDisplayTextEventArgs(c, e.Value, c.DisplayFormat.Testo(e.Value))
                 RaiseEvent CustomColumnDisplayText(Me, a)
                 If a.DisplayText <> c.DisplayFormat.Testo(e.Value) Then e.Value = a.DisplayText : e.FormattingApplied = True
+            ElseIf TypeOf t.Columns(e.ColumnIndex) Is DataGridViewImageColumn AndAlso (IsDBNull(e.Value) OrElse (TypeOf e.Value Is Byte() AndAlso CType(e.Value, Byte()).Length = 0)) Then
+                e.Value = SenzaImmagine : e.FormattingApplied = True ' a row with no picture yet: Mono's image cell can't convert the empty value
             End If
         End Sub
         Friend Overridable Sub Formatta2(e As DataGridViewCellFormattingEventArgs)
+        End Sub
+        Private Shared ReadOnly SenzaImmagine As New Bitmap(1, 1)
+
+        ''' <summary>A column edited by a check editor shows a tick box for its value.</summary>
+        Private Sub DisegnaSpunta(sender As Object, e As DataGridViewCellPaintingEventArgs)
+            Dim c = Colonna(e.ColumnIndex)
+            Dim spunta = If(c Is Nothing OrElse e.RowIndex < 0, Nothing, TryCast(c.ColumnEdit, RepositoryItemCheckEdit))
+            If spunta Is Nothing Then Return
+            e.PaintBackground(e.ClipBounds, True)
+            ControlPaint.DrawCheckBox(e.Graphics, New Rectangle(e.CellBounds.X + (e.CellBounds.Width - 13) \ 2, e.CellBounds.Y + (e.CellBounds.Height - 13) \ 2, 13, 13),
+                                      If(spunta.Spuntato(e.Value), ButtonState.Checked, ButtonState.Normal) Or ButtonState.Flat)
+            e.Handled = True
         End Sub
 
         Private Sub InizioModifica(sender As Object, e As DataGridViewCellCancelEventArgs)

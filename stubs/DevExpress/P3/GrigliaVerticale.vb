@@ -317,6 +317,8 @@ Namespace DevExpress.XtraVerticalGrid
             If TypeOf v Is Boolean Then Return If(CBool(v), "☑", "☐")
             If TypeOf v Is Color Then Return CType(v, Color).Name
             If TypeOf v Is Image OrElse TypeOf v Is Byte() Then Return "(…)"
+            Dim p = TryCast(r.Properties.RowEdit, RepositoryItemTextEdit)
+            If p IsNot Nothing AndAlso (p.UseSystemPasswordChar OrElse p.PasswordChar <> Nothing) Then Return New String(If(p.UseSystemPasswordChar, "*"c, p.PasswordChar), v.ToString().Length)
             Dim f = r.Properties.Format
             If r.Properties.RowEdit IsNot Nothing AndAlso r.Properties.RowEdit.DisplayFormat.Formato() <> "" Then f = r.Properties.RowEdit.DisplayFormat
             Return f.Testo(v)
