@@ -72,6 +72,7 @@ Namespace DevExpress.XtraBars
         Private _Enabled As Boolean = True
         Friend ReadOnly Voci As New List(Of ToolStripItem)
         Friend Manager As BarManager
+        Private Shared ReadOnly SenzaGlyph As New Bitmap(16, 16)
 
         Public Property Tag As Object
         Public Property Name As String = ""
@@ -152,7 +153,7 @@ Namespace DevExpress.XtraBars
         Protected Overridable Sub MostraIn(v As ToolStripItem)
             v.Text = _Caption
             v.ToolTipText = _Caption
-            v.Image = _Glyph
+            v.Image = If(_Glyph Is Nothing AndAlso _Caption = "", SenzaGlyph, _Glyph) ' with neither caption nor glyph it keeps a glyph's room, so it can be clicked
             v.Enabled = _Enabled
             v.Visible = _Visibility <> BarItemVisibility.Never
             Dim f As Font = FontDi(ItemAppearance)

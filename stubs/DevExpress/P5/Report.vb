@@ -323,12 +323,15 @@ Namespace DevExpress.XtraReports.UI
         End Sub
     End Class
 
-    ''' <summary>The visual report designer isn't available here: says so.</summary>
+    ''' <summary>The visual report designer can't be had here: a dialog shows the report as the preview draws it.</summary>
     Public Class ReportDesignTool
+        Private ReadOnly Report As XtraReport
         Public Sub New(report As XtraReport)
+            Me.Report = report
         End Sub
         Public Sub ShowDesignerDialog(Optional lookAndFeel As Object = Nothing, Optional pannelli As DevExpress.XtraReports.UserDesigner.DesignDockPanelType = 0)
-            MessageBox.Show("The report designer is not available in this build.", "Report", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Dim anteprima As New ReportPrintTool(Report)
+            anteprima.ShowPreviewDialog()
         End Sub
     End Class
 
