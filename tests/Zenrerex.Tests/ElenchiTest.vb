@@ -1,4 +1,5 @@
 Imports Zenrerex
+Imports System.Drawing
 Imports System.Windows.Forms
 
 ''' <summary>Section pages (lists, editable grids, calendar, map, gallery, views, dashboard, welcome) opened as the main window opens them.</summary>
@@ -71,6 +72,47 @@ Public Class ElenchiTest
         Filtri.Single(Function(t) CType(t.Tag, DataGridViewColumn).DataPropertyName = "nome").Text = "ro"
         Assert.Equal("Rossi", V.GetDataRow(0)("nome"))
         Assert.Equal(1, V.RowCount)
+    End Sub
+
+    ' Jobs 5.1, 4.1: the list of a table with an image field shows its rows, which have no picture yet, and a double-click
+    ' with the left button on a row opens its record.
+    <Fact>
+    Public Sub ElencoConImmagineApreRecordConDoppioClick()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
+        Dim F As New Form With {.Width = 900, .Height = 600}
+        A.Dock = DockStyle.Fill : F.Controls.Add(A) : F.Show() : Application.DoEvents()
+        Dim T = A.CTabella1.Griglia.Controls.OfType(Of DataGridView).Single()
+        Dim Foto = T.Columns.OfType(Of DataGridViewImageColumn).Single()
+        Assert.All(T.Rows.Cast(Of DataGridViewRow), Sub(R) Assert.IsAssignableFrom(Of Image)(R.Cells(Foto.Index).FormattedValue))
+        Dim Prima As Integer = MMain.FormAttivi.Count
+        Dim C = T.GetCellDisplayRectangle(0, 1, False)
+        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(T, {New MouseEventArgs(MouseButtons.Left, 2, C.X + 2, C.Y + 2, 0)})
+        Assert.Equal(Prima + 1, MMain.FormAttivi.Count)
+        Assert.Equal(A.CTabella1.VistaGriglia.GetDataRow(1)("gguid"), CType(MMain.FormAttivi.Last.Controls(0), CDettaglioMobile).GGUID)
+    End Sub
+
+    ' Job 5.11: the list's print preview shows its rows on a landscape page, with no printer installed.
+    <Fact>
+    Public Sub StampaElencoInOrizzontale()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
+        Dim Pagine As New List(Of Bitmap)
+        Dim Tm As New Timer With {.Interval = 200}
+        AddHandler Tm.Tick, Sub()
+                                Dim F = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+                                If F Is Nothing Then Return
+                                Tm.Stop()
+                                For Each P In Ambiente.Discendenti(F).OfType(Of FlowLayoutPanel).SelectMany(Function(L) L.Controls.Cast(Of Control))
+                                    Dim B As New Bitmap(P.Width, P.Height)
+                                    P.DrawToBitmap(B, New Rectangle(Point.Empty, B.Size)) : Pagine.Add(B)
+                                Next
+                                F.Close()
+                            End Sub
+        Tm.Start()
+        Verbo(A, "STAMPAGRIGLIA")
+        Dim Pagina = Pagine.Single()
+        Assert.True(Pagina.Width > Pagina.Height)
+        ' The rows are written near the top of the page.
+        Assert.Contains(Enumerable.Range(0, Pagina.Width \ 2).SelectMany(Function(X) Enumerable.Range(0, Pagina.Height \ 8).Select(Function(Y) Pagina.GetPixel(2 * X, 2 * Y).R)), Function(R) R < 128)
     End Sub
 
     ' Job 5.2: a row added and typed in an editable (Tabella) section is saved to the table.

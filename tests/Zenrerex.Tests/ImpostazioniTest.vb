@@ -69,6 +69,70 @@ Public Class ImpostazioniTest
         Assert.Equal(7, CInt(S.Tabella("SELECT countervalue FROM so_counters").Rows(0)(0)))
     End Sub
 
+    ''' <summary>A click on a grid's cell, as the user makes it: the cell becomes the current one and its editor opens.</summary>
+    Private Shared Sub Clic(T As DataGridView, Colonna As Integer, Riga As Integer)
+        T.CurrentCell = T(Colonna, Riga)
+        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(T, {New DataGridViewCellEventArgs(Colonna, Riga)})
+    End Sub
+
+    ''' <summary>What the user types goes to the focused box, in place of what is selected there.</summary>
+    Private Shared Sub Digita(Dove As Control, Testo As String)
+        Ambiente.Discendenti(Dove).OfType(Of TextBoxBase).Single(Function(B) B.Focused).SelectedText = Testo
+    End Sub
+
+    ' 3.31: a number typed in a counter's cell, after one click on it, is the counter saved.
+    <Fact>
+    Public Sub ContatoreDigitatoSalvato()
+        Dim S = Sistema()
+        Dim C As CEditorContatori = Mostra(New CEditorContatori)
+        Assert.True(C.CaricaContatori(E), E.MessaggioErrore)
+        C.CTabella6.AggiungiRiga(True)("counterlabel") = "fatture"
+        Dim T = C.CTabella6.Griglia.Controls.OfType(Of DataGridView).Single
+        Clic(T, T.Columns("countervalue").Index, T.Rows.Count - 1)
+        Digita(C.CTabella6.Griglia, "5")
+        C.CTabella6.VistaGriglia.CloseEditor()
+        Assert.True(C.Salva(E), E.MessaggioErrore)
+        Assert.Equal(5, CInt(S.Tabella("SELECT countervalue FROM so_counters").Rows(0)(0)))
+    End Sub
+
+    ' 10.2: the password typed in the new-user dialog (one click on its cell) is the user's, and stays masked once typed.
+    <Fact>
+    Public Sub PasswordDigitataNelNuovoUtente()
+        Dim S = Sistema()
+        Dim U As CEditorUtenti = Mostra(New CEditorUtenti)
+        Assert.True(U.CaricaUtenti(E), E.MessaggioErrore)
+        Dim Mostrata As String = Nothing, Errore As Exception = Nothing
+        Dim Tm As New Timer With {.Interval = 200}
+        AddHandler Tm.Tick, Sub()
+                                Dim G = Application.OpenForms.OfType(Of FSceltaSuVGriglia).LastOrDefault(Function(x) x.Visible)
+                                If G Is Nothing Then Return
+                                Tm.Stop()
+                                Try
+                                    Dim T = G.VGridControl2.Controls.OfType(Of DataGridView).Single
+                                    Dim Riga = Function(V As String) G.VGridControl2.Rows.IndexOf(G.VGridControl2.Rows.First(Function(R) R.Tag(0) = V))
+                                    For Each P In {"P1", "P2"}
+                                        Clic(T, 1, Riga(P)) : Digita(G.VGridControl2, "segreta")
+                                    Next
+                                    Clic(T, 1, Riga("NOME")) : Application.DoEvents()
+                                    Mostrata = CStr(T(1, Riga("P1")).Value)
+                                    For Each V In {({"NOME", "mario"}), ({"P3", "(default user)"}), ({"NOME2", "Mario Rossi"}), ({"INIZIALI", "MR"})}
+                                        G.Valore(V(0)) = V(1)
+                                    Next
+                                    G.BeginInvoke(Sub() G.PremutoInvio())
+                                Catch ex As Exception
+                                    Errore = ex : G.Close()
+                                End Try
+                            End Sub
+        Tm.Start()
+        GetType(CEditorUtenti).GetMethod("CTabella1_EventoBottonePremuto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(U, {Nothing, Nothing, "AGGIUNGI"})
+        Assert.Null(Errore)
+        Assert.True(U.Salva(E), E.MessaggioErrore)
+        Assert.Equal("*******", Mostrata)
+        Dim S2 As New CSistema With {.NomeSistema = S.NomeSistema, .StringaDataBase = S.StringaDataBase, .PercorsoDataBase = S.PercorsoDataBase}
+        Assert.True(S2.ApriSistema("mario", "segreta", E), E.MessaggioErrore)
+        S2.CN.Close()
+    End Sub
+
     <Fact>
     Public Sub ValoriDellElencoOffertiDalCampo()
         Dim S = Sistema()

@@ -193,6 +193,26 @@ Public Class ReportTest
         T.Start()
     End Sub
 
+    ' 6.12: the super user's report designer opens on the report it is given, drawn as the preview draws it, and closes.
+    <Fact>
+    Public Sub ProgettistaReportMostraIlReport()
+        Ambiente.NuovoSistema()
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        MMain.NT.SuperU = True
+        Try
+            Dim EL As New CElencoStampe
+            Dim Pagine As Integer = -1
+            Rispondi(Of Form)(Sub(F)
+                                  Pagine = Ambiente.Discendenti(F).OfType(Of FlowLayoutPanel).Sum(Function(P) P.Controls.Count)
+                                  F.Close()
+                              End Sub)
+            EL.BarButtonItem9.PerformClick()
+            Assert.Equal(1, Pagine)
+        Finally
+            MMain.NT.SuperU = False
+        End Try
+    End Sub
+
     <Fact>
     Public Sub CodiceBarreNelModello()
         Dim S = Ambiente.NuovoSistema()
