@@ -102,7 +102,7 @@ Public Class PacchettoTest
 
     ' 8.5: a field unticked in the advanced table export, with one click on its tick box, is left out of the package.
     <Fact>
-    Public Sub CampoTogltoDallEsportazioneAvanzata()
+    Public Sub CampoToltoDallEsportazioneAvanzata()
         Dim E As New CPocketSell.CErrore
         Dim S As CSistema = SistemaConClienti(E)
         Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeTabella = "clienti", .NomeCampo = "eta", .TipoCampo = CDati.TipoCampo.NumeroIntero}, S, E), E.MessaggioErrore)
