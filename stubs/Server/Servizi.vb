@@ -1,6 +1,10 @@
 ' Stand-in for the vendor's services behind the proxy (see Proxy.vb): only the actions this program
 ' calls, with the reply fields it reads. State is kept in data/state.json, files in data/files/<db>/,
-' reports (stat, stat_error, client_message, support_request, mails) in data/log.jsonl.
+' reports (stat, stat_error, client_message, support_request, mails, scripts published to the developer
+' portal) in data/log.jsonl.
+' Geocoding is not a real geocoder: an address gets a point derived from its text (the same text, the same
+' point) and a position's reverse is its coordinates as text. The AI is no model: it answers from the request
+' and from the rows held here.
 Imports System.IO
 Imports System.Text
 Imports Newtonsoft.Json
@@ -9,6 +13,8 @@ Imports Newtonsoft.Json.Linq
 Module Servizi
     Private Stato As JObject
     Private ReadOnly Blocco As New Object
+    ' Users a cloud database may have (the login's quota_users, user_add's "415" and the quota answer).
+    Private Const UtentiMassimi As Integer = 5
 
     Private Function Dati(nome As String) As String
         Return Path.Combine(CartellaDati, nome)
@@ -73,6 +79,10 @@ Module Servizi
                 r = Master(q("action"), q, testo, url)
             ElseIf p.StartsWith("/_databases") Then
                 r = New JArray
+            ElseIf p.StartsWith("/developer/uploadscript") Then
+                ' The developer portal keeps what is published; it is read back with action=log&type=uploadscript.
+                Registra("uploadscript", q, testo)
+                r = Ok()
             Else
                 r = AI(p, testo)
             End If
@@ -95,7 +105,7 @@ Module Servizi
 
     Private Function DatiDb(d As JObject, a As JObject) As JObject
         Return New JObject From {{"name", d("name")}, {"seed", d("seed")}, {"label", d("label")}, {"admin", d("owner").ToString = a("email").ToString},
-            {"deleted", d("deleted")}, {"price_per_user", False}, {"quota_users", 5}, {"size", d("size")}, {"scadenza_tid", d("scadenza_tid")},
+            {"deleted", d("deleted")}, {"price_per_user", False}, {"quota_users", UtentiMassimi}, {"size", d("size")}, {"scadenza_tid", d("scadenza_tid")},
             {"owner", New JObject From {{"id", Stato("accounts")(d("owner").ToString)("id")}, {"email", d("owner")}}}}
     End Function
 
@@ -172,7 +182,19 @@ Module Servizi
             Case "package_key"
                 Return Errore("refused", "Licences are not issued by the stand-in.")
             Case "geocoding"
-                Return Errore("limit", "No geocoding in the stand-in.")
+                ' The free edition (f=1) gets the service's limit. Otherwise not a real geocoder: an address gets a point
+                ' derived from an MD5 of its text, a position ("latlng") gets its coordinates as the text.
+                If q("f") = "1" Then Return Errore("limit", "Geocoding is not in the free edition.")
+                Dim luoghi As New JArray
+                If b("latlng") IsNot Nothing Then
+                    Dim ll() As String = b("latlng").ToString.Split(","c)
+                    luoghi.Add(New JObject From {{"formatted", b("latlng")}, {"location", New JObject From {{"lat", Val(ll(0))}, {"lng", Val(ll(1))}}}})
+                ElseIf If(b("address"), "").ToString.Trim <> "" Then
+                    Dim h() As Byte = Security.Cryptography.MD5.Create.ComputeHash(Encoding.UTF8.GetBytes(b("address").ToString.Trim.ToLower))
+                    luoghi.Add(New JObject From {{"formatted", b("address").ToString.Trim}, {"location", New JObject From {
+                        {"lat", Math.Round(BitConverter.ToUInt32(h, 0) / UInteger.MaxValue * 180 - 90, 6)}, {"lng", Math.Round(BitConverter.ToUInt32(h, 4) / UInteger.MaxValue * 360 - 180, 6)}}}})
+                End If
+                Return Ok(New JObject From {{"geocoding", luoghi}})
         End Select
         Dim acc As JObject = Account(q)
         If acc Is Nothing Then Return Errore("not_logged", "Unknown account or wrong password.")
@@ -198,6 +220,9 @@ Module Servizi
                 Salva()
                 Return Ok()
             Case "user_resend_invitation"
+                Dim ospite = If(db Is Nothing, Nothing, Stato("cloud")(db("name").ToString)?("users").FirstOrDefault(Function(u) u("username").ToString = If(q("email"), "").ToLower))
+                If ospite Is Nothing Then Return Errore("user_not_found", "No such user in this database.")
+                Invito(q, db, ospite("username").ToString)
                 Return Ok()
             Case "mynios_package_list"
                 ' The stand-in's packages: the template files, and what a test marked with action=test_mark_paid.
@@ -239,22 +264,50 @@ Module Servizi
         If d Is Nothing OrElse CBool(d("deleted")) OrElse (d("owner").ToString <> acc("email").ToString AndAlso Not d("members").Any(Function(m) m.ToString = acc("email").ToString)) Then Return Errore("404", "No such cloud database for this account.")
         Dim c As JObject = Stato("cloud")(d("name").ToString)
         If c Is Nothing Then
-            c = New JObject From {{"rows", New JObject}, {"users", New JArray}, {"counters", New JObject}, {"history", New JArray}}
-            c("users").Value(Of JArray).Add(New JObject From {{"gguid", Guid.NewGuid.ToString}, {"username", acc("email")}, {"id", acc("id")}, {"admin", 1}, {"categories", 0}, {"eli", 0},
-                {"password_hash", acc("hash")}, {"param", "{""is_admin"":1,""is_user"":1}"}})
+            Dim prop As JObject = Stato("accounts")(d("owner").ToString), ora As Double = Tid()
+            c = New JObject From {{"rows", New JObject}, {"users", New JArray}, {"counters", New JObject}, {"history", New JArray}, {"log", New JArray}}
+            ' A new cloud database starts with the user categories a new local one gets (CDati.CreaCategorie: 32 fixed
+            ' gguids, the first four named, one bit each from the second), its owner in the administrators' category (bit 1).
+            Dim categorie As New JObject
+            For i As Integer = 0 To 31
+                Dim g As String = "00000000-0000-0000-0000-" & i.ToString("000000000000")
+                Dim v As New JObject From {{"gguid", g}, {"tid", ora}, {"eli", 0}, {"arc", 0}, {"ut", prop("email")}, {"uta", ""}, {"exp", ""}, {"gguidp", ""}, {"ind", i + 1},
+                    {"categoryname", If(i < 4, {"(nothing)", "(admin)", "(default user)", "(guest)"}(i), "")}, {"bitwiseindex", If(i = 0, 0L, CLng(2 ^ (i - 1)))},
+                    {"tap", ""}, {"dsp", ""}, {"dsc", ""}, {"dsq1", 0}, {"dsq2", 0}, {"utc", prop("email")}, {"tidc", ora}}
+                categorie(g) = New JObject From {{"tablename", "so_categories"}, {"gguid", g}, {"tid", ora}, {"client", 0}, {"command", "insert"}, {"cvalues", v.ToString(Formatting.None)},
+                    {"ut", prop("email")}, {"uta", ""}, {"arc", 0}, {"tid_server", ora}}
+            Next
+            c("rows")("so_categories") = categorie
+            c("users").Value(Of JArray).Add(New JObject From {{"gguid", Guid.NewGuid.ToString}, {"username", prop("email")}, {"id", prop("id")}, {"admin", 1}, {"categories", 1}, {"eli", 0},
+                {"password_hash", prop("hash")}, {"param", "{""is_admin"":1,""is_user"":1}"}})
             Stato("cloud")(d("name").ToString) = c
         End If
+        If c("log") Is Nothing Then c("log") = New JArray
         Select Case azione
             Case "sync_all"
                 Dim b As JObject = JObject.Parse(If(testo = "", "{}", testo))
+                ' Each request is kept for the cloud log's synchronisations (sync_request_log), newest first.
+                Dim arrivo As DateTime = DateTime.UtcNow
+                Dim voce As New JObject From {{"tid_server", Tid()}, {"tid_sync_received", Val(q("tid_sync"))}, {"tid_sync_sent", Tid()}, {"user_email", acc("email")}, {"user_id", acc("id")},
+                    {"ip", "127.0.0.1"}, {"dos", q("dos")}, {"dmodel", q("dmodel")}, {"partial_from", If(q("partial_from"), "")}, {"sync_box_in_count", If(b("sync_box"), New JArray).Count},
+                    {"sync_box_out_count", 0}, {"time_in", arrivo.ToString("HH:mm:ss.fff")}, {"time_out", ""}, {"time_total", ""}, {"error", ""}}
+                c("log").Value(Of JArray).Insert(0, voce)
+                Dim Chiudi = Sub()
+                                 voce("time_out") = DateTime.UtcNow.ToString("HH:mm:ss.fff")
+                                 voce("time_total") = CLng((DateTime.UtcNow - arrivo).TotalMilliseconds) & " ms"
+                                 Salva()
+                             End Sub
                 If q("partial_send") Is Nothing Then
-                    ' Receive: the rows changed since tid_sync, in blocks of "partial" from "partial_from".
+                    ' Receive: the rows changed since tid_sync, in blocks of "partial" from "partial_from"; the users when
+                    ' asked for and on the database's first sync (tid 0).
                     Dim tidSync As Double = Val(q("tid_sync"))
                     Dim cambi = c("rows").Values(Of JProperty).SelectMany(Function(t) t.Value.Values(Of JProperty)).Select(Function(x) CType(x.Value, JObject)) _
                         .Where(Function(x) CDbl(x("tid_server")) >= tidSync).OrderBy(Function(x) CDbl(x("tid_server"))).ToList
                     Dim da As Integer = CInt(Val(q("partial_from"))), quanti As Integer = If(Val(q("partial")) > 0, CInt(Val(q("partial"))), cambi.Count)
-                    Return Ok(New JObject From {{"tid_server", Tid()}, {"total", cambi.Count}, {"sync_box", New JArray(cambi.Skip(da).Take(quanti))},
-                        {"users", If(q("users") = "1", c("users"), New JArray)}})
+                    voce("sync_box_out_count") = cambi.Skip(da).Take(quanti).Count
+                    Chiudi()
+                    Return Ok(New JObject From {{"tid_server", voce("tid_sync_sent")}, {"total", cambi.Count}, {"sync_box", New JArray(cambi.Skip(da).Take(quanti))},
+                        {"users", If(q("users") = "1" OrElse tidSync = 0, c("users"), New JArray)}})
                 End If
                 ' Send: each sync_box item replaces the server's row (insert) or marks it deleted.
                 Dim ora As Double = Tid()
@@ -266,21 +319,39 @@ Module Servizi
                     c("history").Value(Of JArray).Add(New JObject From {{"tid_server", ora}, {"user_email", acc("email")}, {"user_id", acc("id")}, {"ip", "127.0.0.1"},
                         {"dos", q("dos")}, {"dmodel", q("dmodel")}, {"cvalues", it("cvalues")}, {"command", it("command")}, {"tablename", t}, {"gguid", it("gguid")}})
                 Next
-                Salva()
+                voce("tid_sync_sent") = ora
+                Chiudi()
                 Return Ok(New JObject From {{"tid_server", ora}})
             Case "quota"
-                Dim uso As Integer = c("rows").Values(Of JProperty).Sum(Function(t) t.Value.Count())
-                Return Ok(New JObject From {{"quota_tables", New JArray(New JObject From {{"lgroup", ""}, {"limit", 100000}, {"usage", uso}})}, {"quota_users", 5}})
+                ' Usage counted from what is held: live rows of each user table, megabytes of the rows' values and the stored
+                ' files, users. Limits: 100000 rows a table, 100 MB (size "0") or 1000 MB.
+                Dim cartella As String = Path.Combine(Dati("files"), d("name").ToString)
+                Dim byte_ As Long = c("rows").Values(Of JProperty).SelectMany(Function(t) t.Value.Values(Of JProperty)).Sum(Function(x) CLng(If(x.Value("cvalues"), "").ToString.Length)) +
+                    If(Directory.Exists(cartella), Directory.GetFiles(cartella).Sum(Function(f) New FileInfo(f).Length), 0)
+                Return Ok(New JObject From {{"quota_tables", New JArray(Tabelle(c).Select(Function(t) New JObject From {{"lgroup", t}, {"limit", 100000}, {"usage", Righe(c, t).Count}}))},
+                    {"quota_mbytes", New JObject From {{"limit", If(d("size").ToString = "0", 100, 1000)}, {"usage", Math.Round(byte_ / 1048576, 2)}}},
+                    {"quota_users", New JObject From {{"limit", UtentiMassimi}, {"usage", c("users").Count}}}})
             Case "user_add"
+                ' The invited user: an account of its own (made with a password sent in the invitation when it has none),
+                ' one of the database's users and members. The answer is what CEditorUtenti reads: gguid, tid_sync, user_grant.
                 Dim b As JObject = JObject.Parse(testo)
-                If c("users").Count >= 5 Then Return Errore("415", "User limit reached.")
-                Dim n As Integer = Stato("nextid") : Stato("nextid") = n + 1
-                Dim u As New JObject From {{"gguid", Guid.NewGuid.ToString}, {"username", b("username")}, {"id", n}, {"admin", 0}, {"categories", b("categories")}, {"eli", 0},
-                    {"password_hash", If(Stato("accounts")(b("username").ToString.ToLower)?("hash"), "")}, {"param", If(b("param"), New JObject).ToString(Formatting.None)}}
+                Dim email As String = b("username").ToString.ToLower
+                If c("users").Any(Function(x) x("username").ToString.ToLower = email) Then Return Errore("user_duplicate", "The user is already in this database.")
+                If c("users").Count >= UtentiMassimi Then Return Errore("415", "User limit reached.")
+                Dim ospite As JObject = Stato("accounts")(email)
+                If ospite Is Nothing Then
+                    Dim n As Integer = Stato("nextid") : Stato("nextid") = n + 1
+                    Dim parola As String = Guid.NewGuid.ToString("N").Substring(0, 10)
+                    ospite = New JObject From {{"id", n}, {"email", email}, {"hash", BCrypt.Net.BCrypt.HashPassword(parola)}, {"token", Guid.NewGuid.ToString("N")}, {"confirmed", True}, {"code", ""}, {"invitation", parola}}
+                    Stato("accounts")(email) = ospite
+                End If
+                Dim u As New JObject From {{"gguid", Guid.NewGuid.ToString}, {"username", email}, {"id", ospite("id")}, {"admin", 0}, {"categories", b("categories")}, {"eli", 0},
+                    {"password_hash", ospite("hash")}, {"param", If(b("param"), New JObject).ToString(Formatting.None)}}
                 c("users").Value(Of JArray).Add(u)
-                If Not d("members").Any(Function(m) m.ToString = b("username").ToString.ToLower) Then d("members").Value(Of JArray).Add(b("username").ToString.ToLower)
+                If Not d("members").Any(Function(m) m.ToString = email) Then d("members").Value(Of JArray).Add(email)
+                Invito(q, d, email)
                 Salva()
-                Return Ok(u.DeepClone)
+                Return Ok(New JObject From {{"gguid", u("gguid")}, {"tid_sync", Tid()}, {"user_grant", New JObject From {{"email", email}, {"password", ospite("hash")}, {"id", ospite("id")}}}})
             Case "user_remove"
                 Dim g As String = JObject.Parse(testo)("gguid").ToString
                 Dim u = c("users").FirstOrDefault(Function(x) x("gguid").ToString = g)
@@ -310,12 +381,55 @@ Module Servizi
                 Dim h = c("history").Where(Function(x) (q("tablename") Is Nothing OrElse x("tablename").ToString = q("tablename")) AndAlso
                     (q("gguid") Is Nothing OrElse x("gguid").ToString = q("gguid")))
                 Return Ok(New JObject From {{"history", New JArray(h)}})
-            Case "sync_permission_history", "geo_track_query"
+            Case "sync_permission_history"
+                ' The permissions received: the rows of the tables that carry them, newest first, each permission -1 when absent.
+                Dim permessi As New JArray
+                For Each h As JObject In c("history").Reverse.Where(Function(x) {"so_tables", "so_fields", "so_forms", "so_prints", "so_scriptslua", "so_schemesmo"}.Contains(x("tablename").ToString) AndAlso x("cvalues") IsNot Nothing)
+                    Dim v As JObject = JObject.Parse(h("cvalues").ToString)
+                    Dim p As New JObject From {{"tid_server", h("tid_server")}, {"tid", v("tid")}, {"user_email", h("user_email")}, {"user_id", h("user_id")}, {"ip", h("ip")}, {"dos", h("dos")},
+                        {"dmodel", h("dmodel")}, {"tablename", h("tablename")}, {"obj_tablename", If(v("tablename"), "")},
+                        {"obj_name", If({"fieldname", "scriptname", "printname", "schemename", "formlabel", "tablelabel"}.Select(Function(k) v(k)).FirstOrDefault(Function(x) x IsNot Nothing), "")}}
+                    For Each k In {"displayable", "editable", "eliminable", "syncyes", "syncsel", "scriptenable"}
+                        p(k) = If(v(k), -1)
+                    Next
+                    permessi.Add(p)
+                Next
+                Return Ok(New JObject From {{"history", New JArray(permessi.Take(CInt(If(q("limit"), "2000"))))}})
+            Case "geo_track_query"
                 Return Ok(New JObject From {{"history", New JArray}, {"data", New JArray}})
             Case "sync_request_log"
-                Return Ok(New JObject From {{"log", New JArray}})
+                Return Ok(New JObject From {{"log", New JArray(c("log").Take(CInt(If(q("limit"), "2000"))))}})
         End Select
         Return Errore("unknown_action", "The stand-in has no action " & azione & ".")
+    End Function
+
+    ' The live rows (command insert, eli 0) held for a table of a cloud database, as the values the program sent.
+    Private Function Righe(c As JObject, tabella As String) As IEnumerable(Of JObject)
+        Return If(c("rows")(tabella), New JObject).Values(Of JProperty).Select(Function(x) x.Value).Where(Function(x) x("command").ToString = "insert") _
+            .Select(Function(x) JObject.Parse(x("cvalues").ToString)).Where(Function(v) Val(If(v("eli"), 0).ToString) = 0)
+    End Function
+
+    ' The user tables (not so_, lo_) a cloud database has rows of here.
+    Private Function Tabelle(c As JObject) As IEnumerable(Of String)
+        Return CType(c("rows"), JObject).Properties.Select(Function(t) t.Name).Where(Function(t) Not t.StartsWith("so_") AndAlso Not t.StartsWith("lo_"))
+    End Function
+
+    ' The invitation to a cloud database, kept as a mail in the log; a new account's password goes with it.
+    Private Sub Invito(q As Specialized.NameValueCollection, d As JObject, email As String)
+        Dim parola As String = If(Stato("accounts")(email)("invitation"), "").ToString
+        Registra("mail", q, "Invitation for " & email & " to the database " & d("label").ToString & If(parola = "", "", ", password: " & parola))
+    End Sub
+
+    ' The AI's SQL service: the query is all live rows of the database's table that the question names (the
+    ' longest name that is a word of it), the records are the rows held for it; a question naming none gets data.error.
+    Private Function RispostaSQL(b As JObject, domanda As String) As JObject
+        Dim d As JObject = Stato("dbs")(If(b("dbname"), "").ToString)
+        Dim c As JObject = If(d Is Nothing, Nothing, Stato("cloud")(d("name").ToString))
+        Dim nomi As List(Of String) = If(c Is Nothing, New List(Of String), Tabelle(c).ToList)
+        Dim nome As String = nomi.OrderByDescending(Function(t) t.Length).FirstOrDefault(Function(t) RegularExpressions.Regex.IsMatch(domanda, "\b" & RegularExpressions.Regex.Escape(t) & "\b", RegularExpressions.RegexOptions.IgnoreCase))
+        Dim dati As New JObject From {{"error", nome Is Nothing}, {"error_message", ""}, {"records", New JArray(If(nome Is Nothing, New JObject() {}, Righe(c, nome).ToArray))}}
+        If nome Is Nothing Then dati("error_message") = "The question names no table of this database (" & If(nomi.Count = 0, "it has none here", String.Join(", ", nomi)) & ")."
+        Return New JObject From {{"query", If(nome Is Nothing, "", "SELECT * FROM " & nome & " WHERE eli=0")}, {"result", New JObject From {{"result", "OK"}, {"error_message", ""}, {"data", dati}}}}
     End Function
 
     ' The AI and help-desk stand-in: no model here; it answers from the request's own data.
@@ -326,6 +440,9 @@ Module Servizi
             If(b("dbname") IsNot Nothing, " about the database " & b("dbname").ToString, "") & "."
         Select Case p.TrimEnd("/"c)
             Case "/prompt"
+                If If(b("typeservice"), "").ToString = "SQL" Then
+                    Return New JObject From {{"result", "OK"}, {"typeresponse", "sql"}, {"body", RispostaSQL(b, domanda)}, {"prompt", domanda}, {"token", If(b("token"), "")}}
+                End If
                 Return New JObject From {{"result", "OK"}, {"typeresponse", "general"}, {"body", risposta}, {"prompt", domanda}, {"token", If(b("token"), "")}}
             Case "/guide_ai"
                 Return New JObject From {{"result", "OK"}, {"response", New JObject From {{"completeresponse", "<p>" & Web.HttpUtility.HtmlEncode(risposta) & "</p>"}}}}

@@ -46,6 +46,63 @@ Public Class SincroCloudTest
         Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "nome", .NomeTabella = "clienti", .EtichettaCampo = "nome", .TipoCampo = CDati.TipoCampo.Testo}, S, E, False), E.MessaggioErrore)
     End Sub
 
+    ''' <summary>A cloud database made and first synced as the wizard and the login (FSplash) do, then opened as its owner.</summary>
+    Private Function ApriCloud(Account As CPocketSell.CSettaggi) As CSistema
+        Dim S As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        Assert.True(S IsNot Nothing, E.CodiceErrore & " " & E.MessaggioErrore)
+        CopiaLocale(S, Account)
+        If S.NomeUtente = "" Then S.NomeUtente = Mail
+        Assert.True(SC.Sincronizza(Account, S, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.True(S.ApriSistema(Mail, "segreta", E), E.CodiceErrore & " " & E.MessaggioErrore)
+        MMain.NT.Sistema = S : MMain.NT.AccountAttuale = Mail
+        Return S
+    End Function
+
+    ''' <summary>A row of clienti saved and sent with the next sync.</summary>
+    Private Sub NuovoCliente(S As CSistema, Nome As String)
+        Dim G As String = Guid.NewGuid.ToString
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,tid,eli,arc,ut,uta,ind,nome) VALUES ('" & G & "'," & MMain.NT.NTID & ",0,0,'','',1,'" & Nome & "')", E, "T"), E.MessaggioErrore)
+        MMain.DB.SalvainSyncBOX(S, "clienti", G, 0)
+    End Sub
+
+    <Fact>
+    Public Sub IlProprietarioEntraNelNuovoDbCloudDaAmministratore()
+        Dim S As CSistema = ApriCloud(NuovoAccount())
+        Assert.True(S.OpzioniAdmin)
+        Assert.Equal(1.0, CDbl(S.CategoriaUtente))
+        Assert.Equal(32, S.Tabella("SELECT * FROM so_categories").Rows.Count)
+        Assert.Equal("(admin)", S.Tabella("SELECT categoryname FROM so_categories WHERE bitwiseindex=1").Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub SpazioERegistroDelCloudContanoCiòCheIlServerHa()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim S As CSistema = ApriCloud(Account)
+        NuovoCliente(S, "Rossi")
+        ' A script of clienti, enabled for the administrators: a permission sent with the sync.
+        Dim C = S.CN.CreateCommand()
+        C.CommandText = "INSERT INTO so_scriptslua(gguid,tid,eli,ind,tablename,scriptname,scripttype,scriptenable,scriptbody,scriptclient) VALUES (?,?,0,0,'clienti','prova',0,1,'',1)"
+        C.Parameters.AddWithValue("?", Guid.NewGuid.ToString) : C.Parameters.AddWithValue("?", MMain.NT.NTID)
+        C.ExecuteNonQuery()
+        Threading.Thread.Sleep(1100)
+        Assert.True(SC.Sincronizza(Account, S, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        ' What FSpazio reads.
+        Dim Q As Dictionary(Of String, Object) = SC.RecuperaSpazioCloud(Account, S, E)
+        Assert.True(Q IsNot Nothing, E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal(1, CInt(CType(Q("quota_tables"), Newtonsoft.Json.Linq.JArray).Single(Function(x) x("lgroup").ToString = "clienti")("usage")))
+        Assert.True(CDbl(Q("quota_mbytes")("usage")) > 0 AndAlso CDbl(Q("quota_mbytes")("limit")) > CDbl(Q("quota_mbytes")("usage")))
+        Assert.Equal({1, 5}, {CInt(Q("quota_users")("usage")), CInt(Q("quota_users")("limit"))})
+        ' The cloud log tab (Options): the synchronisations made, and the permission sent with them.
+        Using F As New Windows.Forms.Form, L As New CLogCloud
+            F.Controls.Add(L) : F.Show() : L.Inizializza()
+            L.cercasync()
+            Assert.Equal(4, L.CTabella1.TabellaDati.Rows.Count)
+            Assert.Equal(Mail, L.CTabella1.TabellaDati.Rows(0)("user_email"))
+            L.cercapermessi()
+            Assert.Contains(L.CTabella1.TabellaDati.Rows.Cast(Of DataRow), Function(R) R("obj_tablename").ToString = "clienti" AndAlso R("obj_label").ToString = "prova")
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UnRecordViaggiaTraDueCopieDelCloud()
         Dim Account As CPocketSell.CSettaggi = NuovoAccount()
@@ -71,6 +128,99 @@ Public Class SincroCloudTest
         Assert.Equal(0, A.Tabella("SELECT nome FROM clienti WHERE gguid='" & G & "'").Rows.Count)
     End Sub
 
+    ''' <summary>Answers the dialogs the next job opens: a values grid filled with Valori and confirmed, a message closed.</summary>
+    Private Function Rispondi(Valori As Dictionary(Of String, Object)) As Windows.Forms.Timer
+        Dim T As New Windows.Forms.Timer With {.Interval = 200}, Fatte As New List(Of Windows.Forms.Form)
+        AddHandler T.Tick, Sub()
+                               Dim F = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).LastOrDefault(Function(x) x.Visible AndAlso (TypeOf x Is FSceltaSuVGriglia OrElse TypeOf x Is FMessaggio))
+                               If TypeOf F Is FMessaggio Then F.Close()
+                               If Not TypeOf F Is FSceltaSuVGriglia OrElse Fatte.Contains(F) Then Return
+                               Fatte.Add(F)
+                               For Each V In Valori : CType(F, FSceltaSuVGriglia).Valore(V.Key) = V.Value : Next
+                               F.BeginInvoke(Sub() CType(F, FSceltaSuVGriglia).PremutoInvio())
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
+    <Fact>
+    Public Sub UtentiDelCloudAggiuntiInvitatiEdEliminati()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim S As CSistema = ApriCloud(Account)
+        Using F As New Windows.Forms.Form, U As New CEditorUtenti
+            F.Controls.Add(U) : F.Show()
+            Assert.True(U.CaricaUtenti(E), E.MessaggioErrore)
+            ' Options › Users › new cloud user, twice (AggiuntiUtenteCLOUD, as PremoBottonePOP calls it).
+            For Each Ospite In {"anna@example.com", "bruno@example.com"}
+                Using T = Rispondi(New Dictionary(Of String, Object) From {{"NOME", Ospite}, {"P1", "(default user)"}, {"NOME2", Ospite.Split("@"c)(0)}, {"INIZIALI", Ospite.Substring(0, 2).ToUpper}})
+                    Assert.True(CBool(GetType(CEditorUtenti).GetMethod("AggiuntiUtenteCLOUD", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(U, {E})), E.MessaggioErrore)
+                End Using
+                Dim R As DataRow = S.Tabella("SELECT * FROM so_localusers WHERE username='" & Ospite & "'").Rows(0)
+                Assert.True(R("password_hash").ToString <> "" AndAlso CDbl(R("id")) > 0 AndAlso CDbl(R("categories")) = 2, Ospite)
+            Next
+        End Using
+        Assert.Null(SC.AggiungiAccountOspite(Account, S, "anna@example.com", 2, Nothing, E))
+        Assert.Equal("user_duplicate", E.CodiceErrore)
+        Assert.True(SC.InviaInvito(Account, S, "anna@example.com", E), E.MessaggioErrore)
+        Assert.True(SC.RimuoviAccountOspite(Account, S, S.Tabella("SELECT gguid FROM so_localusers WHERE username='bruno@example.com'").Rows(0)(0), E), E.MessaggioErrore)
+        Assert.False(SC.InviaInvito(Account, S, "bruno@example.com", E))
+    End Sub
+
+    <Fact>
+    Public Sub GeocodificaDallIndirizzoEInversa()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim S As CSistema = ApriCloud(Account)
+        Dim A = SC.RecuperaGPS(Account, S, "Via Roma 1, Milano", E)
+        Assert.True(A IsNot Nothing, E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal("Via Roma 1, Milano", A(0)("formatted").ToString)
+        Assert.Equal(A(0)("location").ToString, SC.RecuperaGPS(Account, S, "Via Roma 1, Milano", E)(0)("location").ToString)
+        Dim Lat As Double = A(0)("location")("lat"), Lng As Double = A(0)("location")("lng")
+        Assert.Equal(MMain.NT.CONVI(Lat) & "," & MMain.NT.CONVI(Lng), SC.RecuperaGPSReverse(Account, S, Lat, Lng, E)(0)("formatted").ToString)
+        ' The free edition (a local database with no licence) asks with f=1 and gets the service's limit.
+        Assert.Null(SC.RecuperaGPS(Account, Ambiente.NuovoSistema(), "Via Roma 1, Milano", E))
+        Assert.Equal("limit", E.CodiceErrore)
+    End Sub
+
+    <Fact>
+    Public Sub ReportAIMostraLeRigheDellaTabellaNominata()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim S As CSistema = ApriCloud(Account)
+        NuovoCliente(S, "Rossi") : NuovoCliente(S, "Bianchi")
+        Threading.Thread.Sleep(1100)
+        Assert.True(SC.Sincronizza(Account, S, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        S.UtentiAI = Mail
+        Using F As New Windows.Forms.Form, R As New CReportAI
+            F.Controls.Add(R) : F.Show()
+            R.Settaggi = New Newtonsoft.Json.Linq.JObject From {{"MODELAI", MMain.ModelloAI_LANVEBEX}, {"KEYAI", "chiave"}, {"DESCDB", "un negozio"}}
+            R.TextEdit1.Text = "tutti i clienti"
+            GetType(CReportAI).GetMethod("InviaRichiesta", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(R, Nothing)
+            Dim T As DataTable = R.Griglia.DataSource
+            Assert.Equal({"Bianchi", "Rossi"}, T.Rows.Cast(Of DataRow).Select(Function(x) x("nome").ToString).OrderBy(Function(x) x))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScriptPubblicatoConservatoDalPortale()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        Dim C = S.CN.CreateCommand()
+        C.CommandText = "INSERT INTO so_scriptslua(gguid,eli,ind,tablename,scriptname,scripttype,scriptenable,scriptbody,scriptclient) VALUES (?,0,0,'clienti','saluto',0,1,?,1)"
+        C.Parameters.AddWithValue("?", Guid.NewGuid.ToString)
+        C.Parameters.AddWithValue("?", MMain.NT.CRIPTA(Newtonsoft.Json.JsonConvert.SerializeObject(New Dictionary(Of String, String) From {{"D-ONE", "0"}, {"BODY", "print('ciao')"}}), ""))
+        C.ExecuteNonQuery()
+        Using F As New FEditorScriptLUA, T = Rispondi(New Dictionary(Of String, Object) From {{"TITOLO", "Saluto"}, {"DESCRIZIONE", "Dice ciao"}})
+            F.Riga = S.Tabella("SELECT * FROM so_scriptslua").Rows(0)
+            F.aggiorna()
+            F.PremoBottonePOP(Nothing, New DevExpress.XtraBars.ItemClickEventArgs(New DevExpress.XtraBars.BarButtonItem With {.Tag = {"PUBBLICAINDEVELOPER"}}))
+        End Using
+        Using W As New WebClient
+            Dim L = Newtonsoft.Json.Linq.JObject.Parse(W.DownloadString("https://app.service.example/_master/?action=log&type=uploadscript"))
+            Dim P = Newtonsoft.Json.Linq.JObject.Parse(L("log").Single()("body").ToString)
+            Assert.Equal("Saluto", P("title").ToString)
+            Assert.Equal("print('ciao')", Text.Encoding.UTF8.GetString(Convert.FromBase64String(P("scripts")(0)("body").ToString)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AccessoRifiutatoConPasswordSbagliata()
         NuovoAccount()
@@ -84,6 +234,7 @@ Public Class SincroCloudTest
         Assert.Equal("E272", E.CodiceErrore)
     End Sub
 
+    ''' <summary>The chat's SQL service (the default) on a database whose question names no table it holds.</summary>
     <Fact>
     Public Sub LaChatAIRispondeDalServer()
         Dim S As CSistema = Ambiente.NuovoSistema()
@@ -94,11 +245,11 @@ Public Class SincroCloudTest
         Using F As New FChatAI
             F.Show() : Windows.Forms.Application.DoEvents()
             F.CChatAI1.InviaMessaggio("quanti clienti?")
-            Dim R As Newtonsoft.Json.Linq.JObject = F.CChatAI1.Contenitore.Controls.OfType(Of CChatAIQuadro).Last.Risposta
+            Dim R As Newtonsoft.Json.Linq.JObject = F.CChatAI1.Contenitore.Controls.OfType(Of CChatAITabella).Last.Risposta
             Assert.Equal("OK", R("result").ToString)
-            Assert.Equal("general", R("typeresponse").ToString)
-            Assert.Contains("stand-in", R("body").ToString)
-            Assert.Contains("quanti clienti?", R("body").ToString)
+            Assert.Equal("sql", R("typeresponse").ToString)
+            Assert.True(CBool(R("body")("result")("data")("error")))
+            Assert.Contains("names no table", R("body")("result")("data")("error_message").ToString)
         End Using
     End Sub
 End Class
