@@ -371,6 +371,7 @@ Friend Class CNota
 
         BoxNote.Contenitore = Contenitore
         BoxNote.TableLayoutPanel1.Width = TextEdit1.Width
+        BoxNote.Width = BoxNote.TableLayoutPanel1.Width : Contenitore.Font = Me.Font
         BoxNote.Controllo = Me
         MenuHostItem = New ToolStripControlHost(BoxNote)
         Contenitore.Items.Add(MenuHostItem)

@@ -123,4 +123,26 @@ Public Class CampiTest
         Assert.Equal("Rossi", R("cliente"))
         D.FORMD.Close()
     End Sub
+
+    <Fact>
+    Public Sub NotaConfermataDalPopup()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Tab = NuovaTabella(S, "note", "nota", CDati.TipoCampo.Nota)
+        Dim D = NuovaScheda(Tab)
+        Dim Campo As CNota = D.ElencoCampi("nota").Controllo
+        Campo.SimpleButton4.PerformClick()
+        Application.DoEvents()
+        ' The drop-down the button opened (Mono keeps its tool strips in ToolStripManager).
+        Dim Aperte = CType(GetType(ToolStripManager).GetField("toolstrips", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IEnumerable)
+        Dim Popup = Aperte.Cast(Of WeakReference).Select(Function(w) TryCast(w.Target, ToolStripDropDown)).Single(Function(x) x IsNot Nothing AndAlso x.Visible)
+        Dim Box = Discendenti(Popup).OfType(Of CBoxNote).Single
+        ' OK lies inside the popup, which is as wide as the field.
+        Assert.True(Popup.ClientRectangle.Contains(Popup.PointToClient(Box.SimpleButton4.PointToScreen(New Drawing.Point(Box.SimpleButton4.Width, Box.SimpleButton4.Height)))))
+        Box.MemoEdit1.Text = "una nota"
+        Box.SimpleButton4.PerformClick()
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Assert.Equal("una nota", S.Tabella("SELECT nota FROM " & Tab).Rows(0)(0))
+        D.FORMD.Close()
+    End Sub
 End Class
