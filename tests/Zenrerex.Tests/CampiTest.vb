@@ -135,7 +135,7 @@ Public Class CampiTest
         Application.DoEvents()
         ' The drop-down the button opened (Mono keeps its tool strips in ToolStripManager).
         Dim Aperte = CType(GetType(ToolStripManager).GetField("toolstrips", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IEnumerable)
-        Dim Popup = Aperte.Cast(Of WeakReference).Select(Function(w) TryCast(w.Target, ToolStripDropDown)).Single(Function(x) x IsNot Nothing AndAlso x.Visible)
+        Dim Popup = Aperte.Cast(Of WeakReference).Select(Function(w) TryCast(w.Target, ToolStripDropDown)).Single(Function(x) x IsNot Nothing AndAlso x.Visible AndAlso Discendenti(x).OfType(Of CBoxNote).Any)
         Dim Box = Discendenti(Popup).OfType(Of CBoxNote).Single
         ' OK lies inside the popup, which is as wide as the field.
         Assert.True(Popup.ClientRectangle.Contains(Popup.PointToClient(Box.SimpleButton4.PointToScreen(New Drawing.Point(Box.SimpleButton4.Width, Box.SimpleButton4.Height)))))

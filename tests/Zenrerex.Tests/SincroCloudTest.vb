@@ -28,6 +28,8 @@ Public Class SincroCloudTest
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Kill()
         MMain.NT.Proxy = "" : WebRequest.DefaultWebProxy = Proxy
+        ' A main window made here shows this test's database.
+        MMain.FM = Nothing
     End Sub
 
     ''' <summary>An online account made and added as the first-run wizard does (FStart page 9).</summary>
