@@ -225,7 +225,7 @@ Friend Class FEditorScriptLUA
                 MODATT = False
                 If Not IsNothing(FM) Then
                     If NT.Sistema.SincronizzaSuSalva Then
-                        FM.EseguiSincroSilensioso()
+                        FM.SincronizzaSilenzioso()
                     End If
                 End If
                 VisualizzaConferma(NT.TR("SAVECOMPLETE"))

@@ -509,6 +509,11 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnClick(e As EventArgs)
             MyBase.OnClick(e) : Properties.RaiseClick(Me, e)
         End Sub
+        ' A click handler may close the grid's in-place link (CloseEditor disposes it); the link's
+        ' mouse-up that follows must then not repaint it.
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            If Not IsDisposed Then MyBase.OnMouseUp(e)
+        End Sub
     End Class
 
 End Namespace
