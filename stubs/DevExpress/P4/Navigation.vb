@@ -275,6 +275,9 @@ Namespace DevExpress.XtraBars.Navigation
         ''' <summary>Places the visible buttons: left-aligned from the left edge, right-aligned at the right edge.</summary>
         Friend Sub Ridisponi()
             If _Aggiornamento > 0 Then Return
+            ' A caption set from a sync thread (status bar messages) is laid out on the pane's own thread,
+            ' so a paint never walks the areas while they change.
+            If InvokeRequired Then BeginInvoke(New MethodInvoker(AddressOf Ridisponi)) : Return
             Aree.Clear()
             Dim sx As Integer = 0
             Dim destri As New List(Of NavButton)
