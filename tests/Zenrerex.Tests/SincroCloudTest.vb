@@ -183,6 +183,39 @@ Public Class SincroCloudTest
         Assert.Equal(36.0, Script.Script.Globals.Get("fatto").Number)
     End Sub
 
+    ''' <summary>Saving a LUA script of a cloud database in the script editor syncs on the silent sync's own thread, as
+    ''' other saves do: its hook (36) runs there, not on the editor's thread (where Mono's HTTP waited on the icon timer).</summary>
+    <Fact>
+    Public Sub ScriptSalvatoSincronizzaInSottofondo()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        CopiaLocale(A, Account)
+        MMain.NT.AccountAttuale = Account.NomeAccount : MMain.NT.Sistema = A : A.SincronizzaSuSalva = True
+        Dim Filo As Integer = 0
+        Dim Script As CLUA.CScriptLUA = MMain.LUA.GeneraScript("s36", MMain.NT.CRIPTA("segna()", ""), 36, E)
+        Script.Script.Globals("segna") = New Action(Sub() Filo = Threading.Thread.CurrentThread.ManagedThreadId)
+        A.IndiceScriptLUA("**" & MMain.NomeProgramma & "-" & 36) = New List(Of CLUA.CScriptLUA) From {Script}
+        Dim C = A.CN.CreateCommand()
+        C.CommandText = "INSERT INTO so_scriptslua(gguid,eli,ind,tablename,scriptname,scripttype,scriptenable,scriptbody,scriptclient) VALUES (?,0,1,?,'apertura',26,1,?,1)"
+        For Each v In {Guid.NewGuid.ToString, "**" & MMain.NomeProgramma, MMain.NT.CRIPTA("{""D-ONE"":""0"",""BODY"":""""}", "")}
+            C.Parameters.AddWithValue("?", v)
+        Next
+        C.ExecuteNonQuery()
+        MMain.FM = New FMain
+        Using F As New Windows.Forms.Form, L As New CEditorScriptLUA, Ed As New FEditorScriptLUA
+            F.Controls.Add(L) : F.Show()
+            Assert.True(L.CaricaScript(E), E.MessaggioErrore)
+            Ed.CEditor = L : Ed.Riga = L.CTabella1.TabellaDati.Rows(0) : Ed.aggiorna()
+            Ed.SalvaScript()
+            Dim Fine = Now.AddSeconds(30)
+            While Filo = 0 AndAlso Now < Fine
+                Windows.Forms.Application.DoEvents() : Threading.Thread.Sleep(50)
+            End While
+        End Using
+        Assert.NotEqual(0, Filo)
+        Assert.NotEqual(Threading.Thread.CurrentThread.ManagedThreadId, Filo)
+    End Sub
+
     ''' <summary>A cloud database turned local (11.6) from the main window stays open as a local one (keys, account and menu updated).</summary>
     <Fact>
     Public Sub DataBaseCloudTrasformatoInLocale()
