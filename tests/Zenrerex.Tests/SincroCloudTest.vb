@@ -208,7 +208,8 @@ Public Class SincroCloudTest
             Ed.CEditor = L : Ed.Riga = L.CTabella1.TabellaDati.Rows(0) : Ed.aggiorna()
             Ed.SalvaScript()
             Dim Fine = Now.AddSeconds(30)
-            While Filo = 0 AndAlso Now < Fine
+            Dim Sincro = CType(GetType(FMain).GetField("TRDSYNC", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MMain.FM), Threading.Thread)
+            While (Filo = 0 OrElse (Sincro IsNot Nothing AndAlso Sincro.IsAlive)) AndAlso Now < Fine
                 Windows.Forms.Application.DoEvents() : Threading.Thread.Sleep(50)
             End While
         End Using
