@@ -60,6 +60,32 @@ Public Class ScriptTest
         End Using
     End Sub
 
+    ' Job 7.2: the "Edit" link of a script row opens its editor; the click closes the cell's link, and the program goes on.
+    <Fact>
+    Public Sub LinkModificaApreLoScript()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        SalvaScript(S, "so_scriptslua", JsonConvert.SerializeObject(New Dictionary(Of String, String) From {{"D-ONE", "0"}, {"BODY", ""}}), CPocketSell.TipoScript.AzioneProgramma)
+        MMain.FM = New FMain
+        Dim L As New CEditorScriptLUA
+        Using F As New Windows.Forms.Form With {.Width = 1200, .Height = 500}
+            L.Dock = Windows.Forms.DockStyle.Fill : F.Controls.Add(L) : F.Show()
+            Assert.True(L.CaricaScript(Errore), Errore.MessaggioErrore)
+            Dim T = L.CTabella1.Griglia.Controls.OfType(Of Windows.Forms.DataGridView).Single()
+            T.CurrentCell = T(T.Columns("tedita").Index, 0)
+            GetType(Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(T, {New Windows.Forms.DataGridViewCellEventArgs(T.CurrentCell.ColumnIndex, 0)})
+            Dim Link = Ambiente.Discendenti(L).OfType(Of DevExpress.XtraEditors.HyperLinkEdit).Single()
+            ' A click on the link as the control receives it: down, click, up.
+            Dim M As New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 3, Link.Height \ 2, 0)
+            For Each Passo In {"OnMouseDown", "OnClick", "OnMouseUp"}
+                GetType(Windows.Forms.LinkLabel).GetMethod(Passo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Link, {If(Passo = "OnClick", EventArgs.Empty, M)})
+            Next
+            Dim Editor = Windows.Forms.Application.OpenForms.OfType(Of FEditorScriptLUA).Single()
+            Assert.Equal("prova", Editor.NomeScript)
+            Editor.Close()
+        End Using
+    End Sub
+
     ' Issue 23: the actions button of the top bar lists the VB program action with the LUA one.
     <Fact>
     Public Sub AzioniVBeLUAnelMenuAzioni()

@@ -509,6 +509,11 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnClick(e As EventArgs)
             MyBase.OnClick(e) : Properties.RaiseClick(Me, e)
         End Sub
+        ' The Click handler may close the cell's editor (a grid reloaded by the dialog it opens):
+        ' the mouse-up that follows the click then has no link left to redraw.
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            If Not IsDisposed Then MyBase.OnMouseUp(e)
+        End Sub
     End Class
 
 End Namespace
