@@ -78,17 +78,34 @@ Public Class ElenchiTest
     ' with the left button on a row opens its record.
     <Fact>
     Public Sub ElencoConImmagineApreRecordConDoppioClick()
-        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
-        Dim F As New Form With {.Width = 900, .Height = 600}
-        A.Dock = DockStyle.Fill : F.Controls.Add(A) : F.Show() : Application.DoEvents()
+        Apri(CDati.TipoModulo.Anagrafica)
+        ' Opened from the menu of the main window on screen, after the sections were saved and the menu made again.
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show() : Application.DoEvents()
+        MMain.FM.ApriOpzioni()
+        Dim E As New CPocketSell.CErrore
+        ' As the Forms tab's Save does (COpzioni.vb:628-631).
+        MMain.NT.Sistema.ElencoTabelle.Clear()
+        MMain.DB.CaricaTabelleBase(MMain.NT.Sistema, E)
+        Assert.True(MMain.FM.GeneraMenu(False, E), E.MessaggioErrore)
+        MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Sezione"))
+        Dim A As CAnagrafica = MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0)
+        Application.DoEvents()
         Dim T = A.CTabella1.Griglia.Controls.OfType(Of DataGridView).Single()
         Dim Foto = T.Columns.OfType(Of DataGridViewImageColumn).Single()
         Assert.All(T.Rows.Cast(Of DataGridViewRow), Sub(R) Assert.IsAssignableFrom(Of Image)(R.Cells(Foto.Index).FormattedValue))
         Dim Prima As Integer = MMain.FormAttivi.Count
         Dim C = T.GetCellDisplayRectangle(0, 1, False)
+        ' The first click of the double-click opens no editor in the read-only list.
+        Dim Nome As Integer = T.Columns("nome").Index
+        T.CurrentCell = T(Nome, 1)
+        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(T, {New DataGridViewCellEventArgs(Nome, 1)})
+        Assert.False(T.IsCurrentCellInEditMode)
         GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(T, {New MouseEventArgs(MouseButtons.Left, 2, C.X + 2, C.Y + 2, 0)})
         Assert.Equal(Prima + 1, MMain.FormAttivi.Count)
         Assert.Equal(A.CTabella1.VistaGriglia.GetDataRow(1)("gguid"), CType(MMain.FormAttivi.Last.Controls(0), CDettaglioMobile).GGUID)
+        MMain.FM.Hide()
     End Sub
 
     ' Job 5.11: the list's print preview shows its rows on a landscape page, with no printer installed.

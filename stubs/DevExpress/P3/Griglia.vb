@@ -772,6 +772,9 @@ Namespace DevExpress.XtraGrid.Views.Base
         Private Sub InizioModifica(sender As Object, e As DataGridViewCellCancelEventArgs)
             Dim t = Tabella
             Dim c = Colonna(e.ColumnIndex)
+            ' AllowEdit is read when an edit starts, as the control reads it: a list made read-only after its rows were
+            ' bound (CTabella.Editabile) opens no editor, and its double-click opens the record.
+            If c IsNot Nothing AndAlso Not Modificabile(c) Then e.Cancel = True : Return
             If t Is Nothing OrElse c Is Nothing OrElse c.ColumnEdit Is Nothing OrElse Not TypeOf t.Columns(e.ColumnIndex) Is DataGridViewTextBoxColumn Then Return
             e.Cancel = True
             CloseEditor()
