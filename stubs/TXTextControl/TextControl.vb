@@ -28,7 +28,27 @@ Namespace TXTextControl
         Public Property ViewMode As ViewMode = ViewMode.PageView
         Public Property ButtonBar As ButtonBar
         Public Property RulerBar As RulerBar
+            Get
+                Return _Righelli(0)
+            End Get
+            Set(value As RulerBar)
+                _Righelli(0) = value : Affianca(value)
+            End Set
+        End Property
         Public Property VerticalRulerBar As RulerBar
+            Get
+                Return _Righelli(1)
+            End Get
+            Set(value As RulerBar)
+                _Righelli(1) = value : Affianca(value)
+            End Set
+        End Property
+        Private ReadOnly _Righelli(1) As RulerBar
+        ' The document is shown with no desk around its page: a ruler docked beside it in the same container is laid
+        ' out before it (it stays over the document otherwise, hiding its first line and column).
+        Private Sub Affianca(r As RulerBar)
+            If r IsNot Nothing AndAlso Parent IsNot Nothing AndAlso r.Parent Is Parent AndAlso Parent.Controls.GetChildIndex(r) < Parent.Controls.GetChildIndex(Me) Then BringToFront()
+        End Sub
         Public Property StatusBar As StatusBar
         Public Event Changed As EventHandler
         Public Event TextContextMenuOpening(sender As Object, e As TextContextMenuEventArgs)

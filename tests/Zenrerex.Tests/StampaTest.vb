@@ -51,6 +51,9 @@ Public Class StampaTest
         Assert.Contains("Rossi Spa", F.Testo.Text)
         Assert.DoesNotContain("Bianchi", F.Testo.Text)
         Assert.DoesNotContain("<<Ragione>>", F.Testo.Text)
+        ' With its rulers shown (as a list row's print opens it, or print editing), they lie beside the document, not over its first line.
+        F.Edita = True : Windows.Forms.Application.DoEvents()
+        Assert.False(F.TestoAnteprima.Bounds.IntersectsWith(F.RulerBar1.Bounds) OrElse F.TestoAnteprima.Bounds.IntersectsWith(F.RulerBar2.Bounds))
         F.Close()
     End Sub
 
