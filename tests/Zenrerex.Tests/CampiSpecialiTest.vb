@@ -64,6 +64,7 @@ Public Class CampiSpecialiTest
                                                      Dim P As Control = CType(F, FFirma).PictureEdit1
                                                      Mouse(P, "OnMouseDown", 20, 40)
                                                      For X = 20 To 120 Step 5 : Mouse(P, "OnMouseMove", X, 40) : Next
+                                                     P.Refresh()
                                                      CType(F, FFirma).SimpleButton4.PerformClick()
                                                  End Sub)
         Premi(D.ElencoCampi("firma").Controllo, 0)
