@@ -4,11 +4,15 @@ Imports Newtonsoft.Json.Linq
 Partial Friend Class CSincro
 
     ''' <summary>
-    ''' The core cloud sync. Sends the rows changed locally since TID (Estrai_SynBOX: rows with tid
-    ''' >= TID and the deletions in lo_cleanbox) with SpedisciBlocco, then takes the server's changes
-    ''' since TIDServer in blocks of RigheSYNC rows with RiceviBlocco and writes them into the local
-    ''' tables; a local row newer than the server's is kept. TID -1 means the system's own TID and
-    ''' TIDServer, 0 a full sync. resync is set when the server asks for a full download.
+    ''' The core cloud sync. Sends the table and field definitions changed locally since TID or
+    ''' pending in lo_syncbox (Estrai_SynTabelle, Estrai_SynCampi), the tables and fields deleted
+    ''' (lo_cleanbox '1' and '2') and the rows changed since TID (Estrai_SynBOX: rows with tid >= TID
+    ''' and the deletions in lo_cleanbox) with SpedisciBlocco, then takes the server's changes since
+    ''' TIDServer in blocks of RigheSYNC rows with RiceviBlocco: the definitions of the first block
+    ''' are installed as a package installs them (a missing table is created, a missing column
+    ''' added), then the rows are written into the local tables; a local row newer than the server's
+    ''' is kept. TID -1 means the system's own TID and TIDServer, 0 a full sync. resync is set when
+    ''' the server asks for a full download.
     ''' </summary>
     Private Function Sincronizza(ByVal Settaggi As CPocketSell.CSettaggi, ByVal Sistema As CSistema, ByRef errore As CPocketSell.CErrore, ByRef resync As Boolean, ByVal TID As Double, ByVal NavEtichetta As DevExpress.XtraBars.Navigation.NavButton, ByVal BarraEtichetta As DevExpress.XtraBars.Navigation.TileNavPane, ByVal Invisibile As Boolean) As Boolean
         errore.Reset()
@@ -20,15 +24,24 @@ Partial Friend Class CSincro
             If TID = -1 Then TID = Sistema.TID
 
             'INVIO
-            Dim Valori As New Dictionary(Of String, Object)
-            Dim Righe As List(Of Object) = Estrai_SynBOX(Sistema, TID, errore, NavEtichetta, BarraEtichetta)
+            ' Each extraction resets errore, so the next one runs only when the last one worked.
+            Dim Tabelle As List(Of Object) = Estrai_SynTabelle(Sistema, TID, False, errore)
+            Dim Campi As List(Of Object) = If(IsNothing(Tabelle), Nothing, Estrai_SynCampi(Sistema, TID, False, errore))
+            Dim TabelleEliminate As List(Of Object) = If(IsNothing(Campi), Nothing, Estrai_DelSynTabelle(Sistema, errore))
+            Dim CampiEliminati As List(Of Object) = If(IsNothing(TabelleEliminate), Nothing, Estrai_DelSynCampi(Sistema, errore))
+            Dim Righe As List(Of Object) = If(IsNothing(CampiEliminati), Nothing, Estrai_SynBOX(Sistema, TID, errore, NavEtichetta, BarraEtichetta))
             If IsNothing(Righe) Then
                 MMain.NT.SINCRONIZZO = False
                 Return False
             End If
-            Valori.Add("sync_box", Righe)
+            Dim Valori As New Dictionary(Of String, Object) From {{"tables", Tabelle}, {"fields", Campi}, {"del_tables", TabelleEliminate}, {"del_fields", CampiEliminati}, {"sync_box", Righe}}
             If IsNothing(SpedisciBlocco(Settaggi, Sistema, Valori, TID, False, errore)) Then Return False
             ContaSYNC_Upload = Righe.Count
+            ' The pending definitions are sent.
+            If Not EseguiParametri(Sistema, "DELETE FROM lo_syncbox WHERE tablename='so_tables' OR tablename='so_fields'", errore) Then
+                MMain.NT.SINCRONIZZO = False
+                Return False
+            End If
 
             'RICEZIONE
             Dim Tipi As New Dictionary(Of String, Dictionary(Of String, CDati.TipoCampo))
@@ -41,6 +54,13 @@ Partial Friend Class CSincro
                 If Blocco.ContainsKey("resync") AndAlso CBool(Blocco("resync")) Then resync = True
                 If TIDServer = -1 Then TIDServer = CDbl(Blocco("tid_server"))
                 TotaleRigheSYNC = CSng(Blocco("total"))
+                If ContaSYNC = 0 AndAlso Blocco.ContainsKey("tables") Then
+                    Dim Definizioni As New Dictionary(Of String, Object) From {{"tables", Blocco("tables")}, {"fields", Blocco("fields")}}
+                    If Not InstallaPacchetto(Settaggi, Sistema, False, Definizioni, False, False, False, False, errore, Nothing, Nothing, False) Then
+                        MMain.NT.SINCRONIZZO = False
+                        Return False
+                    End If
+                End If
                 If ContaSYNC = 0 AndAlso Blocco.ContainsKey("users") Then
                     For Each Utente As JObject In CType(Blocco("users"), JArray)
                         If Not ControllaEsistenzaUtenteLocale(Sistema, Utente, "", errore) Then
@@ -63,8 +83,8 @@ Partial Friend Class CSincro
                 End If
             Loop While Elenco.Count > 0 And ContaSYNC < TotaleRigheSYNC
 
-            'CHIUSURA: the deletions sent are done, the counters move on
-            If Not EseguiParametri(Sistema, "DELETE FROM lo_cleanbox WHERE gguidrif <> '1' AND gguidrif <> '2' AND tid < ?", errore, TIDInizio) Then
+            'CHIUSURA: the deletions sent (rows, tables and fields) are done, the counters move on
+            If Not EseguiParametri(Sistema, "DELETE FROM lo_cleanbox WHERE tid < ?", errore, TIDInizio) Then
                 MMain.NT.SINCRONIZZO = False
                 Return False
             End If
@@ -90,7 +110,7 @@ Partial Friend Class CSincro
     ''' Writes one sync_box item from the server: "delete" removes the row, "insert" adds it or
     ''' updates it unless the local row is newer. Values are typed by the local columns; dates come
     ''' as yyyyMMddHHmmss numbers and encrypted fields are decrypted. Tables not in the local
-    ''' system are skipped. Errors are E076W.
+    ''' system (nor among the definitions received before) are skipped. Errors are E076W.
     ''' </summary>
     Private Function ScriviRigaSynBOX(ByVal Sistema As CSistema, ByVal Riga As JObject, ByVal Tipi As Dictionary(Of String, Dictionary(Of String, CDati.TipoCampo)), ByRef errore As CPocketSell.CErrore) As Boolean
         Try

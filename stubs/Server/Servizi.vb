@@ -283,6 +283,10 @@ Module Servizi
             Stato("cloud")(d("name").ToString) = c
         End If
         If c("log") Is Nothing Then c("log") = New JArray
+        ' The table and field definitions held (so_tables rows by table name, so_fields rows by "table|field").
+        For Each k In {"tables", "fields"}
+            If c(k) Is Nothing Then c(k) = New JObject
+        Next
         Select Case azione
             Case "sync_all"
                 Dim b As JObject = JObject.Parse(If(testo = "", "{}", testo))
@@ -298,19 +302,38 @@ Module Servizi
                                  Salva()
                              End Sub
                 If q("partial_send") Is Nothing Then
-                    ' Receive: the rows changed since tid_sync, in blocks of "partial" from "partial_from"; the users when
-                    ' asked for and on the database's first sync (tid 0).
+                    ' Receive: the rows changed since tid_sync, in blocks of "partial" from "partial_from"; the table and
+                    ' field definitions changed since tid_sync; the users when asked for and on the database's first sync (tid 0).
                     Dim tidSync As Double = Val(q("tid_sync"))
                     Dim cambi = c("rows").Values(Of JProperty).SelectMany(Function(t) t.Value.Values(Of JProperty)).Select(Function(x) CType(x.Value, JObject)) _
                         .Where(Function(x) CDbl(x("tid_server")) >= tidSync).OrderBy(Function(x) CDbl(x("tid_server"))).ToList
                     Dim da As Integer = CInt(Val(q("partial_from"))), quanti As Integer = If(Val(q("partial")) > 0, CInt(Val(q("partial"))), cambi.Count)
                     voce("sync_box_out_count") = cambi.Skip(da).Take(quanti).Count
                     Chiudi()
+                    Dim definizioni = Function(k As String) New JArray(c(k).Values(Of JProperty).Select(Function(x) x.Value).Where(Function(x) CDbl(x("tid_server")) >= tidSync))
                     Return Ok(New JObject From {{"tid_server", voce("tid_sync_sent")}, {"total", cambi.Count}, {"sync_box", New JArray(cambi.Skip(da).Take(quanti))},
-                        {"users", If(q("users") = "1" OrElse tidSync = 0, c("users"), New JArray)}})
+                        {"tables", definizioni("tables")}, {"fields", definizioni("fields")}, {"users", If(q("users") = "1" OrElse tidSync = 0, c("users"), New JArray)}})
                 End If
-                ' Send: each sync_box item replaces the server's row (insert) or marks it deleted.
+                ' Send: a table deleted takes its definition, fields and rows away, a field deleted its definition; each
+                ' definition sent replaces the one of its table or field; each sync_box item replaces the server's row
+                ' (insert) or marks it deleted.
                 Dim ora As Double = Tid()
+                For Each it As JObject In If(b("del_tables"), New JArray)
+                    Dim t As String = it("tablename").ToString
+                    c("tables").Value(Of JObject).Remove(t) : c("rows").Value(Of JObject).Remove(t)
+                    c("fields").Value(Of JObject).Properties.Where(Function(x) x.Name.StartsWith(t & "|")).ToList.ForEach(Sub(x) x.Remove())
+                Next
+                For Each it As JObject In If(b("del_fields"), New JArray)
+                    c("fields").Value(Of JObject).Remove(it("tablename").ToString & "|" & it("fieldname").ToString)
+                Next
+                For Each k In {"tables", "fields"}
+                    For Each it As JObject In If(b(k), New JArray)
+                        it("tid_server") = ora
+                        c(k)(it("tablename").ToString & If(k = "fields", "|" & it("fieldname").ToString, "")) = it
+                        c("history").Value(Of JArray).Add(New JObject From {{"tid_server", ora}, {"user_email", acc("email")}, {"user_id", acc("id")}, {"ip", "127.0.0.1"},
+                            {"dos", q("dos")}, {"dmodel", q("dmodel")}, {"cvalues", it.ToString(Formatting.None)}, {"command", "insert"}, {"tablename", "so_" & k}, {"gguid", it("gguid")}})
+                    Next
+                Next
                 For Each it As JObject In If(b("sync_box"), New JArray)
                     Dim t As String = it("tablename").ToString
                     If c("rows")(t) Is Nothing Then c("rows")(t) = New JObject

@@ -164,6 +164,32 @@ Public Class SincroCloudTest
         Assert.Equal(0, A.Tabella("SELECT nome FROM clienti WHERE gguid='" & G & "'").Rows.Count)
     End Sub
 
+    ''' <summary>
+    ''' A table with a field, made on one computer as the table editor makes them, and its row reach a second computer
+    ''' whose local copy of the cloud database is made and first synced as the login makes it (FSplash).
+    ''' </summary>
+    <Fact>
+    Public Sub TabellaCampoERigaArrivanoSulSecondoComputer()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        CopiaLocale(A, Account)
+        NuovoCliente(A, "Rossi")
+        Threading.Thread.Sleep(1100)
+        Assert.True(SC.Sincronizza(Account, A, E), E.CodiceErrore & " " & E.MessaggioErrore)
+
+        Dim B As CSistema = SC.LoginServer(Mail, "segreta", E).Sistemi.Single(Function(S) S.NomeSistema = A.NomeSistema)
+        B.Settaggi = Account
+        Assert.True(MMain.DB.CreaDataBaseBase(B, Account.NomeAccount, Account.PasswordAccount, True, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.False(MMain.DB.EsisteTabella("clienti", B))
+        B.VerSync = 2
+        Assert.True(MMain.DB.CreatabelleMinime(B, E), E.MessaggioErrore)
+        B.NomeUtente = Mail
+        Assert.True(SC.Sincronizza(Account, B, E, -1), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal(1, B.Tabella("SELECT * FROM so_tables WHERE tablename='clienti'").Rows.Count)
+        Assert.Equal(CInt(CDati.TipoCampo.Testo), CInt(B.Tabella("SELECT fieldtype FROM so_fields WHERE tablename='clienti' AND fieldname='nome'").Rows(0)(0)))
+        Assert.Equal("Rossi", B.Tabella("SELECT nome FROM clienti").Rows(0)("nome"))
+    End Sub
+
     ''' <summary>The main window's sync of a cloud database with two new records ends with no error and runs the
     ''' script hooked before the sync (36), found under the same key the scripts are loaded with.</summary>
     <Fact>
