@@ -4,8 +4,8 @@ Imports Newtonsoft.Json.Linq
 Partial Friend Class CSincro
 
     ''' <summary>
-    ''' The core cloud sync. Sends the table and field definitions changed locally since TID or
-    ''' pending in lo_syncbox (Estrai_SynTabelle, Estrai_SynCampi), the tables and fields deleted
+    ''' The core cloud sync. Sends the table and field definitions changed locally since TID and
+    ''' those pending in lo_syncbox (Estrai_SynTabelle, Estrai_SynCampi), the tables and fields deleted
     ''' (lo_cleanbox '1' and '2') and the rows changed since TID (Estrai_SynBOX: rows with tid >= TID
     ''' and the deletions in lo_cleanbox) with SpedisciBlocco, then takes the server's changes since
     ''' TIDServer in blocks of RigheSYNC rows with RiceviBlocco: the definitions of the first block
@@ -24,9 +24,11 @@ Partial Friend Class CSincro
             If TID = -1 Then TID = Sistema.TID
 
             'INVIO
-            ' Each extraction resets errore, so the next one runs only when the last one worked.
-            Dim Tabelle As List(Of Object) = Estrai_SynTabelle(Sistema, TID, False, errore)
-            Dim Campi As List(Of Object) = If(IsNothing(Tabelle), Nothing, Estrai_SynCampi(Sistema, TID, False, errore))
+            ' The definitions changed since TID go as the rows do, whatever VerSync says: the tables a new
+            ' database already has when it first syncs are not in lo_syncbox. Each extraction resets errore,
+            ' so the next one runs only when the last one worked.
+            Dim Tabelle As List(Of Object) = Estrai_SynTabelle(Sistema, TID, True, errore)
+            Dim Campi As List(Of Object) = If(IsNothing(Tabelle), Nothing, Estrai_SynCampi(Sistema, TID, True, errore))
             Dim TabelleEliminate As List(Of Object) = If(IsNothing(Campi), Nothing, Estrai_DelSynTabelle(Sistema, errore))
             Dim CampiEliminati As List(Of Object) = If(IsNothing(TabelleEliminate), Nothing, Estrai_DelSynCampi(Sistema, errore))
             Dim Righe As List(Of Object) = If(IsNothing(CampiEliminati), Nothing, Estrai_SynBOX(Sistema, TID, errore, NavEtichetta, BarraEtichetta))
@@ -37,7 +39,7 @@ Partial Friend Class CSincro
             Dim Valori As New Dictionary(Of String, Object) From {{"tables", Tabelle}, {"fields", Campi}, {"del_tables", TabelleEliminate}, {"del_fields", CampiEliminati}, {"sync_box", Righe}}
             If IsNothing(SpedisciBlocco(Settaggi, Sistema, Valori, TID, False, errore)) Then Return False
             ContaSYNC_Upload = Righe.Count
-            ' The pending definitions are sent.
+            ' The definitions pending in lo_syncbox are sent: their entries go.
             If Not EseguiParametri(Sistema, "DELETE FROM lo_syncbox WHERE tablename='so_tables' OR tablename='so_fields'", errore) Then
                 MMain.NT.SINCRONIZZO = False
                 Return False

@@ -164,30 +164,41 @@ Public Class SincroCloudTest
         Assert.Equal(0, A.Tabella("SELECT nome FROM clienti WHERE gguid='" & G & "'").Rows.Count)
     End Sub
 
+    ''' <summary>A cloud database opened for the first time by the login (FSplash): its local copy made (or, the wizard's,
+    ''' completed), first synced and completed.</summary>
+    Private Sub CopiaDalLogin(S As CSistema, Account As CPocketSell.CSettaggi)
+        S.Settaggi = Account
+        Assert.True(MMain.DB.CreaDataBaseBase(S, Account.NomeAccount, Account.PasswordAccount, True, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        S.VerSync = 2
+        Assert.True(MMain.DB.CreatabelleMinime(S, E), E.MessaggioErrore)
+        S.NomeUtente = Mail
+        Assert.True(SC.Sincronizza(Account, S, E, -1), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaDataBaseBase(S, Account.NomeAccount, Account.PasswordAccount, True, E, True), E.CodiceErrore & " " & E.MessaggioErrore)
+    End Sub
+
     ''' <summary>
-    ''' A table with a field, made on one computer as the table editor makes them, and its row reach a second computer
-    ''' whose local copy of the cloud database is made and first synced as the login makes it (FSplash).
+    ''' A table with a field (made as the table editor makes them), its row and a menu section, made on the computer
+    ''' whose wizard made the cloud database, reach a second computer that logs in to it.
     ''' </summary>
     <Fact>
-    Public Sub TabellaCampoERigaArrivanoSulSecondoComputer()
+    Public Sub TabellaCampoSezioneERigaArrivanoSulSecondoComputer()
         Dim Account As CPocketSell.CSettaggi = NuovoAccount()
         Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
-        CopiaLocale(A, Account)
+        A.Settaggi = Account
+        Assert.True(MMain.DB.CreaDataBaseBase(A, Mail, "segreta", True, E), E.MessaggioErrore) ' the wizard's local copy
+        CopiaDalLogin(A, Account)
+        Assert.True(MMain.DB.CreaTabella("clienti", A, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "nome", .NomeTabella = "clienti", .EtichettaCampo = "nome", .TipoCampo = CDati.TipoCampo.Testo}, A, E, False), E.MessaggioErrore)
         NuovoCliente(A, "Rossi")
+        Assert.True(A.EseguiSQL("INSERT INTO so_forms(gguid,tid,ind,formlabel,formtype,tablename,displayable,clienttype) VALUES ('f1'," & MMain.NT.NTID & ",1,'Clienti',2,'clienti',3,1)", E, "T"), E.MessaggioErrore)
         Threading.Thread.Sleep(1100)
         Assert.True(SC.Sincronizza(Account, A, E), E.CodiceErrore & " " & E.MessaggioErrore)
 
         Dim B As CSistema = SC.LoginServer(Mail, "segreta", E).Sistemi.Single(Function(S) S.NomeSistema = A.NomeSistema)
-        B.Settaggi = Account
-        Assert.True(MMain.DB.CreaDataBaseBase(B, Account.NomeAccount, Account.PasswordAccount, True, E), E.CodiceErrore & " " & E.MessaggioErrore)
-        Assert.False(MMain.DB.EsisteTabella("clienti", B))
-        B.VerSync = 2
-        Assert.True(MMain.DB.CreatabelleMinime(B, E), E.MessaggioErrore)
-        B.NomeUtente = Mail
-        Assert.True(SC.Sincronizza(Account, B, E, -1), E.CodiceErrore & " " & E.MessaggioErrore)
-        Assert.Equal(1, B.Tabella("SELECT * FROM so_tables WHERE tablename='clienti'").Rows.Count)
+        CopiaDalLogin(B, Account)
         Assert.Equal(CInt(CDati.TipoCampo.Testo), CInt(B.Tabella("SELECT fieldtype FROM so_fields WHERE tablename='clienti' AND fieldname='nome'").Rows(0)(0)))
         Assert.Equal("Rossi", B.Tabella("SELECT nome FROM clienti").Rows(0)("nome"))
+        Assert.Equal("Clienti", B.Tabella("SELECT formlabel FROM so_forms WHERE tablename='clienti'").Rows(0)(0))
     End Sub
 
     ''' <summary>The main window's sync of a cloud database with two new records ends with no error and runs the
