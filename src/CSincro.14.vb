@@ -112,7 +112,8 @@ Partial Friend Class CSincro
     ''' Writes one sync_box item from the server: "delete" removes the row, "insert" adds it or
     ''' updates it unless the local row is newer. Values are typed by the local columns; dates come
     ''' as yyyyMMddHHmmss numbers and encrypted fields are decrypted. Tables not in the local
-    ''' system (nor among the definitions received before) are skipped. Errors are E076W.
+    ''' system (nor among the definitions received before) are skipped. What is written goes into
+    ''' ListaNuoviDati/ListaAggiornamentiDati/ListaEliminatiDati for the main window's refresh. Errors are E076W.
     ''' </summary>
     Private Function ScriviRigaSynBOX(ByVal Sistema As CSistema, ByVal Riga As JObject, ByVal Tipi As Dictionary(Of String, Dictionary(Of String, CDati.TipoCampo)), ByRef errore As CPocketSell.CErrore) As Boolean
         Try
@@ -121,6 +122,7 @@ Partial Friend Class CSincro
             Dim Esistente As DataTable = TabellaParametri(Sistema, "SELECT * FROM [" & NomeTabella & "] WHERE gguid=?", GGUID)
             If IsNothing(Esistente) Then Return True
             If Riga("command").ToString = "delete" Then
+                If Esistente.Rows.Count > 0 Then ListaEliminatiDati.Add(New List(Of String) From {NomeTabella, GGUID})
                 Return EseguiParametri(Sistema, "DELETE FROM [" & NomeTabella & "] WHERE gguid=?", errore, GGUID)
             End If
             Dim Valori As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Riga("cvalues").ToString)
@@ -145,6 +147,7 @@ Partial Friend Class CSincro
                 Parametri.Add(Valore)
             Next
             If Campi.Count = 0 Then Return True
+            Call If(Esistente.Rows.Count > 0, ListaAggiornamentiDati, ListaNuoviDati).Add(New List(Of String) From {NomeTabella, GGUID})
             If Esistente.Rows.Count = 0 Then
                 Return EseguiParametri(Sistema, "INSERT INTO [" & NomeTabella & "] (" & String.Join(",", Campi) & ") VALUES (" & String.Join(",", Campi.Select(Function(c) "?")) & ")", errore, Parametri.ToArray)
             End If
