@@ -49,17 +49,9 @@ Partial Friend Class FMain
                     If IsNothing(Pacchetto) Then Exit Try
                     If IO.File.Exists(SFD.FileName) Then IO.File.Delete(SFD.FileName)
                     If NT.SalvaPacchetto(SFD.FileName, Pacchetto, Errore, DB.ElencoCampiFileXEsportazione(NT.Sistema, New List(Of String) From {"*welcome*", "*logo*", "*"})) Then VisualizzaConferma(NT.TR("EXPORTSUCCESS"))
-                Case "SINCRONIZZA"
-                    If SincronizzaMAIN(Errore, NavButton2, TileNavPane1, False, False) = False Then
-                        VisualizzaErrore(Errore.MessaggioErrore)
-                    Else
-                        VisualizzaConferma(NT.TR("SYNCCOMPLETE"))
-                        AggiornaTitoloForm()
-                    End If
-                Case "FORZASINC3G", "FORZASINC7G"
-                    ' The next sync asks the cloud for everything changed in the last 3 or 7 days.
-                    Dim Dal As DateTime = Now.AddDays(If(Tag(0) = "FORZASINC3G", -3, -7))
-                    NT.Sistema.TID = NT.TidToNum(Dal)
+                Case "SINCRONIZZA", "FORZASINC3G", "FORZASINC7G"
+                    ' A forced sync asks the cloud for everything changed in the last 3 or 7 days.
+                    If Tag(0) <> "SINCRONIZZA" Then NT.Sistema.TID = NT.TidToNum(Now.AddDays(If(Tag(0) = "FORZASINC3G", -3, -7)))
                     If SincronizzaMAIN(Errore, NavButton2, TileNavPane1, False, False) = False Then
                         VisualizzaErrore(Errore.MessaggioErrore)
                     Else
