@@ -44,6 +44,14 @@ Partial Friend Class CSincro
                 MMain.NT.SINCRONIZZO = False
                 Return False
             End If
+            ' The files changed since TID (lo_file rows, read as RecuperaFile reads them) go one a POST.
+            For Each RigaFile As DataRow In TabellaParametri(Sistema, "SELECT tablename,gguidrif FROM lo_file WHERE tid >= ?", TID).Rows
+                Dim Contenuto As Byte() = MMain.DB.RecuperaFile(Sistema, RigaFile("tablename").ToString, RigaFile("gguidrif").ToString)
+                If Not IsNothing(Contenuto) AndAlso Not InviaFile(Settaggi, Sistema, RigaFile("tablename").ToString, RigaFile("gguidrif").ToString, Contenuto, errore) Then
+                    MMain.NT.SINCRONIZZO = False
+                    Return False
+                End If
+            Next
 
             'RICEZIONE
             Dim Tipi As New Dictionary(Of String, Dictionary(Of String, CDati.TipoCampo))
@@ -143,6 +151,14 @@ Partial Friend Class CSincro
                 Else
                     Valore = Convert.ChangeType(Valore, Colonna.DataType, Globalization.CultureInfo.InvariantCulture)
                 End If
+                If Esistente.Rows.Count > 0 AndAlso Tipi(NomeTabella).ContainsKey(Colonna.ColumnName) AndAlso {CDati.TipoCampo.Immagine, CDati.TipoCampo.File, CDati.TipoCampo.Firma}.Contains(Tipi(NomeTabella)(Colonna.ColumnName)) Then
+                    ' A file changed or removed elsewhere: the local copy of the old one goes, so the field downloads the new one.
+                    Dim GGUIDFile As String = ""
+                    If ConfrontaFile(Sistema, NomeTabella, Colonna.ColumnName, GGUID, If(IsDBNull(Valore), "", Valore.ToString), GGUIDFile) <> ConfrontoFile.Nessuna AndAlso Esistente.Rows(0)(Colonna.ColumnName).ToString <> "" Then
+                        GGUIDFile = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Replace(Esistente.Rows(0)(Colonna.ColumnName).ToString, "\", "\\"))("gguidfile").ToString
+                        If Not EseguiParametri(Sistema, "DELETE FROM lo_file WHERE gguidrif=?", errore, GGUIDFile) Then Return False
+                    End If
+                End If
                 Campi.Add("[" & Colonna.ColumnName & "]")
                 Parametri.Add(Valore)
             Next
@@ -158,6 +174,35 @@ Partial Friend Class CSincro
             errore.MessaggioErrore = ex.Message
             Return False
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Sends one file of a file, image or signature field (action file_upload) under its gguid, the bytes as the
+    ''' POST's body, as the program's other uploads go. A "KO" answer gives its code and message, a failed call E076F.
+    ''' </summary>
+    Private Function InviaFile(ByVal Settaggi As CPocketSell.CSettaggi, ByVal Sistema As CSistema, ByVal NomeTabella As String, ByVal GGUIDRif As String, ByVal Contenuto As Byte(), ByRef errore As CPocketSell.CErrore) As Boolean
+        Try
+            Dim req As Net.HttpWebRequest = MMain.NT.CreaConnessioneHTTP("https://app.sync-service.example/_sync/?action=file_upload&token=" & Settaggi.TokenAccount & "&db=" & Sistema.NomeSistema & "&dos=Windows&dmodel=desktop&gguid=" & GGUIDRif & "&tablename=" & NomeTabella & "&system=" & LCase(MMain.SiglaProgramma))
+            req.ContentType = "application/octet-stream"
+            req.Method = "POST"
+            req.ContentLength = Contenuto.Length
+            Using s As IO.Stream = req.GetRequestStream()
+                s.Write(Contenuto, 0, Contenuto.Length)
+            End Using
+            Using risposta As Net.HttpWebResponse = req.GetResponse(), resr As New IO.StreamReader(risposta.GetResponseStream, System.Text.Encoding.Default)
+                Dim jsonj As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(resr.ReadToEnd)
+                If jsonj("result") = "KO" Then
+                    errore.CodiceErrore = jsonj("code")
+                    errore.MessaggioErrore = jsonj("message")
+                    Return False
+                End If
+            End Using
+        Catch ex As Exception
+            errore.CodiceErrore = "E076F"
+            errore.MessaggioErrore = ex.Message
+            Return False
+        End Try
+        Return True
     End Function
 
     ' Runs SQL with ? parameters on the system's connection, without queueing it for the next sync.

@@ -395,6 +395,11 @@ Module Servizi
                 k("countervalue") = CDbl(k("countervalue")) + 1 : k("tid") = Tid()
                 Salva()
                 Return Ok(New JObject From {{"counter", k}})
+            Case "file_upload"
+                ' A file of a file, image or signature field, sent by the sync: kept under its gguid for file_download.
+                Directory.CreateDirectory(Path.Combine(Dati("files"), d("name").ToString))
+                File.WriteAllBytes(Path.Combine(Dati("files"), d("name").ToString, Path.GetFileName(q("gguid"))), corpo)
+                Return Ok()
             Case "file_upload_temp"
                 Directory.CreateDirectory(Dati("temp"))
                 Dim nome As String = Guid.NewGuid.ToString("N") & "_" & Path.GetFileName(If(q("filename"), "file"))

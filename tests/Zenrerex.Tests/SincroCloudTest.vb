@@ -201,6 +201,42 @@ Public Class SincroCloudTest
         Assert.Equal("Clienti", B.Tabella("SELECT formlabel FROM so_forms WHERE tablename='clienti'").Rows(0)(0))
     End Sub
 
+    ''' <summary>
+    ''' The file of a File field saved on one computer is sent with the sync and downloaded on another; when it is
+    ''' replaced, the other computer's sync drops its local copy of the old one.
+    ''' </summary>
+    <Fact>
+    Public Sub IlFileDiUnCampoViaggiaConLaSincronizzazione()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        CopiaLocale(A, Account)
+        Dim B As CSistema = SC.LoginServer(Mail, "segreta", E).Sistemi.Single(Function(S) S.NomeSistema = A.NomeSistema)
+        CopiaLocale(B, Account)
+        For Each S In {A, B}
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "doc", .NomeTabella = "clienti", .EtichettaCampo = "doc", .TipoCampo = CDati.TipoCampo.File}, S, E, False), E.MessaggioErrore)
+        Next
+        Dim G As String = Guid.NewGuid.ToString
+        Dim Salva = Sub(Contenuto As String)
+                        Dim F As String = Guid.NewGuid.ToString
+                        Assert.True(MMain.DB.InserisciFile(A, "clienti", F, "a.txt", Text.Encoding.UTF8.GetBytes(Contenuto), CDati.CTEMPFile.TipoFile.File, MMain.NT.NTID, E), E.MessaggioErrore)
+                        Dim C = A.CN.CreateCommand()
+                        C.CommandText = "DELETE FROM clienti WHERE gguid=?" : C.Parameters.AddWithValue("?", G) : C.ExecuteNonQuery()
+                        C.CommandText = "INSERT INTO clienti (gguid,tid,eli,arc,ut,uta,ind,nome,doc) VALUES (?,?,0,0,'','',1,'Rossi',?)"
+                        C.Parameters.AddWithValue("?", MMain.NT.NTID) : C.Parameters.AddWithValue("?", "{""gguidfile"":""" & F & """,""nomefile"":""a.txt""}") : C.ExecuteNonQuery()
+                        MMain.DB.SalvainSyncBOX(A, "clienti", G, 0)
+                        Threading.Thread.Sleep(1100)
+                        Assert.True(SC.Sincronizza(Account, A, E), E.CodiceErrore & " " & E.MessaggioErrore)
+                        Assert.True(SC.Sincronizza(Account, B, E), E.CodiceErrore & " " & E.MessaggioErrore)
+                        Assert.Equal(Contenuto, Text.Encoding.UTF8.GetString(SC.ScaricaFile(Account, B, "clienti", F, False, E)))
+                        ' The field's download keeps it on B.
+                        Assert.True(MMain.DB.InserisciFile(B, "clienti", F, "a.txt", SC.ScaricaFile(Account, B, "clienti", F, False, E), CDati.CTEMPFile.TipoFile.File, MMain.NT.NTID, E), E.MessaggioErrore)
+                    End Sub
+        Salva("prima")
+        Dim Vecchio As String = B.Tabella("SELECT gguidrif FROM lo_file").Rows(0)(0).ToString.Trim
+        Salva("seconda")
+        Assert.Equal(0, B.Tabella("SELECT * FROM lo_file WHERE gguidrif='" & Vecchio & "'").Rows.Count)
+    End Sub
+
     ''' <summary>The main window's sync of a cloud database with two new records ends with no error and runs the
     ''' script hooked before the sync (36), found under the same key the scripts are loaded with.</summary>
     <Fact>
