@@ -420,6 +420,7 @@ Friend Class CFile
     ''' Handles the download prompt built for buttons 2 and 3 when the file is in the cloud.
     ''' </summary>
     Public Sub PremoBottonePOP(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+        Try
         If e.Item.Tag(0) = "SCARICASI" Then
             Dim OpenDirect As Integer = e.Item.Tag(1)
             ' Every exit before the dialogs resets the cursor, at the two error exits and before
@@ -494,6 +495,10 @@ Friend Class CFile
         ElseIf e.Item.Tag(0) = "SCARICANO" Then
             'mi pare non serve
         End If
+        Catch ex As Exception
+            ' The copy is written before it is opened; a file that can't be opened (no program for it) only shows the message.
+            FM.VisualizzaErrore(ex.Message)
+        End Try
     End Sub
     ''' <summary>
     ''' Only the file name is kept. For example, "C:\docs\report.pdf" becomes NT.PercorsoTemp
