@@ -44,7 +44,7 @@ Partial Friend Class CSincro
                 MMain.NT.SINCRONIZZO = False
                 Return False
             End If
-            ' The files changed since TID (lo_file rows, read as RecuperaFile reads them) go one a POST.
+            ' The files changed since TID (lo_file rows, read as RecuperaFile reads them) go up, one POST each.
             For Each RigaFile As DataRow In TabellaParametri(Sistema, "SELECT tablename,gguidrif FROM lo_file WHERE tid >= ?", TID).Rows
                 Dim Contenuto As Byte() = MMain.DB.RecuperaFile(Sistema, RigaFile("tablename").ToString, RigaFile("gguidrif").ToString)
                 If Not IsNothing(Contenuto) AndAlso Not InviaFile(Settaggi, Sistema, RigaFile("tablename").ToString, RigaFile("gguidrif").ToString, Contenuto, errore) Then
