@@ -40,16 +40,16 @@ Partial Friend Class HttpRequest
 			Stream.Close()
 			rp = wb.GetResponse()
 			Dim receiveStream As Stream = rp.GetResponseStream()
-			Dim reader1 As New StreamReader(receiveStream, Encoding.Default)
+			Dim reader1 As New StreamReader(receiveStream, Encoding.UTF8)
 			If parse = True Then
 				Dim content As String = reader1.ReadToEnd()
-				Dim rispostad As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(content)
 				reader1.Close()
 				rp.Close()
 				reader1.Dispose()
 				rp.Dispose()
 				reader1 = Nothing
 				rp = Nothing
+				Dim rispostad As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(content)
 				If Not IsNothing(LUA.GestoreOutput.Testo) Then
 					Dim jo As JToken = JToken.Parse(content)
 					CType(LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text = CType(LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text & vbCrLf & jo.ToString(Formatting.Indented)
@@ -76,7 +76,10 @@ Partial Friend Class HttpRequest
 			' An HTTP error status still carries a response, so its body is returned instead of
 			' the exception text.
 			If Not IsNothing(ex.Response) Then
-				ris = New StreamReader(ex.Response.GetResponseStream(), Encoding.Default).ReadToEnd()
+				Using rdErr As New StreamReader(ex.Response.GetResponseStream(), Encoding.Default)
+					ris = rdErr.ReadToEnd()
+				End Using
+				ex.Response.Close()
 				If parse = True Then
 					Try
 						messageerror = ex.Message
@@ -94,10 +97,6 @@ Partial Friend Class HttpRequest
 								CType(LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text = CType(LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text & vbCrLf & jo1.ToString(Formatting.Indented)
 							End If
 
-							If Not IsNothing(LUA.GestoreOutput.Testo) Then
-								Dim jo1 As JToken = JToken.Parse(ris)
-								CType(LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text = CType(LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text & vbCrLf & jo1.ToString(Formatting.Indented)
-							End If
 							FM.Cursor = Cursors.Default
 							Return CType(sistemadizionario(risposta), Dictionary(Of String, Object))
 						Else
