@@ -249,6 +249,7 @@ Friend Class CAlbero
             ' BloccoMODATT is copied into _Bloccato only for this assignment, so the
             ' EditValueChanged handler skips writing back into Campo and raising CambioValore
             ' while it is true.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
 
             If TypeOf value Is CDati.CValoriElenco Then
@@ -259,8 +260,8 @@ Friend Class CAlbero
                                                                        .Descrizione = NT.TRD(CStr(value))}
                 Me._ValoreCampo = value
             End If
-            ' _Bloccato is always False after a value is set, whatever Bloccato held before.
-            _Bloccato = False
+            ' _Bloccato goes back to what Bloccato held before the value was set.
+            _Bloccato = bBloccatoPrecedente
 
         End Set
     End Property
