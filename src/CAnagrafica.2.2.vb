@@ -613,8 +613,8 @@ Partial Friend Class CAnagrafica
 
     Public Sub ImpostaMappa()
 
-        ' CPTXT, CPGPS and LMAP are read without a key check. Any exception here is swallowed, so
-        ' setup stops at the failing step and no message is shown.
+        ' CPTXT, CPGPS and LMAP are read without a key check. Any exception here stops setup at
+        ' the failing step and its message is shown.
         Try
 
             Dim tilesProvider As New DevExpress.XtraMap.OpenStreetMapDataProvider()
@@ -684,6 +684,8 @@ Partial Friend Class CAnagrafica
             infoSource.DataSource = CTabella1.TabellaDati
 
         Catch ex As Exception
+            Errore.MessaggioErrore = "(" & _VoceMenu.Modulo.NomeTabella & "-" & _VoceMenu.Modulo.GGUIDModulo & ") " & ex.Message
+            FM.VisualizzaErrore(Errore.MessaggioErrore)
         End Try
 
 
