@@ -91,25 +91,30 @@ Partial Class CAnagrafica
                     ' passed to Compute, so a row is counted only if it passes both.
                     dv.RowFilter = Box.FiltroSQL
                     Dim obj As Object = DBNull.Value
+                    Dim Fallback As Boolean = False
                     ' Turns the grid's filter criteria into DataSet filter syntax so that Compute
                     ' can use it.
                     Dim Filtro As String = DevExpress.Data.Filtering.CriteriaToWhereClauseHelper.GetDataSetWhere(CTabella1.VistaGriglia.ActiveFilterCriteria)
                     Try
                         obj = dv.ToTable.Compute("SUM(" & Box.CampoValore & ")", Filtro)
                     Catch ex As Exception
-                        ' Resetting to DBNull on failure sends control to the row-by-row fallback
+                        ' A failure sends control to the row-by-row fallback
                         ' below.
                         obj = DBNull.Value
+                        Fallback = True
                     End Try
                     ' Fallback: adds up CampoValore over the rows the grid currently shows. This
                     ' loop does not apply the box's FiltroSQL, and the result is not rounded. For
                     ' example, rows holding 1.5 and 2.25 give 3.75.
-                    If IsDBNull(obj) = True Then
+                    If Fallback = True Then
                         Dim Accumulo As Single = 0
                         For Riga As Integer = 0 To Me.CTabella1.VistaGriglia.RowCount - 1
-                            Accumulo += Me.CTabella1.VistaGriglia.GetDataRow(Riga)(Box.CampoValore)
+                            Dim Dr As DataRow = Me.CTabella1.VistaGriglia.GetDataRow(Riga)
+                            If Dr IsNot Nothing AndAlso Not IsDBNull(Dr(Box.CampoValore)) Then Accumulo += Dr(Box.CampoValore)
                         Next
                         Box.TextEdit1.EditValue = Accumulo
+                    ElseIf IsDBNull(obj) = True Then
+                        Box.TextEdit1.EditValue = 0
                     Else
                         ' Only the Compute result is rounded to two decimals, so 10.456 is shown
                         ' as 10.46.
