@@ -24,8 +24,8 @@ Partial Class CAnagrafica
 
         Try
             ' Set while the calendar is rebuilt so that user-selection changes raised by the
-            ' picker below do not refresh the calendar. It is reset to False only at the end of
-            ' the Try, so an exception leaves it True.
+            ' picker below do not refresh the calendar. It is reset to False at the end of the
+            ' Try and in the Catch.
             BloccaUtentiAgenda = True
             TextEdit1.Text = ""
             TextEdit1.Properties.Items.Clear()
@@ -279,6 +279,7 @@ Partial Class CAnagrafica
             BloccaUtentiAgenda = False
 
         Catch ex As Exception
+            BloccaUtentiAgenda = False
             FM.VisualizzaErrore(ex.Message)
         End Try
 
@@ -294,6 +295,7 @@ Partial Class CAnagrafica
                 Timer1.Enabled = True
             End If
         Catch ex As Exception
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
