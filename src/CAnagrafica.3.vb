@@ -282,9 +282,9 @@ Partial Class CAnagrafica : Inherits UserControl : Implements IPagina
                                         boxinfo.TextEdit1.Properties.Mask.EditMask = boxinfo.Formato.FormatString
                                     End If
 
+                                    ListaBoxInfo.Add(boxinfo)
+                                    TotaliDataAggiunto = True
                                 End If
-                                ListaBoxInfo.Add(boxinfo)
-                                TotaliDataAggiunto = True
                             End If
                         End If
                     End If
@@ -530,6 +530,7 @@ Partial Class CAnagrafica : Inherits UserControl : Implements IPagina
             listSourceDataAdapter.DataSource = CTabella1.TabellaDati
 
         Catch ex As Exception
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
