@@ -110,6 +110,7 @@ Partial Friend Class CAnagrafica
         Catch ex As Exception
             errore.CodiceErrore = "E218"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
         Return True
     End Function
@@ -178,11 +179,11 @@ Partial Friend Class CAnagrafica
                 ' OR gguid_x='b')".
                 AlberoStr = Mid(AlberoStr, 1, Len(AlberoStr) - 4) & ")"
                 Dim OrderBy As String = ""
-                If InStr(LCase(Stringa), "order") > 0 Then
-                    OrderBy = Mid(Stringa, InStr(LCase(Stringa), "order"))
-                    ' The filter is spliced in just before the first "order", matched in any case,
+                If InStrRev(LCase(Stringa), "order by") > 0 Then
+                    OrderBy = Mid(Stringa, InStrRev(LCase(Stringa), "order by"))
+                    ' The filter is spliced in just before the last "order by", matched in any case,
                     ' so the ORDER BY clause stays at the end of the query.
-                    Stringa = Mid(Stringa, 1, InStr(LCase(Stringa), "order") - 1) & " AND " & AlberoStr & " " & OrderBy
+                    Stringa = Mid(Stringa, 1, InStrRev(LCase(Stringa), "order by") - 1) & " AND " & AlberoStr & " " & OrderBy
                     If CaricaDati(Stringa, Errore) = False Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                     End If
@@ -254,7 +255,12 @@ Partial Friend Class CAnagrafica
                 If Continua Then
                     If DB.EliminaDefinitivamente(NT.Sistema, _VoceMenu.Modulo.TabellaDB.NomeTabella, gguid, Errore) = False Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
+                        Continua = False
                     End If
+                End If
+                If Not Continua Then
+                    e.Allow = False
+                    Exit Sub
                 End If
 
                 'esecuzione script
@@ -301,7 +307,12 @@ Partial Friend Class CAnagrafica
                 If Continua Then
                     If DB.EliminaPerCestino(NT.Sistema, _VoceMenu.Modulo.TabellaDB.NomeTabella, gguid, Errore) = False Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
+                        Continua = False
                     End If
+                End If
+                If Not Continua Then
+                    e.Allow = False
+                    Exit Sub
                 End If
 
                 'esecuzione script
@@ -335,6 +346,7 @@ Partial Friend Class CAnagrafica
                 DB.DocumentiInSospesoDaControllare.Clear()
             End If
         Catch ex As Exception
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
