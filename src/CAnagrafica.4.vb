@@ -267,9 +267,10 @@ Partial Friend Class CAnagrafica
                 schedulerControl1.OptionsCustomization.AllowAppointmentCreate = DevExpress.XtraScheduler.UsedAppointmentType.None
             End If
 
-            BloccaUtentiAgenda = False
         Catch ex As Exception
             MMain.FM.VisualizzaErrore(ex.Message)
+        Finally
+            BloccaUtentiAgenda = False
         End Try
     End Sub
 
@@ -313,8 +314,8 @@ Partial Friend Class CAnagrafica
 
     ''' <summary>
     ''' Rebinds appointments to CTabella1.TabellaDati only when the scheduler state allows a data
-    ''' refresh; otherwise it just enables Timer1. Exceptions here are swallowed without any
-    ''' message.
+    ''' refresh; otherwise it just enables Timer1. Exceptions here are shown through
+    ''' VisualizzaErrore.
     ''' </summary>
     Public Sub AggiornaAgenda()
         Try
@@ -325,6 +326,7 @@ Partial Friend Class CAnagrafica
                 Timer1.Enabled = True
             End If
         Catch ex As Exception
+            MMain.FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
