@@ -141,7 +141,7 @@ Partial Friend Class CAnagrafica
             End If
 
         Catch ex As Exception
-
+            FM.VisualizzaErrore(ex.Message)
         End Try
 
 
