@@ -163,6 +163,7 @@ Partial Class CAnagrafica
         Catch ex As Exception
             errore.CodiceErrore = "E218"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
         Return True
     End Function
@@ -185,6 +186,7 @@ Partial Class CAnagrafica
             Nodo.Expanded = True
         Next
     End Sub
+    Private Shared ReadOnly FontNodoAttuale As New Font("Calibri", 10, FontStyle.Bold)
     ''' <summary>
     ''' Paints the current node with the focus row background and bold Calibri 10. Other nodes keep
     ''' their default look.
@@ -193,7 +195,7 @@ Partial Class CAnagrafica
         If Not IsNothing(NodoAttuale) Then
             If e.Node.Equals(NodoAttuale) Then
                 e.Appearance.BackColor = NT.ColoreFocusSfondoRiga
-                e.Appearance.Font = New Font("Calibri", 10, FontStyle.Bold)
+                e.Appearance.Font = FontNodoAttuale
             End If
         End If
     End Sub
@@ -238,13 +240,16 @@ Partial Class CAnagrafica
                 SQLAlbero = Mid(SQLAlbero, 1, Len(SQLAlbero) - 4) & ")"
                 Dim Orderby As String
                 Orderby = ""
-                ' The split is made at the first "order" found anywhere in the lowercased SQL. For
+                ' The split is made at the last ORDER BY clause found in the SQL. For
                 ' example, "SELECT * FROM t WHERE eli=0 ORDER BY name" becomes "SELECT * FROM t
                 ' WHERE eli=0  AND (...) ORDER BY name". In both branches the base SQL must
                 ' already contain a WHERE clause for the appended AND to be valid.
-                If InStr(LCase(NC), "order") > 0 Then
-                    Orderby = Mid(NC, InStr(LCase(NC), "order"))
-                    NC = Mid(NC, 1, InStr(LCase(NC), "order") - 1) & " AND " & SQLAlbero & " " & Orderby
+                Dim PosOrder As Integer = 0
+                Dim MOrder As System.Text.RegularExpressions.MatchCollection = System.Text.RegularExpressions.Regex.Matches(NC, "\border\s+by\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If MOrder.Count > 0 Then PosOrder = MOrder(MOrder.Count - 1).Index + 1
+                If PosOrder > 0 Then
+                    Orderby = Mid(NC, PosOrder)
+                    NC = Mid(NC, 1, PosOrder - 1) & " AND " & SQLAlbero & " " & Orderby
                     If Not CaricaDati(NC, Errore) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                     End If
@@ -274,7 +279,7 @@ Partial Class CAnagrafica
     ''' <summary>
     ''' Deletes the record behind a calendar entry. When Cestino is 1 the record is removed
     ''' permanently (before scripts 22, after scripts 23); otherwise it is binned (before 19, after
-    ''' 20). Errors thrown anywhere in the handler are caught and dropped.
+    ''' 20). Errors thrown anywhere in the handler are caught and shown.
     ''' </summary>
     Private Sub schedulerControl_AllowAppointmentDelete(ByVal sender As Object, ByVal e As AppointmentOperationEventArgs)
         Try
@@ -285,6 +290,7 @@ Partial Class CAnagrafica
             Dim riga As DataRow = row.Row
             Dim GGUID As String
             GGUID = CStr(riga("gguid"))
+            Dim Eliminato As Boolean = False
             ' Both branches follow the same order: before scripts, delete, after scripts, then the
             ' shared pending-document check and grid cleanup.
             If Me._VoceMenu.Cestino = 1 Then
@@ -315,6 +321,8 @@ Partial Class CAnagrafica
                 If CancellaSenzaEntrare = True Then
                     If Not DB.EliminaDefinitivamente(NT.Sistema, _VoceMenu.Modulo.TabellaDB.NomeTabella, GGUID, Errore) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    Else
+                        Eliminato = True
                     End If
                 End If
                 ' The after scripts run whether or not the delete was attempted or succeeded.
@@ -356,6 +364,8 @@ Partial Class CAnagrafica
                 If CancellaSenzaEntrare = True Then
                     If Not DB.EliminaPerCestino(NT.Sistema, _VoceMenu.Modulo.TabellaDB.NomeTabella, GGUID, Errore) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    Else
+                        Eliminato = True
                     End If
                 End If
                 If NT.Sistema.IndiceScript.ContainsKey(Me.CTabella1.NomeTabella & "-" & 20) Then
@@ -381,13 +391,18 @@ Partial Class CAnagrafica
             End If
             ' Wrapping the removal in BeginDataUpdate/EndDataUpdate makes the grid refresh once.
             ' RefreshData then drops the entry from the calendar.
-            Me.CTabella1.VistaGriglia.BeginDataUpdate()
-            'cancello la riga dalla tabella dati
-            CTabella1.TabellaDati.Rows.Remove(riga)
-            Me.CTabella1.VistaGriglia.EndDataUpdate()
-            Me.schedulerControl1.RefreshData()
+            If Eliminato Then
+                Me.CTabella1.VistaGriglia.BeginDataUpdate()
+                'cancello la riga dalla tabella dati
+                CTabella1.TabellaDati.Rows.Remove(riga)
+                Me.CTabella1.VistaGriglia.EndDataUpdate()
+                Me.schedulerControl1.RefreshData()
+            Else
+                e.Allow = False
+            End If
             DB.DocumentiInSospesoDaControllare.Clear()
         Catch ex As Exception
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 End Class
