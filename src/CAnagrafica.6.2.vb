@@ -210,7 +210,7 @@ Partial Class CAnagrafica
                             End If
                         Next
                         If ListaBSot.Count > 0 Then
-
+                            FM.AggiungiMenuPopMenu(NT.TR("SENDMAIL"), My.Resources.Resources.address_book32, ListaBSot, True)
                         End If
                     End If
                 End If
