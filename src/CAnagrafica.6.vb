@@ -27,8 +27,8 @@ Partial Friend Class CAnagrafica
 
     ''' <summary>
     ''' The steps run in this order: pre-update scripts, the SQL update, cloud sync, then
-    ''' post-update scripts. Any exception ends the routine quietly and skips the steps still
-    ''' pending.
+    ''' post-update scripts. Any exception ends the routine, shows the error and skips the steps
+    ''' still pending.
     ''' </summary>
     Private Sub ModificaAppuntamento(ByVal Oggetto As DataRowView, ByVal DataInizio As DateTime, ByVal DataFine As DateTime, ByVal TuttoIlGiorno As Boolean, ByVal Postazione As Object)
         Try
@@ -71,9 +71,9 @@ Partial Friend Class CAnagrafica
                 Dim DT As DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM " & Tabella.NomeTabella & " WHERE gguid='" & NT.CONVAP(GGUID) & "'")
                 Dim DR As DataRow = DT.Rows(0)
                 If NomeCampoRisorsa <> "" Then DR(NomeCampoRisorsa) = Postazione
-                DR(NomeCampoStart) = DataInizio
-                DR(NomeCampoEnd) = DataFine
-                DR(NomeCampoTuttoIlGiorno) = bTuttoIlGiorno
+                If NomeCampoStart <> "" Then DR(NomeCampoStart) = DataInizio
+                If NomeCampoEnd <> "" Then DR(NomeCampoEnd) = DataFine
+                If NomeCampoTuttoIlGiorno <> "" Then DR(NomeCampoTuttoIlGiorno) = bTuttoIlGiorno
                 ' Every Lua script under the key receives the same table and row through its
                 ' "tableview" and "datarow" globals. A failing script shows an error, and the loop
                 ' goes on to the next one.
@@ -130,6 +130,7 @@ Partial Friend Class CAnagrafica
             End If
 
         Catch ex As Exception
+            MMain.FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
@@ -183,6 +184,8 @@ Partial Friend Class CAnagrafica
             e.Handled = True
 
         Catch ex As Exception
+            e.Handled = True
+            MMain.FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
