@@ -332,6 +332,7 @@ Partial Class CAnagrafica
                         Next
 
                         If bmSendMail.Count > 0 Then
+                            FM.AggiungiMenuPopMenu(NT.TR("SENDMAIL"), My.Resources.Resources.address_book32, bmSendMail, True)
                         End If
 
                     End If
