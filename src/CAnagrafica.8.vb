@@ -263,6 +263,7 @@ Partial Friend Class CAnagrafica
 
             If IsNothing(DB.AggiungiColonnaGriglia(NT.Sistema, F.CTabella1.VistaGriglia, F.CTabella1, New CDati.CCampo("utenti", NT.TR("USERS"), CDati.TipoCampo.Testo), False, Errore, False)) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
+                F.Dispose()
                 Exit Sub
             End If
             F.CTabella1.TabellaDati = TAG
@@ -302,20 +303,20 @@ Partial Friend Class CAnagrafica
                 rr("gguid") = System.Guid.NewGuid.ToString
                 rr("ind") = dr("ind")
                 rr("utenti") = U
-                rr("oggetto") = ""
+                rr("oggetto") = dr("username").ToString
                 rr("CC") = 0
                 TAG.Rows.Add(rr)
             Next
             F.CTabella1.VistaGriglia.EndDataUpdate()
             F.ShowDialog()
             ' Closing with X discards the dialog's changes; otherwise each row that is not deleted
-            ' has ind and tid written back, matched by username with quotes doubled, and is passed
+            ' has ind and tid written back, matched by the username kept in "oggetto" with quotes doubled, and is passed
             ' to DB.SalvaMultiInSyncBox.
             If Not F.ChiusoConX Then
                 For Each riga As DataRow In TAG.Rows
                     If riga.RowState <> DataRowState.Deleted Then
-                        NT.Sistema.EseguiSQL("UPDATE so_localusers set ind=" & riga.Item("ind") & ",tid=" & NT.NTID & " WHERE username='" & Replace(riga.Item("utenti").ToString, "'", "''") & "'", Errore, "U1", False)
-                        DB.SalvaMultiInSyncBox(NT.Sistema, "so_localusers", "SELECT gguid FROM  so_localusers WHERE username='" & Replace(riga.Item("utenti").ToString, "'", "''") & "'", 0)
+                        NT.Sistema.EseguiSQL("UPDATE so_localusers set ind=" & riga.Item("ind") & ",tid=" & NT.NTID & " WHERE username='" & Replace(riga.Item("oggetto").ToString, "'", "''") & "'", Errore, "U1", False)
+                        DB.SalvaMultiInSyncBox(NT.Sistema, "so_localusers", "SELECT gguid FROM  so_localusers WHERE username='" & Replace(riga.Item("oggetto").ToString, "'", "''") & "'", 0)
                     End If
                 Next
                 ' After saving, the scheduler is rebuilt and the options page reloads its users if
@@ -326,6 +327,7 @@ Partial Friend Class CAnagrafica
                 End If
 
             End If
+            F.Dispose()
         End If
 
 
