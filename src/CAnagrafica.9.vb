@@ -122,17 +122,18 @@ Partial Class CAnagrafica
                     Dim SpecBase As String = DevExpress.Data.Filtering.CriteriaToWhereClauseHelper.GetDataSetWhere(Tabella.VistaGriglia.ActiveFilterCriteria)
 
                     ' Compute fails when the grid filter can't be expressed as a DataSet
-                    ' expression, and gives DBNull when no row matches; both cases fall through to
-                    ' the row loop below.
+                    ' expression, and gives DBNull when no row matches, which counts as 0; only
+                    ' the failure falls through to the row loop below.
                     Try
                         Valore = DV.ToTable.Compute("SUM(" & R.CampoValore & ")", SpecBase)
+                        If IsDBNull(Valore) Then Valore = 0
                     Catch EX As Exception
                         Valore = DBNull.Value
                     End Try
                     If IsDBNull(Valore) Then
                         ' This sums the rows the grid shows right now. An empty grid gives 0.
-                        ' Single keeps about 7 significant digits, so large totals round here.
-                        Dim Somma As Single = 0
+                        ' Double keeps about 15 significant digits.
+                        Dim Somma As Double = 0
                         For I As Integer = 0 To Tabella.VistaGriglia.RowCount - 1
                             Somma += Tabella.VistaGriglia.GetDataRow(I).Item(R.CampoValore)
                         Next
