@@ -254,7 +254,9 @@ Friend Class CBOXSottoTabella
                 End If
             End If
         Catch ex As Exception
-            _TabellaPadre.VistaGriglia.EndDataUpdate()
+            If IsNothing(_TabellaPadre) = False Then
+                _TabellaPadre.VistaGriglia.EndDataUpdate()
+            End If
         End Try
     End Sub
 
@@ -322,7 +324,9 @@ Friend Class CBOXSottoTabella
                     _Condizioni(K) = "''"
                 End If
             End If
-            Stringa = Replace(Stringa, K, _Condizioni(K))
+            If IsNothing(_Condizioni(K)) = False Then
+                Stringa = Replace(Stringa, K, _Condizioni(K))
+            End If
         Next
 
         ' If any token character is left, nothing is loaded and the grid keeps its current rows.
@@ -815,7 +819,11 @@ Friend Class CBOXSottoTabella
                                             V = ""
                                         End If
                                     Else
-                                        V = Replace(V, NomeCampo, RigaDati.Item(NT.NPAR(NomeCampo)))
+                                        If IsDBNull(RigaDati.Item(NT.NPAR(NomeCampo))) = False Then
+                                            V = Replace(V, NomeCampo, RigaDati.Item(NT.NPAR(NomeCampo)))
+                                        Else
+                                            V = Replace(V, NomeCampo, "")
+                                        End If
                                     End If
                                 End If
 
@@ -1561,6 +1569,7 @@ Friend Class CBOXSottoTabella
             CType(F, FColSottoTabella).VistaGriglia = VistaGriglia
             CType(F, FColSottoTabella).SottoTabella = Me
             F.ShowDialog()
+            F.Dispose()
         End If
     End Sub
 
@@ -1578,6 +1587,7 @@ Friend Class CBOXSottoTabella
             CType(F, FColSottoTabella).VistaGriglia = VistaGriglia2
             CType(F, FColSottoTabella).SottoTabella = Me
             F.ShowDialog()
+            F.Dispose()
         End If
     End Sub
 
@@ -1706,6 +1716,7 @@ Friend Class CBOXSottoTabella
             VistaGriglia2.RefreshRow(VistaGriglia2.FocusedRowHandle)
 
         End If
+        F.Dispose()
 
 
     End Sub
