@@ -214,11 +214,10 @@ Friend Class CBoxWebView
             For Each l In LinkPagina
                 If Not IsNothing(l.Json) Then
                     ' A non-numeric displayable makes CDbl throw, which ends preparation early.
-                    ' Removal cuts TagCompleto, which runs only from "<a" to the href's closing
-                    ' quote.
+                    ' Removal cuts from TagCompleto through the following closing </a> tag.
                     If l.Json.TryGetValue("displayable", Nothing) Then
                         If NT.NPER(CDbl(l.Json("displayable"))) = False Then
-                            corpohtml = Replace(corpohtml, l.TagCompleto, "")
+                            corpohtml = Regex.Replace(corpohtml, Regex.Escape(l.TagCompleto) & "(?:.*?</a\s*>)?", "", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                         End If
                     End If
                 End If
@@ -240,7 +239,7 @@ Friend Class CBoxWebView
                     ' stay.
                     Dim TABL As DataTable = NT.Sistema.Tabella("SELECT " & NomeSql(m(2)("NC").ToString()) & " FROM " & NomeSql(m(2)("NT").ToString()) & " WHERE gguid='" & ValoreSql(m(2)("gguid").ToString()) & "'")
                     If TABL.Rows.Count > 0 Then
-                        corpohtml = Replace(corpohtml, m(1), TABL.Rows(0)(m(2)("NC").ToString()))
+                        corpohtml = Replace(corpohtml, m(1), TABL.Rows(0)(m(2)("NC").ToString()).ToString())
                     Else
                         corpohtml = Replace(corpohtml, m(1), "")
                     End If
@@ -252,7 +251,7 @@ Friend Class CBoxWebView
                 If Not IsNothing(m(2)) Then
                     Dim TABL As DataTable = NT.Sistema.Tabella("SELECT " & NomeSql(m(2)("NC").ToString()) & " FROM " & NomeSql(m(2)("NT").ToString()) & " WHERE gguid='" & ValoreSql(m(2)("gguid").ToString()) & "'")
                     If TABL.Rows.Count > 0 Then
-                        Dim valore As String = TABL.Rows(0)(m(2)("NC").ToString())
+                        Dim valore As String = TABL.Rows(0)(m(2)("NC").ToString()).ToString()
                         If valore <> "" Then
                             Dim JSONDizionario As Dictionary(Of String, Object)
                             Try
@@ -265,6 +264,7 @@ Friend Class CBoxWebView
                                     Dim MB As Bitmap = DB.RecuperaEScaricaImmagine(NT.Sistema, m(2)("NT").ToString(), m(2)("NC").ToString(), m(2)("gguid").ToString(), JSONDizionario, "")
                                     If Not IsNothing(MB) Then
                                         MB.Save(NT.PercorsoProgramma & "webview\" & NT.Sistema.NomeSistema & "\" & JSONDizionario("gguidfile") & ".png")
+                                        MB.Dispose()
                                     End If
                                 End If
                                 If System.IO.File.Exists(NT.PercorsoProgramma & "webview\" & NT.Sistema.NomeSistema & "\" & JSONDizionario("gguidfile") & ".png") Then
