@@ -316,8 +316,6 @@ Friend Class CBenvenuto
                         NT.Sistema.SalvaSettaggi(Errore)
                         NT.Sistema.SalvaSettaggiSO(Errore)
 
-                        NT.Sistema.CN.Close()
-
                         ' The current SuperU flag is passed when opening the new system. Both
                         ' flags are cleared only after the open succeeds.
                         If Not FStart.SSistema.ApriSistema("", "", Errore, NT.SuperU) Then
@@ -326,6 +324,8 @@ Friend Class CBenvenuto
                         End If
                         NT.SuperU = False
                         NT.SuperW = False
+
+                        NT.Sistema.CN.Close()
 
                         ' The new system replaces the current one only after it opened without
                         ' error.
@@ -401,6 +401,7 @@ Friend Class CBenvenuto
                     Next
             End Select
         Catch ex As Exception
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
