@@ -28,6 +28,8 @@ Friend Class CBoxAlbero
     Private NodoRadice As TreeListNode = Nothing
     Private NodoAttuale As TreeListNode = Nothing
 
+    Private Shared ReadOnly FontNodoAttuale As New Font("Calibri", 10, FontStyle.Bold)
+
     Public Property Campo() As CDati.CCampoControllo
         Get
             Return _Campo
@@ -112,6 +114,7 @@ Friend Class CBoxAlbero
         Catch ex As Exception
             errore.CodiceErrore = "E167"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         Return True
@@ -148,7 +151,7 @@ Friend Class CBoxAlbero
         If Not IsNothing(NodoAttuale) Then
             If e.Node.Equals(NodoAttuale) Then
                 e.Appearance.BackColor = NT.ColoreFocusSfondoRiga
-                e.Appearance.Font = New Font("Calibri", 10, FontStyle.Bold)
+                e.Appearance.Font = FontNodoAttuale
             End If
         End If
     End Sub
