@@ -96,7 +96,7 @@ Friend Class CBoxData
 
         If IsNothing(_ControlloPadre) = False Then
             _ControlloPadre(False) = Me.CalendarControl1.EditValue
-            ' Only OK calls CampoConfermato; the double-click path skips it.
+            ' OK and double-click both call CampoConfermato.
             MMain.NT.CampoConfermato(_ControlloPadre.Dettaglio, _ControlloPadre.Campo, False)
         End If
 
@@ -132,6 +132,7 @@ Friend Class CBoxData
 
         If IsNothing(_ControlloPadre) = False Then
             _ControlloPadre(False) = Me.CalendarControl1.EditValue
+            MMain.NT.CampoConfermato(_ControlloPadre.Dettaglio, _ControlloPadre.Campo, False)
         End If
 
         If IsNothing(RigaAttuale) = False Then
