@@ -224,6 +224,7 @@ Friend Class CCampoMobileDummy
         ' The drag shows a snapshot of the container while the real panel is hidden, so the layout
         ' stays still under the pointer.
         Schema.Contenitore.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+        If Schema.ImmagineDRAG.Image IsNot Nothing Then Schema.ImmagineDRAG.Image.Dispose()
         Schema.ImmagineDRAG.Image = bmp
         Schema.ImmagineDRAG.Height = Schema.Contenitore.Height
         Schema.ImmagineDRAG.Width = Schema.Contenitore.Width
