@@ -245,18 +245,18 @@ Class CCatalogo
                     If Tabelle.ContainsKey(NomeTabella) = True Then
                         If NumeroRecord > 0 Then
                             If Tabelle(NomeTabella).Tabella.Rows.Count > NumeroRecord Then
-                                Label.Text = Tabelle(NomeTabella).Tabella.Rows(NumeroRecord - 1)(NomeCampo)
-                            Else
-                                Label.Text = Tabelle(NomeTabella).Tabella.Rows(Tabelle(NomeTabella).Tabella.Rows.Count - 1)(NomeCampo)
+                                Label.Text = NT.CheckStringDBNull(Tabelle(NomeTabella).Tabella.Rows(NumeroRecord - 1)(NomeCampo))
+                            ElseIf Tabelle(NomeTabella).Tabella.Rows.Count > 0 Then
+                                Label.Text = NT.CheckStringDBNull(Tabelle(NomeTabella).Tabella.Rows(Tabelle(NomeTabella).Tabella.Rows.Count - 1)(NomeCampo))
                             End If
                             Return
                         Else
                             If Dettaglio = False Then
                                 If NumeroRecord <= 0 Then NumeroRecord = 1
                                 If Tabelle(NomeTabella).Tabella.Rows.Count > NumeroRecord Then
-                                    Label.Text = Tabelle(NomeTabella).Tabella.Rows(NumeroRecord - 1)(NomeCampo)
-                                Else
-                                    Label.Text = Tabelle(NomeTabella).Tabella.Rows(Tabelle(NomeTabella).Tabella.Rows.Count - 1)(NomeCampo)
+                                    Label.Text = NT.CheckStringDBNull(Tabelle(NomeTabella).Tabella.Rows(NumeroRecord - 1)(NomeCampo))
+                                ElseIf Tabelle(NomeTabella).Tabella.Rows.Count > 0 Then
+                                    Label.Text = NT.CheckStringDBNull(Tabelle(NomeTabella).Tabella.Rows(Tabelle(NomeTabella).Tabella.Rows.Count - 1)(NomeCampo))
 
                                 End If
                                 Return
@@ -582,6 +582,9 @@ Class CCatalogo
         End If
         If CBool(DatiFont("bold")) = False And CBool(DatiFont("italic")) = False And CBool(DatiFont("underline")) = True Then
             Style = System.Drawing.FontStyle.Underline
+        End If
+        If CBool(DatiFont("bold")) = False And CBool(DatiFont("italic")) = True And CBool(DatiFont("underline")) = True Then
+            Style = System.Drawing.FontStyle.Italic Or System.Drawing.FontStyle.Underline
         End If
         If CBool(DatiFont("bold")) = True And CBool(DatiFont("italic")) = True And CBool(DatiFont("underline")) = False Then
             Style = System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic
