@@ -184,7 +184,7 @@ Friend Class CChatAIQuadro
         End Get
         Set(ByVal value As String)
             _Messaggio = value
-            _Messaggio = Replace(_Messaggio, "\n", vbNewLine)
+            _Messaggio = Replace(Replace(_Messaggio, vbCrLf, Chr(10)), "\n", Chr(10))
             _Messaggio = Replace(_Messaggio, Chr(10), vbNewLine)
             ' Both the two-character "\n" escape and bare line feeds are turned into CR LF before
             ' the height is measured.
@@ -224,7 +224,10 @@ Friend Class CChatAIQuadro
         path.AddArc(New Rectangle(panel.Width - radius, panel.Height - radius, radius, radius), 0, 90) ' Bottom-right corner
         path.AddArc(New Rectangle(0, panel.Height - radius, radius, radius), 90, 90) ' Bottom-left corner
         path.CloseFigure()
+        Dim oldRegion As Region = panel.Region
         panel.Region = New Region(path)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        path.Dispose()
     End Sub
 
     Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles PictureBox2.Click
