@@ -63,7 +63,7 @@ Public Class CChatAITabella
             _Messaggio = value
             Panel2.Visible = True
             Dim h As Integer = 300
-            If IsNothing(Griglia.DataSource) Then
+            If IsNothing(Griglia.DataSource) OrElse CType(Griglia.DataSource, DataTable).Rows.Count = 0 Then
                 Griglia.Visible = False
                 LabelControl2.Visible = True
                 h = 50
@@ -107,7 +107,10 @@ Public Class CChatAITabella
         path.CloseFigure()
 
         ' Applica il percorso come regione del pannello
+        Dim oldRegion As Region = panel.Region
         panel.Region = New Region(path)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        path.Dispose()
     End Sub
 
 
@@ -184,14 +187,18 @@ Public Class CChatAITabella
                         c.DataType = System.Type.GetType("System.String")
                         dati.Columns.Add(c)
                     ElseIf Len(ppt.Value.ToString) = 14 Then
-                        If IsNothing(NT.NumToTid(ppt.Value, True)) Then
+                        If NT.NumToTid(ppt.Value, True) = Nothing Then
+                            Dim c As New DataColumn
+                            c.ColumnName = ppt.Name
+                            c.DataType = System.Type.GetType("System.Double")
+                            dati.Columns.Add(c)
                         Else
                             Dim c As New DataColumn
                             c.ColumnName = ppt.Name
                             c.DataType = System.Type.GetType("System.DateTime")
                             dati.Columns.Add(c)
+                            TipiColonne.Add(ppt.Name)
                         End If
-                        TipiColonne.Add(ppt.Name)
                     Else
                         Dim c As New DataColumn
                         c.ColumnName = ppt.Name
@@ -258,16 +265,18 @@ Public Class CChatAITabella
 
             Next
             VistaGriglia.EndUpdate()
-            ' Nothing here re-enables these icons, so a later answer that has the key leaves them
-            ' disabled.
+            ' An answer without the key disables the matching icon, and an answer that has it
+            ' enables it again.
             If _Risposta.TryGetValue("prompt", Nothing) = False Then
                 PictureBox2.Enabled = False
-
+            Else
+                PictureBox2.Enabled = True
             End If
 
             If _Risposta.TryGetValue("body", Nothing) = False Then
                 PictureBox3.Enabled = False
-
+            Else
+                PictureBox3.Enabled = True
             End If
 
 
