@@ -47,13 +47,10 @@ Friend Class CCheck
         Set(ByVal value As String)
             _Etichetta = value
             ' The asterisk depends on Obbligatorio at the moment of assignment, so Obbligatorio
-            ' must be set first. The getter returns the text with the asterisk, so assigning it
-            ' back adds a second one.
-            If _Obbligatorio Then _Etichetta = _Etichetta & "*"
-            LabelControl1.Text = _Etichetta
-            ' The label is only ever hidden here; a later non-blank caption does not make it
-            ' visible again.
-            If Trim(_Etichetta) = "" Then Me.LabelControl1.Visible = False
+            ' must be set first. It is added only to the label text, not to the stored caption.
+            If _Obbligatorio Then LabelControl1.Text = _Etichetta & "*" Else LabelControl1.Text = _Etichetta
+            ' The label is hidden for a blank caption and shown again for a non-blank one.
+            Me.LabelControl1.Visible = (Trim(_Etichetta) <> "")
         End Set
     End Property
     Public Property VisibleC() As Boolean Implements IControlloCampo.VisibleC
@@ -253,7 +250,8 @@ Friend Class CCheck
         Set(ByVal value As Object)
             ' While BloccoMODATT is True the CheckedChanged handler returns early, so loading a
             ' value from code neither writes to Campo nor raises CambioValore.
-            _Bloccato = BloccoMODATT
+            Dim bloccatoPrecedente As Boolean = _Bloccato
+            _Bloccato = BloccoMODATT Or bloccatoPrecedente
             ' Any nonzero value is stored as 1 and checks the box; for example 5 or -1 both become
             ' 1.
             If value = 0 Then
@@ -263,9 +261,9 @@ Friend Class CCheck
                 _ValoreCampo = 1
                 Me.TextEdit1.Checked = True
             End If
-            ' Always cleared on exit, so a Bloccato value set earlier through the property does
-            ' not survive an assignment to ValoreCampo.
-            _Bloccato = False
+            ' Restored on exit, so a Bloccato value set earlier through the property survives an
+            ' assignment to ValoreCampo.
+            _Bloccato = bloccatoPrecedente
         End Set
     End Property
     Private Sub TextEdit1_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextEdit1.CheckedChanged
