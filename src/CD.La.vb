@@ -386,9 +386,9 @@ Partial Friend Class CLUA
                                 If tf.Name = "<P>" Then
                                     tf.Text = ii.ToString
                                     MMain.FM.TInizioReport.TextFields.Remove(tf, True)
+                                    agaha = True
+                                    Exit For
                                 End If
-                                agaha = True
-                                Exit For
                             End If
                         Next
                     End While
@@ -401,8 +401,8 @@ Partial Friend Class CLUA
                 MMain.FM.TInizioReport.ViewMode = TXTextControl.ViewMode.WebLayout
 
                 Dim data() As Byte = IO.File.ReadAllBytes(agapo)
-                ' Spaces in the file name become underscores before the whole URL is escaped.
-                Dim req As Net.HttpWebRequest = MMain.NT.CreaConnessioneHTTP(Uri.EscapeUriString("https://app.example/_sync/?action=file_upload_temp&token=" & MMain.NT.AccountMCP(MMain.NT.AccountAttuale).TokenAccount & "&db=" & MMain.NT.Sistema.NomeSistema & "&filename=" & Replace(filename, " ", "_")))
+                ' Spaces in the file name become underscores before the name is escaped as a query value.
+                Dim req As Net.HttpWebRequest = MMain.NT.CreaConnessioneHTTP(Uri.EscapeUriString("https://app.example/_sync/?action=file_upload_temp&token=" & MMain.NT.AccountMCP(MMain.NT.AccountAttuale).TokenAccount & "&db=" & MMain.NT.Sistema.NomeSistema & "&filename=") & Uri.EscapeDataString(Replace(filename, " ", "_")))
                 req.ContentType = "xxx"
                 req.Method = "POST"
                 req.ContentLength = data.Length
@@ -412,6 +412,8 @@ Partial Friend Class CLUA
                 Dim risposta As Net.HttpWebResponse = req.GetResponse()
                 Dim resr As New System.IO.StreamReader(risposta.GetResponseStream, System.Text.Encoding.Default)
                 Dim responso As String = resr.ReadToEnd
+                resr.Close()
+                risposta.Close()
                 Dim jsonj As Generic.Dictionary(Of String, Object) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Generic.Dictionary(Of String, Object))(responso)
                 ' On "KO" the server message is shown only when the main form exists.
                 If jsonj("result") = "KO" Then
@@ -501,9 +503,9 @@ Partial Friend Class CLUA
                                     If tf.Name = "<P>" Then
                                         tf.Text = ii.ToString
                                         MMain.FM.TestoCopia.TextFields.Remove(tf, True)
+                                        agaha = True
+                                        Exit For
                                     End If
-                                    agaha = True
-                                    Exit For
                                 End If
                             Next
                         End While
