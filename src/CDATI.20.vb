@@ -261,6 +261,9 @@ Partial Friend Class CDati
             ' A so_tables without lgroup marks the database as needing the upgrade pass.
             If EsisteCampo("so_tables", "lgroup", Sistema) = False Then
                 SQL = "ALTER TABLE so_tables ADD lgroup TEXT NOT NULL DEFAULT ''"
+                If Sistema.EseguiSQL(SQL, errore, "90") = False Then
+                    Return False
+                End If
                 AggiornaDb = True
             End If
 
@@ -1241,6 +1244,7 @@ Partial Friend Class CDati
             ' Any exception, including a failed file copy, folder creation or Open, ends up here.
             errore.CodiceErrore = "E0212"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         Return True
