@@ -54,9 +54,9 @@ Partial Class CDGraficoIstogramma
     Public Property Parametri() As Newtonsoft.Json.Linq.JObject Implements IWidget.Parametri
         Get
             ' JObject.Add throws on a duplicate key, so the old TITLE is removed first; every read
-            ' refreshes TITLE from the label and returns the live object, not a copy.
+            ' refreshes TITLE from the raw title and returns the live object, not a copy.
             _Parametri.Remove("TITLE")
-            _Parametri.Add("TITLE", Me.LabelControl1.Text)
+            _Parametri.Add("TITLE", Me.Titolo)
             Return _Parametri
         End Get
         Set(value As Newtonsoft.Json.Linq.JObject)
