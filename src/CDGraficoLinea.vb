@@ -61,17 +61,17 @@ Partial Friend Class CDGraficoLinea
 
                 For Each nS As JObject In SERIES
                     Dim NL As String = nS.Item("TABLE")
-                    If IsNothing(NL) Or NL = "" Then Exit Sub
+                    If IsNothing(NL) Or NL = "" Then Continue For
                     Dim T As CDati.CTabellaDB = DB.CreaCTabellaDB(NT.Sistema, NL)
                     If Not IsNothing(T) Then
                         If NT.NPER(T.Visualizzabile) Then
                             Dim [CDATE] As String = nS.Item("CDATE")
-                            If IsNothing([CDATE]) Then Exit Sub
-                            If [CDATE] = "" Or [CDATE] = "[]" Then Exit Sub
+                            If IsNothing([CDATE]) Then Continue For
+                            If [CDATE] = "" Or [CDATE] = "[]" Then Continue For
                             [CDATE] = NT.NPAR([CDATE])
                             Dim CNUMBER As String = nS.Item("CNUMBER")
-                            If IsNothing(CNUMBER) Then Exit Sub
-                            If CNUMBER = "" Or CNUMBER = "[]" Then Exit Sub
+                            If IsNothing(CNUMBER) Then Continue For
+                            If CNUMBER = "" Or CNUMBER = "[]" Then Continue For
                             CNUMBER = NT.NPAR(CNUMBER)
                             Dim C1 As Color = NT.COLORE(nS.Item("COLOR").ToObject(Of Integer))
                             Dim FILTRO As String = nS.Item("SQL").ToString
@@ -222,7 +222,7 @@ Partial Friend Class CDGraficoLinea
 
     Public Sub ImpostaParametri() Implements IWidget.ImpostaParametri
         'Seleziono la tabella...
-        Dim FS As New FSceltaSuVGriglia
+        Using FS As New FSceltaSuVGriglia
         FS.Text = NT.TR("PARAMLINE")
         FS.AggiungiRiga(NT.TR("TITLE"), "NOME", FSceltaSuVGriglia.TipoRiga.Testo, Nothing)
         FS.Valore("NOME") = Titolo
@@ -319,6 +319,7 @@ Partial Friend Class CDGraficoLinea
         Next
         _Parametri.Remove("SERIES")
         _Parametri.Add("SERIES", NS)
+        End Using
         Padre.SalvaDashBoard(NT.Sistema.NomeUtente, True)
         FM.SincronizzaSilenzioso()
         AggiornaDati("")
