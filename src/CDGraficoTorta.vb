@@ -202,7 +202,7 @@ Friend Class CDGraficoTorta
         Dim Range = DB.RangeDataSQL(Now, pp)
         Dim RangeVera = DB.RangeData(Now, pp)
         'Imposto header
-        If Year(Now) + 50 >= RangeVera(1).Year Then
+        If Year(Now) + 50 <= RangeVera(1).Year Then
           LabelControl2.Text = FormatDateTime(RangeVera(0), DateFormat.ShortDate).ToString
         Else
           LabelControl2.Text = FormatDateTime(RangeVera(0), DateFormat.ShortDate).ToString & " - " & FormatDateTime(RangeVera(1), DateFormat.ShortDate).ToString
