@@ -6,9 +6,11 @@ Partial Class CDIndicatore
 
     Private _Padre As CDashBoard
     Private _TipoWidget As CDashBoard.TipoWidget = CDashBoard.TipoWidget.Indicatore
-    Private _NomeWidget As String = "Obbiettivo Circolare"
+    Private _NomeWidget As String = "Indicatore"
     Private _Parametri As New JObject()
     Private Titolo As String = MMain.NT.TR("INDICATOR")
+    Private _AltezzaRiga As Single
+    Private _FontTitolo As Font
 
     Public Property VisualizzaBordo() As Boolean Implements IWidget.VisualizzaBordo
         Get
@@ -21,6 +23,9 @@ Partial Class CDIndicatore
         Set(ByVal value As Boolean)
             If value = True Then
                 PanelControl1.BorderStyle = BorderStyles.Default
+                TableLayoutPanel1.RowStyles(1).Height = _AltezzaRiga
+                Panel1.Visible = True
+                LabelControl1.Font = _FontTitolo
             Else
                 PanelControl1.BorderStyle = BorderStyles.NoBorder
                 TableLayoutPanel1.RowStyles(1).Height = 0
@@ -70,7 +75,7 @@ Partial Class CDIndicatore
                 Dim Testo As String = ""
                 Dim Dati As List(Of String) = DB.RangeDataSQL(Now, Periodo)
                 Dim DatiO As List(Of Date) = DB.RangeData(Now, Periodo)
-                If Now.Year + 50 >= DatiO(1).Year Then
+                If Now.Year + 50 <= DatiO(1).Year Then
                     Me.LabelControl2.Text = FormatDateTime(DatiO(0), DateFormat.ShortDate).ToString
                 Else
                     Me.LabelControl2.Text = FormatDateTime(DatiO(0), DateFormat.ShortDate).ToString & " - " & FormatDateTime(DatiO(1), DateFormat.ShortDate).ToString
@@ -163,6 +168,8 @@ Partial Class CDIndicatore
 
     Public Sub New()
         InitializeComponent()
+        _AltezzaRiga = TableLayoutPanel1.RowStyles(1).Height
+        _FontTitolo = LabelControl1.Font
         LabelControl1.Text = Titolo
     End Sub
 
@@ -252,6 +259,7 @@ Partial Class CDIndicatore
             AggiornaDati("")
 
         End If
+        f.Dispose()
 
     End Sub
 
