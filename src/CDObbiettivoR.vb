@@ -79,7 +79,7 @@ Partial Class CDObbiettivoR
                 'Carica i dati
                 Dim Dati As List(Of String) = DB.RangeDataSQL(Now, Periodo)
                 Dim DatiN As List(Of DateTime) = DB.RangeData(Now, Periodo)
-                If Now.Year + 50 >= DatiN(1).Year Then
+                If Now.Year + 50 <= DatiN(1).Year Then
                     LabelControl2.Text = FormatDateTime(DatiN(0), DateFormat.ShortDate).ToString
                 Else
                     LabelControl2.Text = FormatDateTime(DatiN(0), DateFormat.ShortDate).ToString & " - " & FormatDateTime(DatiN(1), DateFormat.ShortDate).ToString
