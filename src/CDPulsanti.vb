@@ -184,9 +184,10 @@ Friend Class CDPulsanti
 
                 Next
             End If
-            Panel1.ResumeLayout()
         Catch ex As Exception
 
+        Finally
+            Panel1.ResumeLayout()
         End Try
     End Sub
 
@@ -338,6 +339,9 @@ Friend Class CDPulsanti
             For Each p2 As SimpleButton In ListaPulsanti
                 RemoveHandler p2.Click, AddressOf PremutoBottone
                 Panel1.Controls.Remove(p2)
+                Dim f2 As Font = p2.Font
+                p2.Dispose()
+                f2.Dispose()
             Next
             ListaPulsanti.Clear()
             ' The dashboard is saved before it is synchronised and before the buttons are rebuilt
