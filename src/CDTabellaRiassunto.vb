@@ -158,7 +158,7 @@ Friend Class CDTabellaRiassunto
                 Dim IntervallodiDate As List(Of String) = DB.RangeDataSQL(Now, Periodo)
                 Dim DataODIERNA As List(Of Date) = DB.RangeData(Now, Periodo)
 
-                If Now.Year + 50 >= DataODIERNA(1).Year Then
+                If Now.Year + 50 <= DataODIERNA(1).Year Then
                     LabelControl2.Text = FormatDateTime(DataODIERNA(0), DateFormat.ShortDate).ToString
                 Else
                     LabelControl2.Text = FormatDateTime(DataODIERNA(0), DateFormat.ShortDate).ToString & " - " & FormatDateTime(DataODIERNA(1), DateFormat.ShortDate).ToString
@@ -319,6 +319,7 @@ Friend Class CDTabellaRiassunto
             AggiornaDati("")
 
         End If
+        F.Dispose()
     End Sub
 
 
