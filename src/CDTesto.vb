@@ -125,7 +125,7 @@ Friend Class CDTesto
                             Dim NOdes As JArray = _Parametri("PATH")
 
                             For Each x As JObject In NOdes
-                                ListaPercorsi.Add(x)
+                                ListaPercorsi.Merge(x)
                                 If x.TryGetValue(MMain.NT.SerialePC, Nothing) Then
                                     Percorso = x(MMain.NT.SerialePC).ToString()
                                 Else
@@ -135,11 +135,12 @@ Friend Class CDTesto
                         End If
                         If TypeOf _Parametri("PATH") Is JObject Then
                             Dim NOde As JObject = _Parametri("PATH")
+                            ' Every computer's entry is copied into ListaPercorsi so the getter
+                            ' writes them back when saving.
+                            ListaPercorsi.Merge(NOde)
                             If NOde.TryGetValue(MMain.NT.SerialePC, Nothing) Then
                                 Percorso = NOde(MMain.NT.SerialePC).ToString()
-                                ' This PC's entry is copied into ListaPercorsi so the getter
-                                ' writes it back when saving.
-                                ListaPercorsi.Add(MMain.NT.SerialePC, Percorso)
+                                ListaPercorsi(MMain.NT.SerialePC) = Percorso
                             Else
                                 Percorso = ""
                             End If
