@@ -123,7 +123,7 @@ Friend Class CDashBoard
                     AggiungiRiga(Griglia)
 
                     AggiungiPannello(Griglia, 0, 0, New Padding(Margine, Margine, Margine, MezzoMargine))
-                    AggiungiPannello(Griglia, 0, 1, New Padding(Margine, Margine, Margine, MezzoMargine))
+                    AggiungiPannello(Griglia, 0, 1, New Padding(Margine, MezzoMargine, Margine, Margine))
 
                 Case 3
                     AggiungiColonna(Griglia)
@@ -377,7 +377,7 @@ Friend Class CDashBoard
                     AggiungiRiga(Griglia3)
 
                     AggiungiPannello(Griglia3, 0, 0, New Padding(Margine, MezzoMargine, Margine, MezzoMargine))
-                    AggiungiPannello(Griglia3, 0, 1, New Padding(Margine, Margine, Margine, MezzoMargine))
+                    AggiungiPannello(Griglia3, 0, 1, New Padding(Margine, MezzoMargine, Margine, Margine))
 
                 ' Two panels side by side in the top three quarters (slots 0-1) and three across
                 ' the bottom quarter (slots 2-4).
@@ -878,7 +878,7 @@ Friend Class CDashBoard
     ''' Rebuilds the layout from the panels now shown and stores it under NomeUtente in USERS;
     ''' passing "*" sets the template for new users. Parametri is serialised before and after, and
     ''' so_forms is written only when SalvaInDataBase is True and the text has changed. Any
-    ''' exception is swallowed without a message.
+    ''' exception is shown as an error message.
     ''' </summary>
     Public Sub SalvaDashBoard(NomeUtente As String, SalvaInDataBase As Boolean)
         Try
@@ -959,7 +959,7 @@ Friend Class CDashBoard
             End If
 
         Catch ex As Exception
-
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
