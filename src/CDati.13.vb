@@ -78,9 +78,9 @@ Partial Class CDati
         Mesesp = Now
         Mesesp = Mesesp.AddMonths(-2)
         Dim primoDelMeseCorrente As New DateTime(Mesesp.Year, Mesesp.Month, 1, 0, 0, 0)
-        Dim ultimoDelMeseCorrente As New DateTime(Mesesp.Year, Mesesp.Month, 1, 23, 59, 57)
+        Dim ultimoDelMeseCorrente As New DateTime(Mesesp.Year, Mesesp.Month, 1, 23, 59, 59)
         retData.Add(primoDelMeseCorrente)
-        retData.Add(ultimoDelMeseCorrente.AddMonths(2).AddDays(-1))
+        retData.Add(ultimoDelMeseCorrente.AddMonths(1).AddDays(-1))
 
       Case TipoPeriodo.AnnoCorrente
         Dim primoDellAnnoCorrente As New DateTime(Now.Year, 1, 1, 0, 0, 0)
