@@ -21,7 +21,7 @@ Partial Friend Class CDati
             Dim r As DataRow()
             ' The in-memory TabellaTabelle is searched first. so_tables is queried only when it
             ' has no matching row, and that query also requires eli=0.
-            r = TabellaTabelle.Select("tablename='" & NomeTabella & "'")
+            r = TabellaTabelle.Select("tablename='" & Replace(NomeTabella, "'", "''") & "'")
 
             If r.Count > 0 Then
                 RigaTabella = r(0)
@@ -151,8 +151,9 @@ Partial Friend Class CDati
 
                         Catch EX As Exception
                         End Try
+                        If IsNothing(c2) Then Continue For
 
-                        If c2.Parametri.ContainsKey("def") AndAlso c2.Parametri("def").ToString <> "" Then
+                        If Not CTabella.Campi.ContainsKey(c("fieldname")) AndAlso c2.Parametri.ContainsKey("def") AndAlso c2.Parametri("def").ToString <> "" Then
                             'Campo con valore di DEFAULT
                             Select Case c2.TipoCampo
                                 Case TipoCampo.Data
@@ -424,7 +425,7 @@ Partial Friend Class CDati
             'operazione fatta con pocketsell v 1.0.3.9
             If c.TipoCampo = TipoCampo.Separatore Or c.TipoCampo = TipoCampo.Pulsante Then
                 'Se è un campo separatore,  attribuisce il colore di sfondo come colore bordo
-                c.Stile("CDS") = NT.ColoreBordoControllo
+                c.Stile("CDS") = NT.ColoreBordoControllo.ToArgb
             End If
         End If
 
