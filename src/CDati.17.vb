@@ -139,7 +139,7 @@ Partial Friend Class CDati
         If Dettaglio.TabellaDB.Parametri.ContainsKey("list_layout") Then
             Dim titolo As String = ""
             Dim p As JObject = Dettaglio.TabellaDB.Parametri("list_layout")
-            titolo = NT.TRD(p("title").ToString)
+            If p.TryGetValue("title", Nothing) Then titolo = NT.TRD(p("title").ToString)
             If titolo <> "" Then
                 Dim cond As List(Of String) = NT.EstraiListaCondizioni(titolo)
                 For Each c As String In cond
