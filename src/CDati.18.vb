@@ -275,7 +275,7 @@ Partial Friend Class CDati
                 If Not CreaTabella("so_categories", Sistema, errore, True) Then Return False
                 If Not SalvaCampo(New CCampo("categoryname", "so_categories", TipoCampo.Testo), Sistema, errore, True, True, True) Then Return False
                 If Not SalvaCampo(New CCampo("bitwiseindex", "so_categories", TipoCampo.NumeroInteroBIG), Sistema, errore, True, True, True) Then Return False
-                CreaCategorie(Sistema, errore)
+                If Not CreaCategorie(Sistema, errore) Then Return False
             End If
 
             'impostazioni
@@ -290,6 +290,7 @@ Partial Friend Class CDati
                 }), "'", "''")
 
                 Dim Sql = "INSERT INTO so_settings (gguid,tid,ut,[param],eli,arc,uta,exp,gguidp,ind,tap,dsp,dsc,dsq1,dsq2,utc,tidc) VALUES ('" & "10000000-0000-0000-0000-000000000001" & "'," & MMain.NT.NTID() & ",'" & MMain.NT.CONVAP(Sistema.NomeUtente) & "','" & param & "',0,0,'0','','',0,'','','',0,0,'admin'," & MMain.NT.NTID() & ")"
+                If Not Sistema.EseguiSQL(Sql, errore, "96SS") Then Return False
 
             End If
 
