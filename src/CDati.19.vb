@@ -90,8 +90,8 @@ Partial Friend Class CDati
                     sql &= "'',"
                     sql &= "0,"
                     sql &= "'" & NT.CONVAP(r0("username").ToString) & "',"
-                    sql &= ValoreNumericoParam(pp("is_admin")) & ","
-                    sql &= ValoreNumericoParam(pp("is_user")) & ","
+                    sql &= ValoreNumericoParam(If(pp.ContainsKey("is_admin"), pp("is_admin"), Nothing)) & ","
+                    sql &= ValoreNumericoParam(If(pp.ContainsKey("is_user"), pp("is_user"), Nothing)) & ","
                     sql &= "'" & NT.CONVAP(r0("param").ToString) & "',"
                     sql &= "'" & NT.CONVAP(r0("username").ToString) & "',"           'usermail
                     sql &= "-1,"
@@ -117,7 +117,7 @@ Partial Friend Class CDati
         Catch ex As Exception
             errore.CodiceErrore = "E019B"
             errore.MessaggioErrore = ex.Message
-            Return True
+            Return False
         End Try
 
     End Function
