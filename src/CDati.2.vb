@@ -149,7 +149,7 @@ Partial Friend Class CDati
                 ' update.
                 If Notifica("fielddate") <> "" Then
                     Dim NomeCampo As String = MMain.NT.NPAR(CStr(Notifica("fielddate")))
-                    If Tabella.ElencoCampi.ContainsKey(NomeCampo) And Not IsDBNull(Riga(NomeCampo)) Then
+                    If Tabella.ElencoCampi.ContainsKey(NomeCampo) AndAlso Not IsDBNull(Riga(NomeCampo)) Then
                         ' Ricavo la nuova data noticedate 
                         dateb = CDate(Riga(NomeCampo))
                         Dim CalcolaTempoDataNotice As DateTime = NT.CalcolaTempoPromemoria(CDate(Riga(NomeCampo)), CType(Notifica("notificationtype"), CNotifica.TipiPromemoria))
@@ -289,7 +289,7 @@ Partial Friend Class CDati
                 If Notifica("fielddate") <> "" Then
                     Dim NomeCampo As String = NT.NPAR(CStr(Notifica("fielddate")))
                     ' A missing field or a DBNull value leaves both dates as stored.
-                    If Dettaglio.ElencoCampi.ContainsKey(NomeCampo) And Not IsDBNull(Dettaglio.ElencoCampi(NomeCampo)(False)) Then
+                    If Dettaglio.ElencoCampi.ContainsKey(NomeCampo) AndAlso Not IsDBNull(Dettaglio.ElencoCampi(NomeCampo)(False)) Then
                         ' Ricavo la nuova data noticedate 
                         dateb = CDate(Dettaglio.ElencoCampi(NomeCampo)(False))
                         Dim CalcolaTempoDataNotice As DateTime = NT.CalcolaTempoPromemoria(CDate(Dettaglio.ElencoCampi(NomeCampo)(False)), CType(Notifica("notificationtype"), CNotifica.TipiPromemoria))
