@@ -61,7 +61,7 @@ Partial Class CDati
 						ccc.PreControllo()
 						Dim Riga As DataRow = vis.GetDataRow(vis.FocusedRowHandle)
 						ccc.RigaAttuale = Riga
-						If Not IsNothing(Riga) Then
+						If Not IsNothing(Riga) AndAlso Not IsDBNull(Riga.Item("gguid_" + vis.FocusedColumn.FieldName)) Then
 							guid = CStr(Riga.Item("gguid_" + vis.FocusedColumn.FieldName))
 						End If
 					End If
@@ -78,10 +78,12 @@ Partial Class CDati
 					Dettaglio.TabellaDB = TabellaDB
 					Dettaglio.GGUID = guid
 					FORMD.ShowDialog()
+					Dim GuidDettaglio As String = Dettaglio.GGUID
+					FORMD.Dispose()
 					ccc.AggiornaSottoTabella(True)
 					' After the dialog the list is reloaded and the row with the record's gguid is
 					' reselected, so the ABBI mappings are applied again with the saved values.
-					Dim selez() As DataRow = CType(ccc.Griglia.DataSource, DataTable).Select("gguid='" + Dettaglio.GGUID + "'")
+					Dim selez() As DataRow = CType(ccc.Griglia.DataSource, DataTable).Select("gguid='" + GuidDettaglio + "'")
 					If selez.Count > 0 Then
 						ccc.CampiFatti.Clear()
 						ccc.SelezionataRiga(selez(0), CType(ccc.Campo.Parametri("ABBI"), JArray), CType(ccc.Griglia.DataSource, DataTable), True, True)
@@ -126,7 +128,7 @@ Partial Class CDati
 										Dim campottab As String = NT.NPAR(abbinea.Item("TO").ToString)
 										' If several mappings name the same target, the first one
 										' wins and later ones are ignored.
-										If Not NuovoValore.ContainsKey(campottab) Then
+										If Not NuovoValore.ContainsKey(campottab) AndAlso Sottotabella.Dettaglio.ElencoCampi.ContainsKey(campoftab) Then
 											NuovoValore.Add(campottab, Sottotabella.Dettaglio.ElencoCampi(campoftab)(False))
 										End If
 									End If
@@ -160,7 +162,7 @@ Partial Class CDati
 									If abbinea.Item("FROM").ToString <> "" And abbinea.Item("TO").ToString <> "" Then
 										Dim campoftab As String = NT.NPAR(abbinea.Item("FROM").ToString)
 										Dim campottab As String = NT.NPAR(abbinea.Item("TO").ToString)
-										If Not NuovoValore.ContainsKey(campottab) Then
+										If Not NuovoValore.ContainsKey(campottab) AndAlso ControlloInRiga.Dettaglio.ElencoCampi.ContainsKey(campoftab) Then
 											NuovoValore.Add(campottab, ControlloInRiga.Dettaglio.ElencoCampi(campoftab)(False))
 										End If
 									End If
@@ -201,7 +203,7 @@ Partial Class CDati
 								If abbinea.Item("FROM").ToString <> "" And abbinea.Item("TO").ToString <> "" Then
 									Dim campoftab As String = NT.NPAR(abbinea.Item("FROM").ToString)
 									Dim campottab As String = NT.NPAR(abbinea.Item("TO").ToString)
-									If Not NuovoValore.ContainsKey(campottab) Then
+									If Not NuovoValore.ContainsKey(campottab) AndAlso Riga.Table.Columns.Contains(campoftab) Then
 										NuovoValore.Add(campottab, Riga(campoftab))
 									End If
 								End If
@@ -231,11 +233,13 @@ Partial Class CDati
 					Next
 
 					FORMD.ShowDialog()
+					Dim GuidDettaglio As String = Dettaglio.GGUID
+					FORMD.Dispose()
 					' An empty GGUID after the dialog closes ends here, with no refresh or
 					' reselect.
-					If Dettaglio.GGUID = "" Then Exit Sub
+					If GuidDettaglio = "" Then Exit Sub
 					ccc.AggiornaSottoTabella(True)
-					Dim selez() As DataRow = CType(ccc.Griglia.DataSource, DataTable).Select("gguid='" + Dettaglio.GGUID + "'")
+					Dim selez() As DataRow = CType(ccc.Griglia.DataSource, DataTable).Select("gguid='" + GuidDettaglio + "'")
 					If selez.Count > 0 Then
 						ccc.CampiFatti.Clear()
 						ccc.SelezionataRiga(selez(0), CType(ccc.Campo.Parametri("ABBI"), JArray), CType(ccc.Griglia.DataSource, DataTable), True, True)
