@@ -155,7 +155,8 @@ Partial Class CDati
 
                     If TrovatoBox = False Then
                         Dim itemImage As RepositoryItemPictureEdit = New RepositoryItemPictureEdit()
-                        itemImage.Tag = "###immagine##"
+                        itemImage.Tag = "##immagine##"
+                        Griglia.RepositoryItems.Add(itemImage)
                         itemImage.ShowMenu = False
                         ' Zoom scales the picture to fit the row keeping its proportions. ShowMenu
                         ' False hides the editor's context menu.
@@ -179,7 +180,8 @@ Partial Class CDati
 
                     If TrovatoBox = False Then
                         Dim itemImage As RepositoryItemPictureEdit = New RepositoryItemPictureEdit()
-                        itemImage.Tag = "###firma##"
+                        itemImage.Tag = "##firma##"
+                        Griglia.RepositoryItems.Add(itemImage)
                         itemImage.ShowMenu = False
                         itemImage.SizeMode = DevExpress.XtraEditors.Controls.PictureSizeMode.Zoom
                         RigaCampo.Properties.RowEdit = itemImage
@@ -201,11 +203,10 @@ Partial Class CDati
 
                     If TrovatoBox = False Then
                         Dim itemButton As RepositoryItemHyperLinkEdit = New RepositoryItemHyperLinkEdit()
-                        itemButton.Tag = "###pulsante##"
+                        itemButton.Tag = "##pulsante##"
                         itemButton.AllowMouseWheel = False
                         AddHandler itemButton.EditValueChanged, AddressOf Dettaglio.CambioValoreRepository
                         Griglia.RepositoryItems.Add(itemButton)
-                        RigaCampo.Properties.Value = NT.TR("EXECUTE")
                         ' Focused colours copy the normal ones so the button row does not change
                         ' look when it takes focus.
                         itemButton.AppearanceFocused.BackColor = itemButton.Appearance.BackColor
@@ -213,6 +214,7 @@ Partial Class CDati
                         AddHandler itemButton.Click, AddressOf BottoneSceltaPulsante
                         RigaCampo.Properties.RowEdit = itemButton
                     End If
+                    RigaCampo.Properties.Value = NT.TR("EXECUTE")
                 ' Both integer kinds share one spin editor with IsFloatValue False, so no decimal
                 ' places are accepted.
                 Case TipoCampo.NumeroIntero, TipoCampo.NumeroInteroBIG
@@ -231,7 +233,7 @@ Partial Class CDati
 
                     If TrovatoBox = False Then
                         Dim itemText As RepositoryItemSpinEdit = New RepositoryItemSpinEdit
-                        itemText.Tag = "###numerointero##"
+                        itemText.Tag = "##numerointero##"
                         itemText.IsFloatValue = False
                         itemText.AllowMouseWheel = False
                         AddHandler itemText.EditValueChanged, AddressOf Dettaglio.CambioValoreRepository
@@ -386,6 +388,9 @@ Partial Class CDati
                             Dim itemText As RepositoryItemCheckedComboBoxEdit = CType(Box1, RepositoryItemCheckedComboBoxEdit)
                             If itemText.Tag = nomelistino Then
                                 RigaCampo.Properties.RowEdit = itemText
+                                For Each v As DevExpress.XtraEditors.Controls.CheckedListBoxItem In itemText.Items
+                                    CType(Campo.Controllo, CRigaVerticale).listavalori.Add(New CValoriElenco With {.Valore = v.Value.ToString, .Descrizione = NT.TRD(v.Value.ToString)})
+                                Next
                                 TrovatoBox = True
                                 Exit For
                             End If
@@ -510,11 +515,10 @@ Partial Class CDati
 
                 Case TipoCampo.Data
 
-                    Dim formato As String = "data"
+                    Dim formato As String = "d"
 
                     ' Mapping: data/date becomes "d", ora/time becomes "t", dataora becomes "g",
-                    ' and any other dtype becomes "t". Without a dtype key the string "data" stays
-                    ' as it is.
+                    ' and any other dtype becomes "t". Without a dtype key the format is "d".
                     If Campo.Stile.ContainsKey("dtype") Then
                         formato = Campo.Stile("dtype")
                         Select Case formato
@@ -940,8 +944,7 @@ Partial Class CDati
                                 ' The 16x16 square is filled from (1,1), so its top and left edge
                                 ' pixels stay unpainted.
                                 Dim bmp = New Bitmap(16, 16)
-                                Dim g = Graphics.FromImage(bmp)
-                                Using asb = New SolidBrush(coloreCorrente)
+                                Using g = Graphics.FromImage(bmp), asb = New SolidBrush(coloreCorrente)
                                     g.FillRectangle(asb, 1, 1, 16, 16)
                                 End Using
                                 FM.ElencoImmagini.AddImage(bmp, chiave)
@@ -1064,8 +1067,7 @@ Partial Class CDati
 
                                 If x = -1 Then
                                     Dim bmp = New Bitmap(16, 16)
-                                    Dim g = Graphics.FromImage(bmp)
-                                    Using asb = New SolidBrush(coloreCorrente)
+                                    Using g = Graphics.FromImage(bmp), asb = New SolidBrush(coloreCorrente)
                                         g.FillRectangle(asb, 1, 1, 16, 16)
                                     End Using
                                     FM.ElencoImmagini.AddImage(bmp, chiave)
