@@ -75,11 +75,11 @@ Partial Friend Class CDati
             Dim ElencoTabelle As New Dictionary(Of String, CTabellaDB)
             For Each r As DataRow In Dt.Rows
                 If r("fieldtype") = 15 Then
-                    If Not ElencoTabelle.ContainsKey(r("tablename")) Then
+                    If Not ElencoTabelle.ContainsKey(LCase(r("tablename"))) Then
                         ElencoTabelle.Add(LCase(r("tablename")), CreaCTabellaDB(NT.Sistema, r("tablename")))
                     End If
                     ' Only tables for which NT.NPER of Visualizzabile is true are checked.
-                    If NT.NPER(ElencoTabelle(r("tablename")).Visualizzabile) Then
+                    If NT.NPER(ElencoTabelle(LCase(r("tablename"))).Visualizzabile) Then
                         Dim cam1 As CCampo = CreaCCampo(r)
                         Dim Cam2 As CCampo = Nothing
                         If cam1.Parametri.ContainsKey("cmpdata") AndAlso cam1.Parametri("cmpdata").ToString <> "" Then
@@ -149,7 +149,16 @@ Partial Friend Class CDati
                 Dim cam1 As CCampo = c(0)
 
                 'Cerco i record doppi
-                Dt = Sistema.Tabella("SELECT gguid,gguidp,eli," & cam1.NomeCampo & " FROM " & cam1.NomeTabella & " WHERE " & cam1.NomeCampo & "='" & Replace(c(3).ToString, "'", "''") & "' and eli=0")
+                Dim FiltroAnno As String = ""
+                If Not IsNothing(c(1)) Then
+                    Dim cam2 As CCampo = c(1)
+                    If IsDBNull(c(4)) Then
+                        FiltroAnno = " and " & cam2.NomeCampo & " IS NULL"
+                    Else
+                        FiltroAnno = " and Year(" & cam2.NomeCampo & ")=" & CInt(c(4)).ToString
+                    End If
+                End If
+                Dt = Sistema.Tabella("SELECT gguid,gguidp,eli," & cam1.NomeCampo & " FROM " & cam1.NomeTabella & " WHERE " & cam1.NomeCampo & "='" & Replace(c(3).ToString, "'", "''") & "' and eli=0" & FiltroAnno)
                 If Dt.Rows.Count > 0 Then
                     Dim ACodice As New CAvvisoProgramma
                     ACodice.Tipo = CAvvisoProgramma.TipoNodifica.ContatoriDoppi
@@ -181,7 +190,7 @@ Partial Friend Class CDati
                                 End If
 
                             Else
-                                If Not ElencoTabelle.ContainsKey(cam1.NomeTabella) Then
+                                If Not ElencoTabelle.ContainsKey(LCase(cam1.NomeTabella)) Then
                                     ElencoTabelle.Add(LCase(cam1.NomeTabella), CreaCTabellaDB(Sistema, cam1.NomeTabella))
                                 End If
                                 Dim p As New Dictionary(Of String, Object)
@@ -222,11 +231,13 @@ Partial Friend Class CDati
                 If Dettaglio.ElencoCampi(k)(NT.Dett) <> "" Then
                     Dim dt As DataTable = Sistema.Tabella("SELECT gguid," & "[" & k & "]" & " FROM " & Dettaglio.NomeTabella & " WHERE eli=0 AND [" & k & "]='" & NT.CONVAP(Dettaglio.ElencoCampi(k)(NT.Dett)) & "'")
                     If dt.Rows.Count > 0 Then
-                        ' Only the first returned row is compared with the record's own gguid.
-                        If dt.Rows(0)("gguid") <> Dettaglio.ElencoCampi("gguid")(NT.Dett) Then
-                            errore.MessaggioErrore = NT.TR("FINDDOUBLEVALUE!") & "(" & NT.TRD(Dettaglio.ElencoCampi(k).EtichettaCampo) & " = " & Dettaglio.ElencoCampi(k)(NT.Dett) & ")"
-                            Return False
-                        End If
+                        ' Each returned row is compared with the record's own gguid.
+                        For Each dr As DataRow In dt.Rows
+                            If dr("gguid") <> Dettaglio.ElencoCampi("gguid")(NT.Dett) Then
+                                errore.MessaggioErrore = NT.TR("FINDDOUBLEVALUE!") & "(" & NT.TRD(Dettaglio.ElencoCampi(k).EtichettaCampo) & " = " & Dettaglio.ElencoCampi(k)(NT.Dett) & ")"
+                                Return False
+                            End If
+                        Next
                     End If
                 End If
             Next
@@ -253,7 +264,7 @@ Partial Friend Class CDati
                                                   ByVal CampoData As CCampoControllo
                                                   ) As Boolean
 
-        ' Any exception is swallowed and the function then returns True.
+        ' Any exception sets MMain.Errore and the function then returns False.
         Try
 
 
@@ -303,6 +314,8 @@ Partial Friend Class CDati
 
 
         Catch ex As Exception
+            MMain.Errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
 
@@ -401,19 +414,19 @@ Partial Friend Class CDati
                     If PrimoCampo <> "" And PrimoValore <> "" Then
                         Dim vv() As String = Split(PrimoCampo, ",")
                         For p As Integer = 0 To vv.Count - 1
-                            ' The comparison is exact, so a column written with surrounding spaces
-                            ' or brackets is not recognised as gguid.
-                            If LCase(vv(p)) = "gguid" Then
+                            ' Surrounding spaces are ignored, but a column written with brackets
+                            ' is not recognised as gguid.
+                            If LCase(Trim(vv(p))) = "gguid" Then
                                 posgguid = p
                                 Exit For
                             End If
                         Next
                         If posgguid <> -1 Then
                             'Vedo il valore in posgguid
-                            vv = Split(PrimoValore, ",")
-                            ' Values are split on commas, so a position lines up with its column
-                            ' only when no value contains a comma.
-                            GGUID = Replace(vv(posgguid), "'", "")
+                            vv = DividiValori(PrimoValore)
+                            ' Values are split on commas outside quotes, so a comma inside a
+                            ' quoted value does not shift the positions.
+                            GGUID = Trim(Replace(vv(posgguid), "'", ""))
                         End If
                     End If
 
@@ -516,5 +529,24 @@ Partial Friend Class CDati
 
         End Try
     End Sub
+
+    Private Function DividiValori(ByVal Testo As String) As String()
+        Dim Parti As New List(Of String)
+        Dim Corrente As String = ""
+        Dim InApici As Boolean = False
+        For Each ch As Char In Testo
+            If ch = "'"c Then
+                InApici = Not InApici
+            End If
+            If ch = ","c And Not InApici Then
+                Parti.Add(Corrente)
+                Corrente = ""
+            Else
+                Corrente &= ch
+            End If
+        Next
+        Parti.Add(Corrente)
+        Return Parti.ToArray()
+    End Function
 
 End Class
