@@ -34,7 +34,7 @@ Partial Class CDati
             If Tabella.Columns.Contains("gguid") Then
 
                 For Each DR As DataRow In Tabella.Rows
-                    SalvainSyncBOX(Sistema, NomeTabella, CStr(DR("gguid")), Tipo)
+                    SalvainSyncBOX(Sistema, NomeTabella, DR("gguid").ToString(), Tipo)
                 Next
 
             End If
@@ -139,7 +139,7 @@ Partial Class CDati
                         ' same DataRow can therefore appear several times in a list.
                         Righemassime.Add(Movimento.Riga)
                     End If
-                    If QtaTMP + Qta < 0 Then
+                    If QtaControllo + QtaTMP < 0 Then
                         Righeminime.Add(Movimento.Riga)
                     End If
                 End If
