@@ -680,7 +680,7 @@ Partial Class CDati
                                     End If
                                 Case CooperazioneCondizioni.NotBetween
                                     If Dettaglio.ElencoCampi(MMain.NT.NPAR(c("C").ToString))(False) > CDbl(MMain.NT.CONVI(CDbl(c("V1").ToString))) _
-                                    Or Dettaglio.ElencoCampi(MMain.NT.NPAR(c("C").ToString))(False) < CDbl(MMain.NT.CONVI(CDbl(c("V2").ToString))) Then
+                                    And Dettaglio.ElencoCampi(MMain.NT.NPAR(c("C").ToString))(False) < CDbl(MMain.NT.CONVI(CDbl(c("V2").ToString))) Then
                                         evaso = False
                                         Exit For
                                     End If
