@@ -205,6 +205,7 @@ Partial Friend Class CDati
 
             errore.CodiceErrore = "E001"
             errore.MessaggioErrore = ex.Message
+            Return False
 
         End Try
 
