@@ -103,7 +103,8 @@ Partial Class CDati
                 End If
             End If
         Catch ex As Exception
-
+            errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         ' This is also reached when no row was found.
