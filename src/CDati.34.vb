@@ -63,7 +63,17 @@ Partial Friend Class CDati
             ' The next value is the stored one plus one. Unless SalvaValore is set the table is
             ' left unchanged, so repeated calls return the same value.
             ValoreNumerico = CSng(TmpTable.Rows(0).Item("countervalue") + 1)
-            If SalvaValore Then Sistema.EseguiSQL("UPDATE so_counters SET countervalue=" & ValoreNumerico & " WHERE gguid='" & Replace(GGUIDContatore, "'", "''") & "'", Errore, "ICOUN", False)
+            If SalvaValore Then
+                ' The value is stored only while it is still the one read; a call that finds it
+                ' changed by another user reads the counter again, so no number is issued twice.
+                Using Comando As New OleDb.OleDbCommand("UPDATE so_counters SET countervalue=@v WHERE gguid=@g AND countervalue=@p", Sistema.CN)
+                    Comando.Parameters.AddWithValue("@v", ValoreNumerico)
+                    Comando.Parameters.AddWithValue("@g", GGUIDContatore)
+                    Comando.Parameters.AddWithValue("@p", TmpTable.Rows(0).Item("countervalue"))
+                    If Comando.ExecuteNonQuery() = 0 Then Return ValoreNuovoContatore(Sistema, GGUIDContatore, ValoreNumerico, True)
+                End Using
+                DASINCRONIZZARE = True
+            End If
             If TmpTable.Rows(0).Item("countermask") = "" And TmpTable.Rows(0).Item("countermask") <> "*" Then
                 ValoreNuovoContatore = ValoreNumerico.ToString
             Else
