@@ -273,11 +273,14 @@ Partial Class CDati
 
           If TEMPFile.Tipo = CDati.CTEMPFile.TipoFile.Immagine Then
             If Not IsNothing(TEMPFile.Thumb) Then
-              Dim ms As New IO.MemoryStream
               Dim ImmRidotta As Image = MMain.NT.ScalaImmagine(TEMPFile.Thumb, Sistema.DimensioneThumb, Sistema.DimensioneThumb, False)
-              If Not Sistema.SalvaFile("UPDATE " & Dettaglio.NomeTabella & " SET thumb_" & TEMPFile.NomeCampo & "=@f WHERE gguid='" & MMain.NT.CONVAP(Dettaglio.ElencoCampi("gguid")(False)) & "'", CTEMPFile.TipoFile.Immagine, ImmRidotta, Dettaglio.ElencoCampi("gguid")(False), True, errore) Then
-                Return False
-              End If
+              Try
+                If Not Sistema.SalvaFile("UPDATE " & Dettaglio.NomeTabella & " SET thumb_" & TEMPFile.NomeCampo & "=@f WHERE gguid='" & MMain.NT.CONVAP(Dettaglio.ElencoCampi("gguid")(False)) & "'", CTEMPFile.TipoFile.Immagine, ImmRidotta, Dettaglio.ElencoCampi("gguid")(False), True, errore) Then
+                  Return False
+                End If
+              Finally
+                If ImmRidotta IsNot Nothing AndAlso ImmRidotta IsNot TEMPFile.Thumb Then ImmRidotta.Dispose()
+              End Try
             End If
           End If
 
