@@ -52,6 +52,7 @@ Partial Friend Class CDati
         Catch ex As Exception
             errore.CodiceErrore = "E255"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         Return True
@@ -260,6 +261,7 @@ Partial Friend Class CDati
                                     myguP = CType(mydsp("GU"), JArray)
                                     If IsNothing(myguP) Then
                                         myguP = New JArray
+                                        mydsp("GU") = myguP
                                     End If
                                 End If
                                 'cerco se il cliente e' presente
@@ -286,13 +288,13 @@ Partial Friend Class CDati
                                     dsq1 += CSng(myrigap("Q1"))
                                     dsq2 += CSng(myrigap("Q2"))
                                 Next
-                                If dsq1 > R(campocalcolo) Then
-                                    dsq1 = CSng(R(campocalcolo))
+                                If dsq1 > T.Rows(0).Item(campocalcolo) Then
+                                    dsq1 = CSng(T.Rows(0).Item(campocalcolo))
                                 End If
-                                If dsq2 > R(campocalcolo) Then
-                                    dsq2 = CSng(R(campocalcolo))
+                                If dsq2 > T.Rows(0).Item(campocalcolo) Then
+                                    dsq2 = CSng(T.Rows(0).Item(campocalcolo))
                                 End If
-                                If R(campocalcolo) = 0 Then
+                                If T.Rows(0).Item(campocalcolo) = 0 Then
                                     dsq1 = 1
                                     dsq2 = 1
                                 End If
