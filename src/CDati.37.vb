@@ -74,7 +74,7 @@ Partial Class CDati
                 ' shown with it-IT rules.
                 If Parametri.ContainsKey("CU1") = True Then CU = Parametri("CU1")
                 If FormattaValore = True Then
-                    Return CSng(ValoreCampo).ToString(ND, New CultureInfo(CU))
+                    Return CDbl(ValoreCampo).ToString(ND, New CultureInfo(CU))
                 Else
                     ' Same unformatted path as Percentuale. The "c" prefix is stripped the same
                     ' way, so the culture in CU plays no part here.
@@ -124,14 +124,14 @@ Partial Class CDati
                         Case "data", "date"
                             Return Data.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture)
                         Case "ora", "time"
-                            Return Data.ToString("hh:mm:ss", CultureInfo.InvariantCulture)
+                            Return Data.ToString("HH:mm:ss", CultureInfo.InvariantCulture)
                         Case "dataora"
-                            Return Data.ToString("dd/MM/yyyy hh:mm:ss", CultureInfo.InvariantCulture)
+                            Return Data.ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
                         Case Else
-                            Return Data.ToString("dd/MM/yyyy hh:mm:ss", CultureInfo.InvariantCulture)
+                            Return Data.ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
                     End Select
                 Else
-                    Return Data.ToString("dd/MM/yyyy hh:mm:ss", CultureInfo.InvariantCulture)
+                    Return Data.ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
                 End If
 
             ' Types not listed here return the empty string set at the start.
