@@ -53,8 +53,10 @@ Partial Class CDati
           ' count as Numerico without its values being converted, or the reverse.
           Case CDati.TipoCampo.NumeroInteroBIG, CDati.TipoCampo.Percentuale, CDati.TipoCampo.Check, CDati.TipoCampo.Colore, CDati.TipoCampo.NumeroIntero, CDati.TipoCampo.NumeroVirgola, CDati.TipoCampo.Valuta
             ' Val reads only a leading number, uses "." as the decimal separator whatever the
-            ' culture, and returns a Double. For example "12,5" becomes 12, "3.7kg" becomes 3.7
+            ' culture, and returns a Double. Text has the local decimal separator turned into "."
+            ' first, so "12,5" becomes 12.5 where the comma is local, "3.7kg" becomes 3.7
             ' and "abc" becomes 0.
+            If TypeOf value Is String Then value = CStr(value).Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
             value = Microsoft.VisualBasic.Val(value)
         End Select
         Me._ValoreCampo = value
