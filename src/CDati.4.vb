@@ -83,10 +83,10 @@ Friend Partial Class CDati
                     Next rTable
                 End If
 
-                ' Runs whenever the name is at least as long as the suffix, using the same trimmed
-                ' name. It does not depend on the suffix match above. TableForms is reused here,
+                ' Runs only for a rows table, using the same trimmed name and the same suffix
+                ' match as above. TableForms is reused here,
                 ' so it is not queried again.
-                If NomeTabella1 <> "" Then
+                If UCase(MMain.NT.SuffissoRighe) = SuffissoTabella And NomeTabella1 <> "" Then
                     For Each rForms2 As DataRow In TableForms.Rows
                         If UCase(rForms2("tablename")) = UCase(NomeTabella1) Then
                             Dim dForms = MMain.NT.ConvertiInDizionario(rForms2("param"))
