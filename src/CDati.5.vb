@@ -50,6 +50,7 @@ Partial Class CDati
                                            MMain.NT.CONVAP(Operazione("gguid")) & "'", errore, "7", False) Then
                             Return False
                         End If
+                        Call MMain.DB.SalvainSyncBOX(Sistema, "so_forms", Operazione("gguid"), 0)
                     End If
 
                 Case 1
@@ -476,8 +477,9 @@ Partial Class CDati
                                 End While
                             End If
                         End If
-                        ' This write sits outside the param Nothing check, so it runs whenever the
-                        ' row exists.
+                        ' This write sits outside the param Nothing check, and is skipped when
+                        ' param could not be read.
+                        If IsNothing(param) Then Exit Select
                         If Not Sistema.EseguiSQL("UPDATE so_tables SET tid=" + MMain.NT.NTID().ToString + ",param='" +
                                        MMain.NT.CONVAP(JsonConvert.SerializeObject(param)) + "' WHERE gguid='" &
                                        MMain.NT.CONVAP(Operazione("gguid")) & "'", errore, "21", False) Then
