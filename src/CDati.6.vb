@@ -38,7 +38,7 @@ Partial Class CDati
                 If NT.CBOX(NT.TR("DELETEFIELDDEF"), FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.No Then Return False
             Else
 
-                Dim FSceltaSuTabella As New FSceltaSuTabella
+                Using FSceltaSuTabella As New FSceltaSuTabella
 
                 FSceltaSuTabella.TableLayoutPanel2.ColumnStyles.Item(3).Width = 135
                 FSceltaSuTabella.Width = 600
@@ -73,12 +73,12 @@ Partial Class CDati
 
                 Dim ColG As DevExpress.XtraGrid.Columns.GridColumn
                 ColG = AggiungiColonnaGriglia(NT.Sistema, FSceltaSuTabella.CTabella1.VistaGriglia, FSceltaSuTabella.CTabella1, New CCampo("gruppo", NT.TR("GROUP"), TipoCampo.Testo), False, errore, False)
-                ColG.OptionsColumn.FixedWidth = True
-                ColG.Width = 150
-
                 If IsNothing(ColG) Then
                     Return False
                 End If
+                ColG.OptionsColumn.FixedWidth = True
+                ColG.Width = 150
+
                 If IsNothing(AggiungiColonnaGriglia(NT.Sistema, FSceltaSuTabella.CTabella1.VistaGriglia, FSceltaSuTabella.CTabella1, New CCampo("descrizione", NT.TR("DESCRIPTION"), TipoCampo.Testo), False, errore, False)) Then
                     Return False
                 End If
@@ -102,6 +102,7 @@ Partial Class CDati
 
 
                 If FSceltaSuTabella.ChiusoConX = True Then Return False
+                End Using
 
             End If
             Dim tabella As String = Riga("tablename")
@@ -150,7 +151,7 @@ Partial Class CDati
                 If NT.CBOX(NT.TR("DELETECOMPTABLE"), FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Critico, "OK") = FMessaggio.TipoMessaggio.No Then Return False
             Else
 
-                Dim FSceltaSuTabella As New FSceltaSuTabella
+                Using FSceltaSuTabella As New FSceltaSuTabella
 
                 FSceltaSuTabella.TableLayoutPanel2.ColumnStyles.Item(3).Width = 135
                 FSceltaSuTabella.Width = 600
@@ -183,11 +184,11 @@ Partial Class CDati
 
                 Dim ColG As DevExpress.XtraGrid.Columns.GridColumn
                 ColG = AggiungiColonnaGriglia(NT.Sistema, FSceltaSuTabella.CTabella1.VistaGriglia, FSceltaSuTabella.CTabella1, New CCampo("gruppo", NT.TR("GROUP"), TipoCampo.Testo), False, errore, False)
-                ColG.OptionsColumn.FixedWidth = True
-                ColG.Width = 150
                 If IsNothing(ColG) Then
                     Return False
                 End If
+                ColG.OptionsColumn.FixedWidth = True
+                ColG.Width = 150
                 If IsNothing(AggiungiColonnaGriglia(NT.Sistema, FSceltaSuTabella.CTabella1.VistaGriglia, FSceltaSuTabella.CTabella1, New CCampo("descrizione", NT.TR("DESCRIPTION"), TipoCampo.Testo), False, errore, False)) Then
                     Return False
                 End If
@@ -235,6 +236,7 @@ Partial Class CDati
 
 
                 If FSceltaSuTabella.ChiusoConX = True Then Return False
+                End Using
 
 
             End If
@@ -268,7 +270,7 @@ Partial Class CDati
 
             ' The package is labelled with the translated DELETETABLE2 text followed by the table
             ' name in parentheses.
-            NT.SalvaPacchettoRewind(NT.Sistema, pacchetto, NT.TR("DELETETABLE2") + " (" & tablename & ")", errore)
+            If NT.SalvaPacchettoRewind(NT.Sistema, pacchetto, NT.TR("DELETETABLE2") + " (" & tablename & ")", errore) = False Then Return False
 
             If DB.EliminaTabella(NT.Sistema, tablename, ToDo, errore) = False Then
                 Return (False)
