@@ -63,7 +63,7 @@ Partial Class CDati
 
                 If tabforms("tablename") = NomeTabella And Not IsNothing(dizparam) Then
 
-                    If InStr(UCase(tabforms("param")), "[" & UCase(NomeCampo)) > 0 Then
+                    If InStr(UCase(tabforms("param")), "[" & UCase(NomeCampo) & "]") > 0 Then
                         If Not Estrai Then
                             errore.MessaggioErrore = MMain.NT.TR("NODELETEFIELD1") & tabforms("formlabel")
                             Return Nothing
@@ -111,7 +111,7 @@ Partial Class CDati
                             ' for its text.
                             If UCase(MMain.NT.NPAR(expr.Item("key").ToString)) = UCase(NomeCampo) Then
                                 If Not Estrai Then
-                                    errore.MessaggioErrore = MMain.NT.TR("NODELETEFIELD2") & NomeTabella
+                                    errore.MessaggioErrore = Replace(MMain.NT.TR("NODELETEFIELD2") & NomeTabella, "*C*", NomeCampo)
                                     Return Nothing
                                 Else
                                     Dim DizOperazione As New Dictionary(Of String, Object)
@@ -487,6 +487,7 @@ Partial Class CDati
                                     Next
 
                                     'innanzitutto cerco nella sezione PILA qualcosa che torna
+                                    If Not IsNothing(item("DAT")("ABBIV")) Then
                                     For Each abbinamento As Newtonsoft.Json.Linq.JObject In item("DAT")("ABBIV")
                                         If UCase(MMain.NT.NPAR(abbinamento("TO").ToString)) = UCase(NomeCampo) Then
                                             If Not Estrai Then
@@ -504,6 +505,7 @@ Partial Class CDati
                                             End If
                                         End If
                                     Next
+                                    End If
 
                                 End If
 
