@@ -153,11 +153,13 @@ Partial Class CDati
 
                     End If
 
-                    Dim Comando As New OleDbCommand(SQL, Sistema.CN)
+                    Using Comando As New OleDbCommand(SQL, Sistema.CN)
 
                     Dim buffimage() As Byte
 
                     buffimage = NT.BufferImmagine(immagine)
+
+                    If immagine IsNot Nothing AndAlso immagine IsNot imm Then immagine.Dispose()
 
                     Dim Dati As New OleDbParameter("@immagine", SqlDbType.Image)
 
@@ -166,6 +168,8 @@ Partial Class CDati
                     Comando.Parameters.Add(Dati)
 
                     Comando.ExecuteNonQuery()
+
+                    End Using
 
                     If PercorsoSalvataggio <> "" Then
 
