@@ -469,13 +469,14 @@ Partial Friend Class CDati
                             If posImmagine = -1 Then
 
                                 Dim img As New Bitmap(16, 16)
-                                Dim grafico As Graphics = Graphics.FromImage(img)
+                                Using grafico As Graphics = Graphics.FromImage(img)
 
                                 Using myBrush As New SolidBrush(col)
                                     ' The rectangle starts at (1,1) with size 16 and is clipped to
                                     ' the 16x16 bitmap. It paints pixels 1 to 15, leaving the top
                                     ' row and left column transparent.
                                     grafico.FillRectangle(myBrush, 1, 1, 16, 16)
+                                End Using
                                 End Using
 
                                 FM.ElencoImmagini.AddImage(img, ChiaveImmagine)
@@ -888,10 +889,11 @@ Partial Friend Class CDati
                                 If posImmagine = -1 Then
 
                                     Dim img As New Bitmap(16, 16)
-                                    Dim grafico As Graphics = Graphics.FromImage(img)
+                                    Using grafico As Graphics = Graphics.FromImage(img)
 
                                     Using myBrush As New SolidBrush(col)
                                         grafico.FillRectangle(myBrush, 1, 1, 16, 16)
+                                    End Using
                                     End Using
 
                                     FM.ElencoImmagini.AddImage(img, ChiaveImmagine)
@@ -2008,6 +2010,7 @@ Partial Friend Class CDati
 
                     Dim REditBox As New RepositoryItemCalcEdit
                     REditBox.Tag = "##" & masc & "##"
+                    REditBox.AllowMouseWheel = False
                     REditBox.Mask.MaskType = MaskType.Numeric
                     REditBox.Mask.EditMask = masc
                     ' The edit mask also drives the displayed text, so no column DisplayFormat is
@@ -2052,6 +2055,7 @@ Partial Friend Class CDati
 
                     Dim REditBox As New RepositoryItemCalcEdit
                     REditBox.Tag = "##" & masc & "##"
+                    REditBox.AllowMouseWheel = False
                     REditBox.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
                     REditBox.Mask.EditMask = masc
                     REditBox.Mask.UseMaskAsDisplayFormat = True
@@ -2104,6 +2108,7 @@ Partial Friend Class CDati
 
                         Dim REditBox As New RepositoryItemCalcEdit
                         REditBox.Tag = "##" & masc & "##"
+                        REditBox.AllowMouseWheel = False
                         REditBox.Precision = nd
 
                         VistaGriglia.GridControl.RepositoryItems.Add(REditBox)
