@@ -424,6 +424,7 @@ Partial Friend Class CDiagrammiTabelle
                 Case 4
                     ' This needs a table opened from the menu; TabellaAttuale stays Nothing until
                     ' then.
+                    If IsNothing(TabellaAttuale) Then Return
                     Dim NomeDup As String = NT.CINPUT(NT.TR("INSERTNAMETABLETOCREATE"), "", False)
                     If NomeDup = "" Then Return
                     ' Names are stored lowercase and at most 80 characters long, e.g. "Ordini
@@ -434,7 +435,8 @@ Partial Friend Class CDiagrammiTabelle
                     Dim nomeduprighe As String = NomeDup & NT.SuffissoRighe
                     ' Copying the rows table is offered only for TTYPE 4 tables whose rows table
                     ' is in the loaded table list.
-                    If CInt(TabellaAttuale.Parametri("TTYPE")) = 4 And NT.Sistema.ListaTabelle.Contains(nometabellarighe) Then
+                    Dim sJTipo As JToken = Nothing
+                    If TabellaAttuale.Parametri.TryGetValue("TTYPE", sJTipo) AndAlso CInt(sJTipo) = 4 And NT.Sistema.ListaTabelle.Contains(nometabellarighe) Then
                         If NT.CBOX(NT.TR("DUPLICATEADDICTABLE") & " " & nometabellarighe & "?", FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.Si Then
                             DoppiaAnche = True
                         End If
@@ -501,6 +503,7 @@ Partial Friend Class CDiagrammiTabelle
                     FM.PM.AddItems(FM.BottoniMenuPop.ToArray)
                     FM.PM.ShowPopup(MousePosition)
                 Case 6
+                    If IsNothing(TabellaAttuale) Then Return
                     FM.ResettaPopMenu()
                     Dim sJExpr As Newtonsoft.Json.Linq.JToken = Nothing
                     If TabellaAttuale.Parametri.TryGetValue("TTYPE", sJExpr) Then
@@ -592,7 +595,7 @@ Partial Friend Class CDiagrammiTabelle
             QuadroAttuale.Appearance.BorderSize = SpessoreBordoQuadro
         End If
         If Not IsNothing(ConnettoreAttuale) Then
-            ConnettoreAttuale.Appearance.BorderColor = ColoreBordoConnettore
+            ConnettoreAttuale.Appearance.BorderColor = If(TypeOf ConnettoreAttuale.Tag Is DataRow, ColoreBordoConnettore, Color.Gray)
             ConnettoreAttuale.Appearance.BorderSize = SpessoreBordoConnettore
         End If
         If Not IsNothing(o) Then
@@ -858,6 +861,7 @@ Partial Friend Class CDiagrammiTabelle
             End If
 
         Catch ex As Exception
+            errore.MessaggioErrore = ex.Message
             Return False
         End Try
         Return True
@@ -1121,7 +1125,7 @@ Partial Friend Class CDiagrammiTabelle
                                     FM.VisualizzaErrore(Errore.MessaggioErrore)
                                     Return
                                 Else
-                                    DB.SalvainSyncBOX(NT.Sistema, "so_tables", TabellaAttuale.NomeTabella, 0)
+                                    DB.SalvainSyncBOX(NT.Sistema, "so_tables", "*" & TabellaAttuale.NomeTabella & NT.SuffissoRighe, 0)
                                     If Not FM.PaginaOpzioni.CEditorTabelle1.CaricaTabelle(Errore) Then
                                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                                         Return
