@@ -232,6 +232,7 @@ Friend Class CECampo
             NCPG.Campo = Me
             Dim Menu As New ToolStripDropDown()
             Menu.BackColor = Color.White
+            AddHandler Menu.Closed, Sub(s, ev) Me.BeginInvoke(New MethodInvoker(Sub() Menu.Dispose()))
             NCPG.Contenitore = Menu
             Dim t As New ToolStripControlHost(NCPG)
             Menu.Items.Add(t)
