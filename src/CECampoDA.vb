@@ -19,7 +19,6 @@ Friend Class CECampoDA
 
 
             If _Campo.Stile.ContainsKey("CDT") Then LabelControl2.ForeColor = NT.COLORE(_Campo.Stile("CDT"))
-            LabelControl2.ForeColor = NT.COLORE(_Campo.Stile("CDT"))
             Me.BackColor = NT.COLORE(_Campo.Stile("CDS"))
             If _Campo.Stile.ContainsKey("CBO") Then ColoreBordo = NT.COLORE(_Campo.Stile("CBO"))
             If _Campo.Stile.ContainsKey("CTE") Then LabelControl1.ForeColor = NT.COLORE(_Campo.Stile("CTE"))
@@ -220,6 +219,9 @@ Friend Class CECampoDA
             ' is shown and the move stops.
             If Not NT.Sistema.EseguiSQL(sql, Errore, "248", False) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
+                ' Restores both indices in memory.
+                _Schema.ElencoCampiLocali(Indice - 1).Campo.Indice = _Schema.ElencoCampiLocali(Indice).Campo.Indice
+                _Schema.ElencoCampiLocali(Indice).Campo.Indice = VecchioIndice
                 Exit Sub
             Else
                 ' Sync key has the form "*" & table & "|" & field, for example "*ORDERS|QTY".
@@ -234,6 +236,20 @@ Friend Class CECampoDA
 
             If Not NT.Sistema.EseguiSQL(sql, Errore, "249", False) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
+                ' Restores both indices in memory and writes the first row back.
+                _Schema.ElencoCampiLocali(Indice - 1).Campo.Indice = _Schema.ElencoCampiLocali(Indice).Campo.Indice
+                _Schema.ElencoCampiLocali(Indice).Campo.Indice = VecchioIndice
+                sql = "UPDATE so_fields SET " & _
+                                                "tid=" & NT.NTID() & "," & _
+                                                "ut='" & Replace(NT.Sistema.NomeUtente, "'", "''") & "'," & _
+                                                "ind=" & _Schema.ElencoCampiLocali(Indice).Campo.Indice & " " & _
+                                            "WHERE tablename='" & Replace(_Schema.ElencoCampiLocali(Indice).Campo.NomeTabella, "'", "''") & "' " & _
+                                            "AND fieldname='" & Replace(_Schema.ElencoCampiLocali(Indice).Campo.NomeCampo, "'", "''") & "'"
+                If Not NT.Sistema.EseguiSQL(sql, Errore, "248", False) Then
+                    FM.VisualizzaErrore(Errore.MessaggioErrore)
+                Else
+                    DB.SalvainSyncBOX(NT.Sistema, "so_fields", "*" & _Schema.ElencoCampiLocali(Indice).Campo.NomeTabella & "|" & _Schema.ElencoCampiLocali(Indice).Campo.NomeCampo, 0)
+                End If
                 Exit Sub
             Else
                 DB.SalvainSyncBOX(NT.Sistema, "so_fields", "*" & _Schema.ElencoCampiLocali(Indice - 1).Campo.NomeTabella & "|" & _Schema.ElencoCampiLocali(Indice - 1).Campo.NomeCampo, 0)
@@ -268,6 +284,9 @@ Friend Class CECampoDA
 
             If Not NT.Sistema.EseguiSQL(sql, Errore, "250", False) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
+                ' Restores both indices in memory.
+                _Schema.ElencoCampiLocali(Indice + 1).Campo.Indice = _Schema.ElencoCampiLocali(Indice).Campo.Indice
+                _Schema.ElencoCampiLocali(Indice).Campo.Indice = VecchioIndice
                 Exit Sub
             Else
                 DB.SalvainSyncBOX(NT.Sistema, "so_fields", "*" & _Schema.ElencoCampiLocali(Indice).Campo.NomeTabella & "|" & _Schema.ElencoCampiLocali(Indice).Campo.NomeCampo, 0)
@@ -281,6 +300,20 @@ Friend Class CECampoDA
 
             If Not NT.Sistema.EseguiSQL(sql, Errore, "251", False) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
+                ' Restores both indices in memory and writes the first row back.
+                _Schema.ElencoCampiLocali(Indice + 1).Campo.Indice = _Schema.ElencoCampiLocali(Indice).Campo.Indice
+                _Schema.ElencoCampiLocali(Indice).Campo.Indice = VecchioIndice
+                sql = "UPDATE so_fields SET " & _
+                                                "tid=" & NT.NTID() & "," & _
+                                                "ut='" & Replace(NT.Sistema.NomeUtente, "'", "''") & "'," & _
+                                                "ind=" & _Schema.ElencoCampiLocali(Indice).Campo.Indice & " " & _
+                                            "WHERE tablename='" & Replace(_Schema.ElencoCampiLocali(Indice).Campo.NomeTabella, "'", "''") & "' " & _
+                                            "AND fieldname='" & Replace(_Schema.ElencoCampiLocali(Indice).Campo.NomeCampo, "'", "''") & "'"
+                If Not NT.Sistema.EseguiSQL(sql, Errore, "250", False) Then
+                    FM.VisualizzaErrore(Errore.MessaggioErrore)
+                Else
+                    DB.SalvainSyncBOX(NT.Sistema, "so_fields", "*" & _Schema.ElencoCampiLocali(Indice).Campo.NomeTabella & "|" & _Schema.ElencoCampiLocali(Indice).Campo.NomeCampo, 0)
+                End If
                 Exit Sub
             Else
                 DB.SalvainSyncBOX(NT.Sistema, "so_fields", "*" & _Schema.ElencoCampiLocali(Indice + 1).Campo.NomeTabella & "|" & _Schema.ElencoCampiLocali(Indice + 1).Campo.NomeCampo, 0)
