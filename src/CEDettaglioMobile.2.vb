@@ -62,7 +62,7 @@ Partial Friend Class CEDettaglioMobile
         Set(value As CDati.CTabellaDB)
             Try
                 _TabellaDB = value
-                If GGUIDSchemaMobile <> "" Then
+                If GGUIDSchemaMobile <> "" AndAlso Not IsNothing(value) Then
                     ' Doubling single quotes keeps the GGUID inside the SQL string literal.
                     Dim dt As DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM so_schemesmo WHERE gguid='" & Replace(GGUIDSchemaMobile, "'", "''") & "'")
                     If dt.Rows.Count > 0 Then
@@ -92,7 +92,7 @@ Partial Friend Class CEDettaglioMobile
                 ' empties the previous list.
                 Tabelle.Clear()
                 If NomeSchemaMobile = "" Then
-                    Label1.Text = MMain.NT.TR("MOBILESCHEMA") & " " & _TabellaDB.NomeTabella
+                    Label1.Text = MMain.NT.TR("MOBILESCHEMA") & If(IsNothing(_TabellaDB), "", " " & _TabellaDB.NomeTabella)
                 Else
                     Label1.Text = NomeSchemaMobile
                 End If
