@@ -242,9 +242,9 @@ Partial Friend Class CEDettaglioMobile
                 End If
                 Dim SezioneTrovata As Boolean = False
                 If CN1.Pannello <> "-2" And CN1.Pannello <> "-4" Then
-                    ' IndicePannello 1 is folded into 0 on the field, so both map to the same
-                    ' section.
-                    If CN1.IndicePannello = 1 Then CN1.IndicePannello = 0
+                    ' IndicePannello 1 and above are folded into 0 on the field, so all map to
+                    ' the same section.
+                    If CN1.IndicePannello >= 1 Then CN1.IndicePannello = 0
                 End If
                 For Each Sezione As CESezioneMobile In Sezioni
                     If Sezione.Pannello = NomePannello And Sezione.IndicePannello = CN1.IndicePannello Then
