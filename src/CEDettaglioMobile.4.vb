@@ -421,7 +421,7 @@ Partial Friend Class CEDettaglioMobile
 
     Private Sub SimpleButton4_Click(sender As Object, e As EventArgs) Handles SimpleButton4.Click
         If Not Salva(Errore) Then
-            FM.VisualizzaErrore(Errore.MessaggioErrore)
+            If Not String.IsNullOrEmpty(Errore.MessaggioErrore) Then FM.VisualizzaErrore(Errore.MessaggioErrore)
             Exit Sub
         End If
 
