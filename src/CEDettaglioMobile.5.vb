@@ -189,7 +189,7 @@ Partial Friend Class CEDettaglioMobile
     ''' <returns></returns>
     Function CreaCampo(ByRef errore As CPocketSell.CErrore) As String
         Try
-            Dim fc As New FCampo
+            Using fc As New FCampo
             fc.NomeTabella = _NomeTabella
             fc.row.Properties.ReadOnly = True
             fc.Text = NT.TR("NEWFIELD")
@@ -244,6 +244,7 @@ Partial Friend Class CEDettaglioMobile
                 End If
 
             End If
+            End Using
         Catch ex As Exception
             FM.VisualizzaErrore(ex.Message)
             Return Nothing
