@@ -198,6 +198,7 @@ Friend Class CEEtichetta
             boxedit.Campo = Me
             Dim bar1 As New ToolStripDropDown()
             bar1.BackColor = Color.White
+            AddHandler bar1.Closed, Sub() Me.BeginInvoke(New MethodInvoker(Sub() bar1.Dispose()))
             boxedit.Contenitore = bar1
             Dim item As New ToolStripControlHost(boxedit)
             bar1.Items.Add(item)
