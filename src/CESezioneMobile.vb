@@ -142,6 +142,7 @@ Partial Class CESezioneMobile
             PosLeft = 0
 
             Contenitore.SuspendLayout()
+            Try
             Dim LarghezzaControllo As Single = 0
             Dim TotaleRiga As Boolean = False
             For IndiceCampo As Integer = 1 To UBound(ElencoCampiLocali)
@@ -291,8 +292,9 @@ Partial Class CESezioneMobile
 
                 End If
             Next
-
-            Contenitore.ResumeLayout()
+            Finally
+                Contenitore.ResumeLayout()
+            End Try
 
             ' 20 pixels of bottom margin; the panel height sets how far Contenitore can scroll.
             AltezzaMassima = AltezzaMassima + 20
