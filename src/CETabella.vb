@@ -207,10 +207,11 @@ Friend Class CETabella
                             End If
                         Else
                             parametri.Add("AW", 1)
+                            VistaGriglia.OptionsView.ColumnAutoWidth = True
                         End If
 
                         'CREA COLONNE-----------------------------------------------------------------
-                        Dim tabella_dati_struttura As DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM " & _NomeTabella & " WHERE gguidp='' AND eli=0")
+                        Dim tabella_dati_struttura As DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM [" & Replace(_NomeTabella, "]", "]]") & "] WHERE gguidp='' AND eli=0")
                         ' Only the schema of this query is used; its rows are dropped so the
                         ' preview never shows real data.
                         tabella_dati_struttura.Rows.Clear()
