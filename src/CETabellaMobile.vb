@@ -329,7 +329,7 @@ Partial Class CETabellaMobile
                 ft.Campo = campo
                 ft.ShowDialog()
                 If ft.CampoCorretto Then
-                    ColonnaAttuale.Caption = campo.EtichettaCampo
+                    ColonnaAttuale.Caption = campo.EtichettaCampo2 & vbCrLf & "[" & campo.NomeCampo & "]"
 
                     If campo.Stile.ContainsKey("CCT") Then
                         ColonnaAttuale.AppearanceCell.ForeColor = MMain.NT.COLORE(campo.Stile("CCT"))
@@ -344,6 +344,7 @@ Partial Class CETabellaMobile
                     End If
 
                 End If
+                ft.Dispose()
 
             Case "FISSA"
 
