@@ -90,6 +90,7 @@ Partial Friend Class CEditorArchivi
             CTabella5.VistaGriglia.PostEditor()
             Dim dt = CTabella5.TabellaDati
             Dim numeriarco As New List(Of String)
+            Dim spostamenti As New List(Of String)
             For Each r As DataRow In dt.Rows
                 If Trim(r("archivename")) = "" Then
                     errore.CodiceErrore = "E284"
@@ -152,10 +153,16 @@ Partial Friend Class CEditorArchivi
 
                         If archiviold.ContainsKey(r("gguid")) AndAlso archiviold(r("gguid")) <> r("arcindex") Then
                             DB.SalvaMultiInSyncBox(NT.Sistema, r("tablename"), "SELECT gguid FROM " & r("tablename") & " WHERE arc=" & archiviold(r("gguid")).ToString, 0)
-                            If Not NT.Sistema.EseguiSQL("UPDATE " & r("tablename") & " SET arc=" & r("arcindex") & ",tid=" & NT.NTID & ",ut='" & NT.CONVAP(NT.Sistema.NomeUtente) & "' WHERE arc=" & archiviold(r("gguid")).ToString, errore, "268", False) Then Return False
+                            ' Records first take the negative of their new index, so that two
+                            ' archives swapping indices do not merge; the sign is dropped below.
+                            If Not NT.Sistema.EseguiSQL("UPDATE " & r("tablename") & " SET arc=-(" & r("arcindex") & "),tid=" & NT.NTID & ",ut='" & NT.CONVAP(NT.Sistema.NomeUtente) & "' WHERE arc=" & archiviold(r("gguid")).ToString, errore, "268", False) Then Return False
+                            If Not spostamenti.Contains(r("tablename")) Then spostamenti.Add(r("tablename"))
                         End If
                     End If
                 End If
+            Next
+            For Each tn In spostamenti
+                If Not NT.Sistema.EseguiSQL("UPDATE " & tn & " SET arc=-arc WHERE arc<0", errore, "268", False) Then Return False
             Next
             For Each r In CTabella5.RigheEliminate
                 If r.RowState <> DataRowState.Deleted Then
