@@ -61,67 +61,67 @@ Friend Class CEditorCampi
                     .VisualizzaBottoneGuida = True
                     .VisualizzaBottoneVideo = True
                     Dim col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "ind", NT.TR("INDEX"), 50, Color.White, Color.SteelBlue), False, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Testo, "tablename", NT.TR("TABLENAME"), 150, NT.ColoreTestoColonna, NT.ColoreDisattivatoCampo), False, errore, False)
-                    col.ToolTip = ""
                     If IsNothing(col) Then Return False
+                    col.ToolTip = ""
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Testo, "fieldname", NT.TR("FIELDNAME"), 150, NT.ColoreTestoColonna, NT.ColoreDisattivatoCampo), False, errore, False)
-                    col.ToolTip = ""
                     If IsNothing(col) Then Return False
+                    col.ToolTip = ""
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Testo, "tcampo", NT.TR("FIELDTYPE"), 150, NT.ColoreTestoColonna, NT.ColoreDisattivatoCampo), False, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Testo, "fieldlabel", NT.TR("LABEL"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Testo, "fieldlabel2", NT.TR("LABELCOLUMN"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tvisualizzabile", NT.TR("DISPLAYABLE"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     ' The deletion-rights column is added only for a super user. Only those users
                     ' can see or change it here.
                     If NT.SuperU Then
                         col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "teliminabile", NT.TR("ELIMINATED"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                        If IsNothing(col) Then Return False
                         col.OptionsColumn.FixedWidth = True
                         col.ToolTip = ""
-                        If IsNothing(col) Then Return False
                     End If
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "teditabile", NT.TR("EDITABLE"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Check, "obligatory", NT.TR("OBB"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If IsNothing(col) Then Return False
                     col.OptionsColumn.FixedWidth = True
                     col.ToolTip = ""
-                    If IsNothing(col) Then Return False
                     If NT.SuperU Then
                         col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Testo, "panel", NT.TR("PANEL"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                        If IsNothing(col) Then Return False
                         col.OptionsColumn.FixedWidth = True
                         col.ToolTip = ""
-                        If IsNothing(col) Then Return False
                         col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "panelindex", NT.TR("PANELINDEX"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                        If IsNothing(col) Then Return False
                         col.OptionsColumn.FixedWidth = True
                         col.ToolTip = ""
-                        If IsNothing(col) Then Return False
                         col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Check, "viewcolumn", NT.TR("VISCOL"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                        If IsNothing(col) Then Return False
                         col.OptionsColumn.FixedWidth = True
                         col.ToolTip = ""
-                        If IsNothing(col) Then Return False
                     End If
                     ' The ofsystem column appears only when the system has admin options enabled.
                     If NT.Sistema.OpzioniAdmin Then
                         col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella3.VistaGriglia, CTabella3, New CDati.CCampo(CDati.TipoCampo.Check, "ofsystem", NT.TR("FIELDDONE"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                        If IsNothing(col) Then Return False
                         col.OptionsColumn.FixedWidth = True
                         col.ToolTip = ""
-                        If IsNothing(col) Then Return False
                     End If
                 End If
                 ' The so_fields query supplies stored numbers and bitmasks. The four text columns
@@ -197,7 +197,7 @@ Friend Class CEditorCampi
 
     ''' <summary>
     ''' Returns False on the first failure. errore holds the code from EseguiSQL, from
-    ''' AggiornaEtichetteSchemiMobili, or E189 for an exception.
+    ''' AggiornaEtichetteSchemiMobili, from CaricaTabelleBase, or E189 for an exception.
     ''' </summary>
     Public Function Salva(ByRef errore As CErrore) As Boolean Implements IOpzioni.Salva
         errore.Reset()
@@ -296,7 +296,7 @@ Friend Class CEditorCampi
             DB.SottoTabelle.Clear()
             DB.BoxAlbero.Clear()
             DB.BoxData.Clear()
-            DB.CaricaTabelleBase(NT.Sistema, errore)
+            If Not DB.CaricaTabelleBase(NT.Sistema, errore) Then Return False
             ' Info is regenerated only when a field of the "info" table was among the saved rows
             ' and the options page exists.
             If refresh And Not IsNothing(FM.PaginaOpzioni) Then FM.PaginaOpzioni.GeneraInfo()
@@ -554,9 +554,10 @@ Friend Class CEditorCampi
                     R("NN") = True
                 End If
             Next
-            CTabella3.VistaGriglia.EndDataUpdate()
         Catch ex As Exception
             errore.CodiceErrore = "E190" : errore.MessaggioErrore = ex.Message : Return False
+        Finally
+            CTabella3.VistaGriglia.EndDataUpdate()
         End Try
         Return True
     End Function
