@@ -69,25 +69,25 @@ Friend Class CEditorContatori
             ' Columns are built only on the first call. Later calls only rebind the data.
             If CTabella6.VistaGriglia.Columns.Count = 0 Then
                 col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella6.VistaGriglia, CTabella6, New CDati.CCampo(CDati.TipoCampo.Testo, "gguid", "GGUID", 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), False, errore, False)
-                col.ToolTip = ""
+                If Not IsNothing(col) Then col.ToolTip = ""
                 If IsNothing(col) Then
                     CaricaContatori = False
                     Exit Function
                 End If
                 col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella6.VistaGriglia, CTabella6, New CDati.CCampo(CDati.TipoCampo.Testo, "counterlabel", NT.TR("NAME"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                col.ToolTip = ""
+                If Not IsNothing(col) Then col.ToolTip = ""
                 If IsNothing(col) Then
                     CaricaContatori = False
                     Exit Function
                 End If
                 col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella6.VistaGriglia, CTabella6, New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "countervalue", NT.TR("COUNTER"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                col.ToolTip = ""
+                If Not IsNothing(col) Then col.ToolTip = ""
                 If IsNothing(col) Then
                     CaricaContatori = False
                     Exit Function
                 End If
                 col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella6.VistaGriglia, CTabella6, New CDati.CCampo(CDati.TipoCampo.Testo, "countermask", NT.TR("MASK"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                col.ToolTip = ""
+                If Not IsNothing(col) Then col.ToolTip = ""
                 If IsNothing(col) Then
                     CaricaContatori = False
                     Exit Function
@@ -108,11 +108,6 @@ Friend Class CEditorContatori
         CTabella6.VistaGriglia.PostEditor()
         errore.Reset()
         Try
-            If NT.Sistema.Cloud Then
-                ' In cloud mode the whole local table is emptied first, and every non-deleted row
-                ' is re-inserted below. Deleted rows disappear this way.
-                If NT.Sistema.EseguiSQL("DELETE FROM so_counters", errore, "210", False) = False Then Return False
-            End If
             Dim Tabella As DataTable = CTabella6.TabellaDati
             If IsNothing(Tabella) Then
                 Salva = True
@@ -122,7 +117,7 @@ Friend Class CEditorContatori
                 If riga.RowState <> DataRowState.Deleted Then
                     ' Checking stops at the first invalid row, which is flagged through CC. Later
                     ' rows are not checked.
-                    If riga("counterlabel") = "" Then
+                    If riga("counterlabel").ToString = "" Then
                         riga("CC") = 1
                         errore.MessaggioErrore = NT.TR("ALLCOUNTERNAME")
                         Return False
@@ -170,13 +165,16 @@ Friend Class CEditorContatori
                         riga("gguid") = VP(VP.Count - 1)(0)
                     End If
                 Next
-                ' With no rows the server is not called. The local delete above has still run.
+                ' With no rows the server is not called. The local delete below still runs.
                 If pacco.Count > 0 Then
                     Dim WS As New CSincro
                     If WS.InviaContatori(NT.AccountMCP(NT.AccountAttuale), NT.Sistema, pacco, errore) = False Then
                         Return False
                     End If
                 End If
+                ' In cloud mode the whole local table is emptied here, and every non-deleted row
+                ' is re-inserted below. Deleted rows disappear this way.
+                If NT.Sistema.EseguiSQL("DELETE FROM so_counters", errore, "210", False) = False Then Return False
             End If
 
             For Each riga As DataRow In Tabella.Rows
