@@ -9,7 +9,7 @@ Partial Friend Class CEditorCostanti : Implements IOpzioni
         Get
 
             For Each rTemp As DataRow In CTabella2.TabellaDati.Rows
-                If rTemp.Item("NN") = True Then Return True
+                If rTemp.RowState <> DataRowState.Deleted AndAlso rTemp.Item("NN") = True Then Return True
             Next
 
             If CTabella2.MODATT Then
@@ -107,6 +107,7 @@ Partial Friend Class CEditorCostanti : Implements IOpzioni
         Catch ex As Exception
             errore.CodiceErrore = "E195"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         Return True
@@ -137,20 +138,20 @@ Partial Friend Class CEditorCostanti : Implements IOpzioni
 
                 'aggiorno elenco colonne
                 Colonna = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "constantkey", NT.TR("KEY"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                Colonna.ToolTip = ""
                 If IsNothing(Colonna) Then Return False
+                Colonna.ToolTip = ""
                 Colonna.OptionsColumn.FixedWidth = True
 
 
                 Colonna = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "constantvalue", NT.TR("VALUE"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                Colonna.ToolTip = ""
                 If IsNothing(Colonna) Then Return False
+                Colonna.ToolTip = ""
                 Colonna.OptionsColumn.FixedWidth = True
 
 
                 Colonna = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "constantdescription", NT.TR("DESCRIPTION"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                Colonna.ToolTip = ""
                 If IsNothing(Colonna) Then Return False
+                Colonna.ToolTip = ""
 
 
             End If
@@ -164,6 +165,7 @@ Partial Friend Class CEditorCostanti : Implements IOpzioni
         Catch ex As Exception
             errore.CodiceErrore = "E196"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         Return True
