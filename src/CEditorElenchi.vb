@@ -222,10 +222,8 @@ Friend Class CEditorElenchi
     End Sub
 
     Public Function CaricaElenchi(ByRef errore As CPocketSell.CErrore) As Boolean
-        ' Only the first call loads the lists; later calls return True at once.
-        If PrimoCaricamento Then
-            PrimoCaricamento = False
-        Else
+        ' Only the first successful call loads the lists; later calls return True at once.
+        If Not PrimoCaricamento Then
             Return True
         End If
         Try
@@ -237,8 +235,8 @@ Friend Class CEditorElenchi
                 CTabella4.VisualizzaBottone(CTabella.TipoBottone.Su) = False
                 CTabella4.SelezioneMultipla = False
                 Dim C As GridColumn = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, New CDati.CCampo(CDati.TipoCampo.Testo, "listname", MMain.NT.TR("LIST"), 50, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = True
                 If IsNothing(C) Then Return False
+                C.OptionsColumn.FixedWidth = True
             End If
             If CTabella5.VistaGriglia.Columns.Count = 0 Then
                 CTabella5.SelezioneMultipla = False
@@ -247,18 +245,19 @@ Friend Class CEditorElenchi
                 CTabella5.VisualizzaBottoneGuida = True
                 CTabella5.AggiungiBottone(MMain.NT.TR("EXPORT"), "ESPORTA", My.Resources.Resources.esporta16)
                 Dim C As GridColumn = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella5.VistaGriglia, CTabella5, New CDati.CCampo(CDati.TipoCampo.Testo, "valore", MMain.NT.TR("VALUE"), 50, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.ToolTip = ""
                 If IsNothing(C) Then Return False
+                C.ToolTip = ""
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella5.VistaGriglia, CTabella5, New CDati.CCampo(CDati.TipoCampo.Colore, "colore", MMain.NT.TR("COLOR"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
+                If IsNothing(C) Then Return False
                 C.OptionsColumn.FixedWidth = True
                 C.ToolTip = ""
-                If IsNothing(C) Then Return False
             End If
 
             ' Lists arrive sorted by name since the grid cannot sort them itself.
             Dim TabellaCarrello As DataTable = MMain.NT.Sistema.Tabella("SELECT * FROM so_lists ORDER BY listname")
 
             CTabella4.TabellaDati = TabellaCarrello
+            PrimoCaricamento = False
         Catch ex As Exception
             errore.CodiceErrore = "E200"
             errore.MessaggioErrore = ex.Message
@@ -395,8 +394,12 @@ Friend Class CEditorElenchi
                             End If
 
                             Dim p As New CSincro
-                            Dim r As Generic.Dictionary(Of String, Object) = p.Estrai_RigaXSynBOX(MMain.NT.Sistema, RigaElencoAttuale, "so_lists", CTabella4.TabellaDati, MMain.NT.Sistema.ElencoTipoCampi("so_lists"), 0, MMain.Errore)
-                            RigaElencoAttuale("gguid") = sgguid
+                            Dim r As Generic.Dictionary(Of String, Object) = Nothing
+                            Try
+                                r = p.Estrai_RigaXSynBOX(MMain.NT.Sistema, RigaElencoAttuale, "so_lists", CTabella4.TabellaDati, MMain.NT.Sistema.ElencoTipoCampi("so_lists"), 0, MMain.Errore)
+                            Finally
+                                RigaElencoAttuale("gguid") = sgguid
+                            End Try
 
                             ' The package carries no tables or fields, only this list row under
                             ' sync_box; "data" is added once a file name is chosen.
@@ -406,7 +409,7 @@ Friend Class CEditorElenchi
                             p2.Add("sync_box", New Generic.List(Of Object))
                             p2("sync_box").add(r)
 
-                            Dim SfiledaSalvare As New Windows.Forms.SaveFileDialog
+                            Using SfiledaSalvare As New Windows.Forms.SaveFileDialog
                             ' The "*n*" placeholder in the filter text becomes the package
                             ' extension.
                             SfiledaSalvare.Filter = Replace(MMain.NT.TR("FILETYPE2"), "*n*", MMain.EstensionePacchetto)
@@ -433,6 +436,7 @@ Friend Class CEditorElenchi
                             Else
                                 MMain.FM.VisualizzaConferma(MMain.NT.TR("EXPORTSUCCESS"))
                             End If
+                            End Using
 
                         End If
                     End If
