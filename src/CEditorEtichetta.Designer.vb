@@ -187,7 +187,7 @@ Partial Class CEditorEtichetta
         '
         'VGridControl2
         '
-        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.SizeNS
+        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.Default
         Me.VGridControl2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.VGridControl2.LayoutStyle = DevExpress.XtraVerticalGrid.LayoutViewStyle.SingleRecordView
         Me.VGridControl2.Location = New System.Drawing.Point(15, 327)
@@ -288,6 +288,7 @@ Partial Class CEditorEtichetta
         Me.row13.Height = 25
         Me.row13.Name = "row13"
         Me.row13.Properties.Caption = "Margine inferiore"
+        Me.row13.Properties.RowEdit = Me.RepositoryItemCalcEdit1
         '
         'row14
         '
