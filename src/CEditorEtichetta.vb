@@ -375,8 +375,8 @@ Partial Class CEditorEtichetta
         row11.Properties.Caption = NT.TR("HEIGHT")
         row12.Properties.Caption = NT.TR("MARGINTOP")
         row13.Properties.Caption = NT.TR("MARGINBOTTOM")
-        row14.Properties.Caption = NT.TR("MARGINRIGHT")
-        row15.Properties.Caption = NT.TR("MARGINLEFT")
+        row14.Properties.Caption = NT.TR("MARGINLEFT")
+        row15.Properties.Caption = NT.TR("MARGINRIGHT")
 
         For Each Categoria As CDati.DatCategoriaBitWise In NT.Sistema.CategorieUtenti
             RepositoryItemCheckedComboBoxEdit1.Items.Add(Categoria.NomeCategoria)
