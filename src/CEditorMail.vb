@@ -45,6 +45,7 @@ Friend Class CEditorMail : Inherits UserControl : Implements IOpzioni
             CTabella1.VistaGriglia.EndDataUpdate()
 
         Catch Ex As Exception
+            CTabella1.VistaGriglia.EndDataUpdate()
             errore.CodiceErrore = "E204"
             errore.MessaggioErrore = Ex.Message
             Return False
@@ -203,6 +204,7 @@ Friend Class CEditorMail : Inherits UserControl : Implements IOpzioni
                 CTabella1.VistaGriglia.BeginDataUpdate()
                 Dim Tabella As DataTable = CTabella1.TabellaDati
                 Dim Riga As DataRow = CTabella1.VistaGriglia.GetDataRow(CTabella1.VistaGriglia.FocusedRowHandle)
+                If IsNothing(Riga) Then CTabella1.VistaGriglia.EndDataUpdate() : Exit Sub
                 ' The key is taken before Remove, because the removed row leaves the table and
                 ' Salva's row loop will no longer see it.
                 RigheEliminate.Add(Riga("gguid"))
@@ -215,11 +217,9 @@ Friend Class CEditorMail : Inherits UserControl : Implements IOpzioni
 
     Public Function CaricaMail(ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
-        ' Only the first call loads data. Later calls return True without reloading, so unsaved
+        ' Only the first successful call loads data. Later calls return True without reloading, so unsaved
         ' grid edits are kept.
-        If PrimoCaricamento Then
-            PrimoCaricamento = False
-        Else
+        If Not PrimoCaricamento Then
             Return True
         End If
 
@@ -242,18 +242,18 @@ Friend Class CEditorMail : Inherits UserControl : Implements IOpzioni
                 If IsNothing(col) Then Return False
 
                 col = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tablename", MMain.NT.TR("TABLE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreDisattivatoCampo), False, errore)
-                col.ToolTip = ""
                 If IsNothing(col) Then Return False
+                col.ToolTip = ""
 
                 col = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tvisualizzabile", MMain.NT.TR("DISPLAYABLE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore)
+                If IsNothing(col) Then Return False
                 col.OptionsColumn.FixedWidth = True
                 col.ToolTip = ""
-                If IsNothing(col) Then Return False
 
                 col = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tedita", MMain.NT.TR("EDIT1"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore)
+                If IsNothing(col) Then Return False
                 col.OptionsColumn.FixedWidth = True
                 col.ToolTip = ""
-                If IsNothing(col) Then Return False
 
                 Dim RepositoryNuovoEdit As New DevExpress.XtraEditors.Repository.RepositoryItemHyperLinkEdit
                 AddHandler RepositoryNuovoEdit.Click, AddressOf PremutoImpostazione
@@ -286,6 +286,7 @@ Friend Class CEditorMail : Inherits UserControl : Implements IOpzioni
             Next
 
             CTabella1.TabellaDati = Tabella
+            PrimoCaricamento = False
         Catch Ex As Exception
             errore.CodiceErrore = "E326"
             errore.MessaggioErrore = Ex.Message
