@@ -57,6 +57,7 @@ Partial Class CEditorReport
 
 
         Catch ex As Exception
+            CTabella1.VistaGriglia.EndDataUpdate()
             errore.CodiceErrore = "E204"
             errore.MessaggioErrore = ex.Message()
             Return False
@@ -139,6 +140,7 @@ Partial Class CEditorReport
                     If RigaCorrente.RowState <> DataRowState.Deleted Then
                         RigaCorrente("displayable") = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, RigaCorrente("tvisualizzabile"))
                         RigaCorrente("clienttype") = MMain.DB.GeneraBitWiseCategorieClient(RigaCorrente("ttipo_client"))
+                        Dim NomeReport As Object = RigaCorrente("reportname")
                         RigaCorrente("reportname") = MMain.NT.CONVAP(RigaCorrente("reportname"))
                         RigaCorrente("reporttype") = MMain.DB.TipiReportTONumero(RigaCorrente("treport"))
 
@@ -184,6 +186,7 @@ Partial Class CEditorReport
                         Next
 
                         DatiRecord.Add("cvalues", Newtonsoft.Json.JsonConvert.SerializeObject(DatiRiga))
+                        RigaCorrente("reportname") = NomeReport
 
                         DatiEsportazione("sync_box").add(DatiRecord)
 
@@ -250,6 +253,10 @@ Partial Class CEditorReport
                 CTabella1.VistaGriglia.BeginDataUpdate()
                 Dim t As DataTable = CTabella1.TabellaDati
                 Dim r As DataRow = CTabella1.VistaGriglia.GetDataRow(CTabella1.VistaGriglia.FocusedRowHandle)
+                If IsNothing(r) Then
+                    CTabella1.VistaGriglia.EndDataUpdate()
+                    Exit Sub
+                End If
 
                 RigheEliminate.Add(r("gguid"))
 
@@ -439,47 +446,47 @@ Partial Class CEditorReport
 
 
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "reportname", MMain.NT.TR("REPORT"), 50, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = False
-                C.ToolTip = ""
                 If IsNothing(C) Then
                     Return False
                 End If
+                C.OptionsColumn.FixedWidth = False
+                C.ToolTip = ""
 
 
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "reportgroup", MMain.NT.TR("GROUP"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = True
-                C.ToolTip = ""
                 If IsNothing(C) Then
                     Return False
                 End If
+                C.OptionsColumn.FixedWidth = True
+                C.ToolTip = ""
 
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.CategorieClient, "ttipo_client", MMain.NT.TR("CLIENTTYPE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = True
-                C.ToolTip = ""
                 If IsNothing(C) Then
                     Return False
                 End If
+                C.OptionsColumn.FixedWidth = True
+                C.ToolTip = ""
 
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.ElencoTipiReport, "treport", MMain.NT.TR("REPORTTYPE"), 250, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = True
-                C.ToolTip = ""
                 If IsNothing(C) Then
                     Return False
                 End If
+                C.OptionsColumn.FixedWidth = True
+                C.ToolTip = ""
 
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tvisualizzabile", MMain.NT.TR("DISPLAYABLE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = True
-                C.ToolTip = ""
                 If IsNothing(C) Then
                     Return False
                 End If
+                C.OptionsColumn.FixedWidth = True
+                C.ToolTip = ""
 
                 C = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "timposta", MMain.NT.TR("SETTINGS"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
-                C.OptionsColumn.FixedWidth = True
-                C.ToolTip = ""
                 If IsNothing(C) Then
                     Return False
                 End If
+                C.OptionsColumn.FixedWidth = True
+                C.ToolTip = ""
 
                 Dim NuovoColore As New DevExpress.XtraEditors.Repository.RepositoryItemHyperLinkEdit
 
