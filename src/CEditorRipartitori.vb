@@ -218,11 +218,9 @@ Friend Class CEditorRipartitori
     End Sub
 
     Public Function CaricaRipartitori(ByRef errore As CPocketSell.CErrore) As Boolean
-        ' Loads only once per instance. Later calls return True without reloading data from the
-        ' database.
-        If PrimoCaricamento Then
-            PrimoCaricamento = False
-        Else
+        ' Loads only once per instance once a load succeeds. Later calls return True without
+        ' reloading data from the database.
+        If Not PrimoCaricamento Then
             Return True
         End If
 
@@ -237,11 +235,11 @@ Friend Class CEditorRipartitori
                 CTabella4.VisualizzaBottone(CTabella.TipoBottone.Su) = False
                 CTabella4.SelezioneMultipla = False
                 Dim gcNome = MMain.DB.AggiungiColonnaGriglia(NT.Sistema, CTabella4.VistaGriglia, CTabella4, New CDati.CCampo(CDati.TipoCampo.Testo, "allocatorname", NT.TR("ALLOCNAME"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                gcNome.OptionsColumn.FixedWidth = True
-                gcNome.ToolTip = ""
                 If IsNothing(gcNome) Then
                     Return False
                 End If
+                gcNome.OptionsColumn.FixedWidth = True
+                gcNome.ToolTip = ""
             End If
 
             If CTabella5.VistaGriglia.Columns.Count = 0 Then
@@ -251,27 +249,28 @@ Friend Class CEditorRipartitori
                 CTabella5.VisualizzaBottoneGuida = True
 
                 Dim gcGiorni = MMain.DB.AggiungiColonnaGriglia(NT.Sistema, CTabella5.VistaGriglia, CTabella5, New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "giorni", NT.TR("DAYTOCOUNT"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                gcGiorni.ToolTip = ""
                 If IsNothing(gcGiorni) Then
                     Return False
                 End If
+                gcGiorni.ToolTip = ""
 
                 Dim gcPercentuale = MMain.DB.AggiungiColonnaGriglia(NT.Sistema, CTabella5.VistaGriglia, CTabella5, New CDati.CCampo(CDati.TipoCampo.Percentuale, "percentuale", NT.TR("PERTOALLOC"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                gcPercentuale.ToolTip = ""
                 If IsNothing(gcPercentuale) Then
                     Return False
                 End If
+                gcPercentuale.ToolTip = ""
 
                 Dim gcFinemese = MMain.DB.AggiungiColonnaGriglia(NT.Sistema, CTabella5.VistaGriglia, CTabella5, New CDati.CCampo(CDati.TipoCampo.Check, "finemese", NT.TR("GOTOENDMONTH"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                gcFinemese.ToolTip = ""
                 If IsNothing(gcFinemese) Then
                     Return False
                 End If
+                gcFinemese.ToolTip = ""
             End If
 
             Dim dt As DataTable = NT.Sistema.Tabella("SELECT * FROM so_allocators ORDER BY allocatorname")
 
             CTabella4.TabellaDati = dt
+            PrimoCaricamento = False
         Catch ex As Exception
             errore.CodiceErrore = "E208"
             errore.MessaggioErrore = ex.Message
@@ -373,10 +372,12 @@ E:
 
                     ' A cancelled dialog or an empty file name aborts before anything is written.
                     If sav.FileName = "" Or Not Res = DialogResult.OK Then
+                        sav.Dispose()
                         Exit Sub
                     End If
 
                     Dim Nome As String = sav.FileName
+                    sav.Dispose()
 
 
                     Dim principale As New Dictionary(Of String, Object)
