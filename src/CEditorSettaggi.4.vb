@@ -187,7 +187,7 @@ Partial Friend Class CEditorSettaggi
                                         ' 0, 1, 4 and 5.
                                         If ce = True Then elenco.Add({arraycampo(0), gguidfile, dt2.Rows(0).Item("filename"), campifile(campo), arraycampo(1), r.Item("gguid")})
                                     Else
-                                        elenco.Add({arraycampo(0), gguidfile, x("nomefile"), campifile(campo), arraycampo(1), r.Item("gguid")})
+                                        elenco.Add({arraycampo(0), gguidfile, If(x.ContainsKey("nomefile"), x("nomefile"), ""), campifile(campo), arraycampo(1), r.Item("gguid")})
                                     End If
 
                                 Catch ex As Exception
@@ -238,6 +238,10 @@ Partial Friend Class CEditorSettaggi
                         ' No inner Try guards this step. A failing image or update stops the whole
                         ' loop in the outer Catch, and thumbnails already written stay written.
                         cmd.ExecuteNonQuery()
+                        newimage2.Dispose()
+                        newimage.Dispose()
+                        immaginetrovata.Dispose()
+                        ms.Dispose()
                     End If
                     conta = conta + 1
                 Next
