@@ -146,14 +146,15 @@ Partial Friend Class CEditorSettaggi
             ' Only row53 opens FWeb. A click from any other row with this editor starts the
             ' currency change.
             If VGridControl3.FocusedRow Is row53 Then
-                Dim f As New FWeb
+                Using f As New FWeb
                 f.ShowDialog()
                 f.Focus()
+                End Using
             Else
 
                 ' cambio di valuta
 
-                Dim f As New FSceltaSuVGriglia
+                Using f As New FSceltaSuVGriglia
                 f.Text = MMain.NT.TR("CURRENCY")
                 Dim ts As Dictionary(Of String, Object()) = MMain.DB.ElencoTipoValute()
                 Dim keys As New List(Of String)(ts.Keys)
@@ -234,6 +235,7 @@ Partial Friend Class CEditorSettaggi
                 If Not MMain.FM.PaginaOpzioni.CEditorCampi1.CaricaCampi(MMain.Errore) Then MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
 
                 MMain.FM.VisualizzaConferma(MMain.NT.TR("SAVECOMPLETE"))
+                End Using
 
             End If
 
