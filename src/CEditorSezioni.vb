@@ -81,7 +81,7 @@ Friend Class CEditorSezioni
             ' This check uses the full table list, not the filtered combo list. A row is cleared
             ' only when its table no longer exists at all.
             For Each RigaD As DataRow In CTabella4.TabellaDati.Rows
-                If ListaTabelle.Contains(RigaD("tablename")) = False Then
+                If RigaD("tablename").ToString <> "" AndAlso ListaTabelle.Contains(RigaD("tablename")) = False Then
                     RigaD("tablename") = ""
                     ' NN marks a row for the UPDATE in Salva. MODATT makes the pending change
                     ' visible to the caller.
@@ -137,47 +137,47 @@ Friend Class CEditorSezioni
                        New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "ind", MMain.NT.TR("INDEX"), 50, Color.White, Color.SteelBlue), False, errore, False)
                 ' The column list built here is not the so_forms layout. It uses the display
                 ' columns added to TableFORM further down.
+                If IsNothing(colonna) Then Return False
+
                 colonna.OptionsColumn.FixedWidth = True
 
                 colonna.ToolTip = ""
-
-                If IsNothing(colonna) Then Return False
 
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.Testo, "formlabel", MMain.NT.TR("FORMNAME"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
-                colonna.ToolTip = ""
-
-
                 If IsNothing(colonna) Then Return False
+
+
+                colonna.ToolTip = ""
 
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tvisualizzabile", MMain.NT.TR("DISPLAYABLE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
+                If IsNothing(colonna) Then Return False
+
                 colonna.OptionsColumn.FixedWidth = True
 
                 colonna.ToolTip = ""
-
-                If IsNothing(colonna) Then Return False
 
 
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.CategorieClient, "ttipo_client", MMain.NT.TR("CLIENTTYPE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
+                If IsNothing(colonna) Then Return False
+
                 colonna.OptionsColumn.FixedWidth = True
 
                 colonna.ToolTip = ""
-
-                If IsNothing(colonna) Then Return False
 
 
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.ElencoTipiModulo, "ttipo_modulo", MMain.NT.TR("TYPE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
+                If IsNothing(colonna) Then Return False
+
                 colonna.OptionsColumn.FixedWidth = True
 
                 colonna.ToolTip = ""
-
-                If IsNothing(colonna) Then Return False
 
                 ' The type combo lists the built-in section types and then one entry per external
                 ' section, shown as "**" plus its name. Salva relies on that prefix to store
@@ -193,9 +193,9 @@ Friend Class CEditorSezioni
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.ElencoTabelle, "tablename", MMain.NT.TR("TABLE"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
-                colonna.ToolTip = ""
-
                 If IsNothing(colonna) Then Return False
+
+                colonna.ToolTip = ""
 
                 colonna.OptionsColumn.FixedWidth = True
 
@@ -203,18 +203,18 @@ Friend Class CEditorSezioni
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.Testo, "formgroup", MMain.NT.TR("GROUP"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
-                colonna.ToolTip = ""
-
                 If IsNothing(colonna) Then Return False
+
+                colonna.ToolTip = ""
 
                 colonna.OptionsColumn.FixedWidth = True
 
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.ElencoTipiIconeMenu, "ticona", MMain.NT.TR("ICON"), 150, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
-                colonna.ToolTip = ""
-
                 If IsNothing(colonna) Then Return False
+
+                colonna.ToolTip = ""
 
                 colonna.OptionsColumn.FixedWidth = True
 
@@ -222,9 +222,9 @@ Friend Class CEditorSezioni
                 colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella4.VistaGriglia, CTabella4, _
                        New CDati.CCampo(CDati.TipoCampo.Check, "barbutton", MMain.NT.TR("ONBARBUTTON"), 80, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), True, errore, False)
 
-                colonna.ToolTip = ""
-
                 If IsNothing(colonna) Then Return False
+
+                colonna.ToolTip = ""
 
                 colonna.OptionsColumn.FixedWidth = True
 
@@ -661,6 +661,7 @@ Friend Class CEditorSezioni
 
                 FM.ShowDialog()
                 If FM.MODATT = True Then CTabella4.MODATT = True
+                FM.Dispose()
 
             End If
         End If
