@@ -588,11 +588,8 @@ Partial Friend Class CEditorStampa
             Next
         Catch ex As Exception
             ' Exceptions from .NET normally carry a negative HResult, which is the failure bit of
-            ' an HRESULT. Those are swallowed without a message; only exceptions with a positive
-            ' code are shown.
-            If ex.HResult > 0 Then
-                MMain.FM.VisualizzaErrore(ex.Message)
-            End If
+            ' an HRESULT. Every exception is shown, whatever its code.
+            MMain.FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
@@ -742,6 +739,7 @@ Partial Friend Class CEditorStampa
         ' an existing entry.
         Me.row5.Properties.Value = Math.Round(Me.FormatiPagina(obj.SelectedItem)("WMM"), 0)
         Me.row6.Properties.Value = Math.Round(Me.FormatiPagina(obj.SelectedItem)("HMM"), 0)
+        Me.KindPagina = Me.FormatiPagina(obj.SelectedItem)("KIND")
         AggiornaFormatoPagina()
     End Sub
 
@@ -858,6 +856,7 @@ Partial Friend Class CEditorStampa
                         mOutlineDrawn = False
                     End If
             End Select
+            g.Dispose()
 
             ' True converts to -1 here, so the bitwise And returns the edge value itself. The
             ' condition holds only while the left button is down and the pointer is on an edge.
