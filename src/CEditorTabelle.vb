@@ -58,49 +58,49 @@ Partial Friend Class CEditorTabelle
                     Dim CC As DevExpress.XtraGrid.Columns.GridColumn
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, Me.CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "tablename", NT.TR("TABLENAME"), 250, NT.ColoreTestoColonna, NT.ColoreDisattivatoCampo), False, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.Fixed = DevExpress.XtraGrid.Columns.FixedStyle.Left
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tvisualizzabile", NT.TR("DISPLAYABLE"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "teditabile", NT.TR("EDITABLE"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "teliminabile", NT.TR("ELIMINATED"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
                     ' The lgroup column is shown to super users only.
                     If NT.SuperU Then
                         CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "lgroup", NT.TR("GROUP"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                        CC.ToolTip = ""
                         If IsNothing(CC) Then Return False
+                        CC.ToolTip = ""
                         CC.OptionsColumn.FixedWidth = True
                     End If
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tscaricabile_si", NT.TR("SYNCFORALL"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tscaricabile_sel", NT.TR("TABLESYNCSEL"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "tablelabel", NT.TR("LABEL"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
 
                     CC = DB.AggiungiColonnaGriglia(NT.Sistema, .VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "newlabel", NT.TR("LABELNEW"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                    CC.ToolTip = ""
                     If IsNothing(CC) Then Return False
+                    CC.ToolTip = ""
                     CC.OptionsColumn.FixedWidth = True
 
                 End With
@@ -217,7 +217,7 @@ Partial Friend Class CEditorTabelle
                     DR("tablename") = K
                 End If
 
-                T.Rows.Add(DR)
+                If Not IsDBNull(DR("tablename")) Then T.Rows.Add(DR)
             Next
 
             FM.SelezioneSingola = True
@@ -853,7 +853,8 @@ Partial Friend Class CEditorTabelle
 
                     ' Copying the line table is offered only for TTYPE 4 tables whose line table
                     ' exists.
-                    If NT.ConvertiInDizionario(ROW("param"))("TTYPE") = 4 And NT.Sistema.ListaTabelle.Contains(Vecchia) Then
+                    Dim PD As Dictionary(Of String, Object) = NT.ConvertiInDizionario(ROW("param"))
+                    If Not IsNothing(PD) AndAlso PD.ContainsKey("TTYPE") AndAlso PD("TTYPE") = 4 AndAlso NT.Sistema.ListaTabelle.Contains(Vecchia) Then
                         If NT.CBOX(NT.TR("DUPLICATEADDICTABLE") & " " & Vecchia & "?", FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.Si Then
                             DuplicaSTD = True
                         End If
@@ -872,7 +873,7 @@ Partial Friend Class CEditorTabelle
 
                     If DuplicaSTD Then
                         If Not DB.DuplicaTabella(NT.Sistema, Vecchia, Nuova, Errore) Then
-                            FM.VisualizzaErrore(NT.TR("SELECTTABLETODUP"))
+                            FM.VisualizzaErrore(Errore.MessaggioErrore)
                             Me.Cursor = Cursors.Default
                             Exit Sub
                         End If
@@ -924,7 +925,7 @@ Partial Friend Class CEditorTabelle
                     RaiseEvent AggiuntaTabella(Me, NomeTabella)
 
                     If DuplicaSTD Then
-                        RaiseEvent AggiuntaTabella(Me, Vecchia)
+                        RaiseEvent AggiuntaTabella(Me, Nuova)
                     End If
 
                     ' Marks the page as changed.
@@ -1059,7 +1060,9 @@ Partial Friend Class CEditorTabelle
 
                     ' Reloaded inside Begin/EndDataUpdate so the grid redraws once.
                     CTabella2.VistaGriglia.BeginDataUpdate()
-                    Me.CTabella2.TabellaDati = NT.Sistema.Tabella("SELECT * FROM so_tables WHERE tablename NOT LIKE 'so[_]%' ORDER BY tablename")
+                    If Not CaricaTabelle(Errore) Then
+                        FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    End If
                     CTabella2.VistaGriglia.EndDataUpdate()
 
                     If Not IsNothing(Me.Diagramma) Then
@@ -1307,7 +1310,7 @@ Partial Friend Class CEditorTabelle
 
                             ' A TTYPE 4 table passes its permissions to tablename & SuffissoRighe
                             ' when that table exists.
-                            If PR.ContainsKey("TTYPE") Then
+                            If Not IsNothing(PR) AndAlso PR.ContainsKey("TTYPE") Then
                                 If PR("TTYPE") = 4 Then
                                     If DB.EsisteTabella(DR("tablename") & NT.SuffissoRighe, NT.Sistema) Then
                                         If Not NP.ContainsKey(DR("tablename") & NT.SuffissoRighe) Then
@@ -1323,7 +1326,7 @@ Partial Friend Class CEditorTabelle
                                 End If
                             End If
 
-                            If PR.ContainsKey("additionals_tables") Then
+                            If Not IsNothing(PR) AndAlso PR.ContainsKey("additionals_tables") Then
                                 ' additionals_tables is read as a JSON array of plain values.
                                 For Each A As Newtonsoft.Json.Linq.JValue In PR("additionals_tables")
                                     If Not NP.ContainsKey(A.ToString) Then
@@ -1418,7 +1421,7 @@ Partial Friend Class CEditorTabelle
                                                 ' collection would throw.
                                                 TDD.Rows.Remove(DRD)
 
-                                                If FM.PaginaOpzioni.CEditorDatiTabelle1.CTabella5.TabellaDB.NomeTabella = DR("tablename") Then
+                                                If Not IsNothing(FM.PaginaOpzioni.CEditorDatiTabelle1.CTabella5.TabellaDB) AndAlso FM.PaginaOpzioni.CEditorDatiTabelle1.CTabella5.TabellaDB.NomeTabella = DR("tablename") Then
                                                     FM.PaginaOpzioni.CEditorDatiTabelle1.CTabella5.TabellaDB = Nothing
                                                 End If
 
@@ -1742,7 +1745,7 @@ Partial Friend Class CEditorTabelle
             End If
 
         Catch ex As Exception
-
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
