@@ -26,7 +26,7 @@ Partial Class CEditorUtenti
                 Return False
             End If
 
-            Dim f As New FSceltaSuVGriglia
+            Using f As New FSceltaSuVGriglia
             f.Text = NT.TR("NEWUSERCLOUD")
             AddHandler f.ControllaValori, AddressOf ControllaNuovoUtenteCloud
             f.AggiungiRiga(NT.TR("ADDRESSMAIL2"), "NOME", FSceltaSuVGriglia.TipoRiga.Testo, Nothing)
@@ -154,6 +154,7 @@ Partial Class CEditorUtenti
             End If
 
             NT.CBOX(NT.TR("MESSINVUSER"), FMessaggio.TipoPulsanti.OK, FMessaggio.TipoIcona.Info, "OK")
+            End Using
         Catch ex As Exception
             errore.CodiceErrore = "E332"
             errore.MessaggioErrore = ex.Message
@@ -182,7 +183,7 @@ Partial Class CEditorUtenti
     Private Function AggiungiUtenteLocale(ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
         Try
-            Dim f As New FSceltaSuVGriglia
+            Using f As New FSceltaSuVGriglia
             f.Text = NT.TR("NEWLOCALUSER")
             AddHandler f.ControllaValori, AddressOf ControllaNuovoUtenteLocale
             f.AggiungiRiga(NT.TR("USERNAME"), "NOME", FSceltaSuVGriglia.TipoRiga.Testo, Nothing)
@@ -231,7 +232,7 @@ Partial Class CEditorUtenti
             drnuovo("usermail") = ""
             drnuovo("colore") = CType(-1, Object)
             drnuovo("param") = sOpzioni
-            drnuovo("categories") = 0
+            drnuovo("categories") = sCtg
             ' The category text comes from sCtg, the value chosen in the dialog.
             drnuovo("tcategorie") = DB.GeneraStringaCategorieUtenti(NT.Sistema, sCtg)
 
@@ -245,6 +246,7 @@ Partial Class CEditorUtenti
 
             drnuovo("id") = mnut
             CTabella1.VistaGriglia.EndDataUpdate()
+            End Using
 
         Catch ex As Exception
             errore.CodiceErrore = "E333"
