@@ -59,7 +59,10 @@ Partial Friend Class CEditorUtenti
                         Exit Sub
                     End If
 
-                    Dim FR As New FSceltaSuVGriglia
+                    Dim VecchioNN As Object = r("NN")
+                    Dim VecchioHash As Object = r("password_hash")
+                    Dim VecchioTid As Object = r("tid")
+                    Using FR As New FSceltaSuVGriglia
                     FR.Text = NT.TR("NEWPASSWORD") & " (" & r("username") & ")"
                     AddHandler FR.ControllaValori, AddressOf ControllaNuovaPassword
                     FR.AggiungiRiga(NT.TR("ACTUALPASSWORD"), "P3", FSceltaSuVGriglia.TipoRiga.Password, Nothing)
@@ -77,6 +80,7 @@ Partial Friend Class CEditorUtenti
                     r("NN") = True
                     ' Cifro la password Vera
                     r("password_hash") = NT.ConvertiPassWordPHP(FR.Valore("P1"))
+                    End Using
                     r("tid") = NT.NTID
 
                     Dim SQL As String = ""
@@ -87,7 +91,11 @@ Partial Friend Class CEditorUtenti
                     SQL &= "password_hash='" & Replace(r("password_hash").ToString(), "'", "''") & "' WHERE gguid='" & Replace(r("gguid").ToString(), "'", "''") & "'"
 
                     If Not NT.Sistema.EseguiSQL(SQL, Errore, "292", False) Then
+                        r("NN") = VecchioNN
+                        r("password_hash") = VecchioHash
+                        r("tid") = VecchioTid
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
+                        Exit Sub
                     End If
                     FM.VisualizzaConferma(NT.TR("CONFIRMPASSWORDMOD"))
 
@@ -216,6 +224,7 @@ Partial Friend Class CEditorUtenti
             End Select
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             FM.VisualizzaErrore(ex.Message)
         End Try
 
