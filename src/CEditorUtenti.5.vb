@@ -71,61 +71,61 @@ Partial Class CEditorUtenti
 
                 Dim colExp As GridColumn
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "username", NT.TR("USERNAME"), 250, NT.ColoreTestoColonna, NT.ColoreDisattivatoCampo), False, errore, False)
+                If (IsNothing(colExp)) Then Return False
                 colExp.OptionsColumn.FixedWidth = True
                 colExp.ToolTip = ""
-                If (IsNothing(colExp)) Then Return False
 
                 ' The category and permission columns are added only for OpzioniAdmin users. The
                 ' grid shows columns in the order they are added here.
                 If NT.Sistema.OpzioniAdmin = True Then
                     colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tcategorie", NT.TR("CATEGORY"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If (IsNothing(colExp)) Then Return False
                     colExp.ToolTip = ""
                     colExp.OptionsColumn.FixedWidth = True
-                    If (IsNothing(colExp)) Then Return False
                     colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Check, "opzioni_base", NT.TR("OPTIONBASE"), 70, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If (IsNothing(colExp)) Then Return False
                     colExp.OptionsColumn.FixedWidth = True
                     colExp.ToolTip = ""
-                    If (IsNothing(colExp)) Then Return False
                     colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Check, "opzioni_admin", NT.TR("OPTIONADMIN"), 70, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If (IsNothing(colExp)) Then Return False
                     colExp.OptionsColumn.FixedWidth = True
                     ' The admin and easy option columns are created for admins but shown only when
                     ' OpzioniTotali is set.
                     colExp.Visible = OpzioniTotali
                     colExp.ToolTip = ""
-                    If (IsNothing(colExp)) Then Return False
                     colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Check, "opzioni_easy", NT.TR("OPTIONEASY"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                    If (IsNothing(colExp)) Then Return False
                     colExp.OptionsColumn.FixedWidth = True
                     colExp.Visible = OpzioniTotali
                     colExp.ToolTip = ""
-                    If (IsNothing(colExp)) Then Return False
                 End If
 
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "id", "ID", 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), False, errore, False)
+                If (IsNothing(colExp)) Then Return False
                 colExp.OptionsColumn.FixedWidth = True
                 colExp.ToolTip = ""
-                If (IsNothing(colExp)) Then Return False
 
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "email_utente", NT.TR("MAIL"), 250, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                colExp.ToolTip = ""
                 If (IsNothing(colExp)) Then Return False
+                colExp.ToolTip = ""
 
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "nome_utente", NT.TR("PERSONNAME"), 250, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                colExp.ToolTip = ""
                 If (IsNothing(colExp)) Then Return False
+                colExp.ToolTip = ""
 
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "iniziali_utente", NT.TR("INITIALS"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                colExp.ToolTip = ""
                 If (IsNothing(colExp)) Then Return False
+                colExp.ToolTip = ""
 
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Colore, "colore", NT.TR("USERCOLOR"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
+                If (IsNothing(colExp)) Then Return False
                 colExp.OptionsColumn.FixedWidth = True
                 colExp.ToolTip = ""
-                If (IsNothing(colExp)) Then Return False
 
                 colExp = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Check, "usercloud", NT.TR("CLOUD"), 50, NT.ColoreTestoColonna, NT.ColoreDisattivatoCampo), False, errore, False)
+                If (IsNothing(colExp)) Then Return False
                 colExp.OptionsColumn.FixedWidth = True
                 colExp.ToolTip = ""
-                If (IsNothing(colExp)) Then Return False
 
             End If
 
@@ -322,6 +322,7 @@ Partial Class CEditorUtenti
             End If
 
             ' The row style reads the "admin" column, so that column must stay in TabDati.
+            RemoveHandler CTabella1.StileRiga, AddressOf StileRiga
             AddHandler CTabella1.StileRiga, AddressOf StileRiga
             CTabella1.TabellaDati = TabDati
             ' Non-admins get layout rows 1 and 2 collapsed to zero height. Admins get 70 and 50.
