@@ -31,7 +31,7 @@ Partial Friend Class CEditorUtenti
                     If dr!nome_utente <> "" Then
                         If lusername.Contains(UCase(dr!nome_utente)) Then
                             errore.CodiceErrore = "DUPUSER"
-                            errore.MessaggioErrore = NT.TR("DUPUSER") & " (" & dr!iniziali_utente & ")"
+                            errore.MessaggioErrore = NT.TR("DUPUSER") & " (" & dr!nome_utente & ")"
                             Return False
                         End If
                         lusername.Add(UCase(dr!nome_utente))
@@ -72,7 +72,7 @@ Partial Friend Class CEditorUtenti
                 If dr.RowState <> DataRowState.Deleted Then
                     ' This runs after the admin check, so whatever the grid says, the logged-in
                     ' user keeps base and admin rights and is never saved as easy.
-                    If NT.Sistema.NomeUtente = dr("username") And (dr!opzioni_easy = 1 Or dr!opzioni_admin = 0) Then
+                    If NT.Sistema.NomeUtente = dr("username") And (dr!opzioni_easy = 1 Or dr!opzioni_admin = 0 Or dr!opzioni_base = 0) Then
                         dr!NN = True
                         dr!opzioni_base = 1
                         dr!opzioni_admin = 1
@@ -160,7 +160,7 @@ Partial Friend Class CEditorUtenti
                             SQL &= "param='" & NT.CONVAP(JsonConvert.SerializeObject(json)) & "'"
 
                         Catch ex As Exception
-
+                            Throw
                         End Try
 
                         SQL &= " WHERE gguid='" & NT.CONVAP(dr!gguid) & "'"
@@ -285,11 +285,12 @@ Partial Friend Class CEditorUtenti
                     dr!NN = True
                 End If
             Next
-            CTabella1.VistaGriglia.EndDataUpdate()
         Catch ex As Exception
             errore.CodiceErrore = "E216"
             errore.MessaggioErrore = ex.Message
             Return False
+        Finally
+            CTabella1.VistaGriglia.EndDataUpdate()
         End Try
         Return True
     End Function
