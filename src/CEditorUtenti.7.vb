@@ -116,6 +116,7 @@ Partial Friend Class CEditorUtenti
 
             Albero.EndUpdate()
         Catch ex As Exception
+            Albero.EndUpdate()
             MMain.FM.VisualizzaErrore("E900 - " & ex.Message)
         End Try
     End Sub
@@ -408,13 +409,15 @@ Partial Friend Class CEditorUtenti
         Return Nothing
     End Function
 
+    Private Shared ReadOnly FontNodoRadice As New System.Drawing.Font("Arial", 10, FontStyle.Bold)
+
     Private Sub Albero_NodeCellStyle(sender As Object, e As GetCustomNodeCellStyleEventArgs) Handles Albero.NodeCellStyle
         Dim ColorazioneModifica As Boolean = False
         Dim Colorazione As String = ""
         ' TreeListColumnN shows value index N-1. Only the first column is skipped for colouring;
         ' there, top-level table nodes get a bold font.
         If e.Column.Name = "TreeListColumn1" Then
-            If IsNothing(e.Node.ParentNode) Then e.Appearance.Font = New System.Drawing.Font("Arial", 10, FontStyle.Bold)
+            If IsNothing(e.Node.ParentNode) Then e.Appearance.Font = FontNodoRadice
         ElseIf e.Column.Name = "TreeListColumn2" Then
             Colorazione = e.Node.GetValue(1)
             ColorazioneModifica = True
