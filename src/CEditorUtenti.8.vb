@@ -22,7 +22,7 @@ Partial Friend Class CEditorUtenti
                 ' Each kind is tested in its own If, and only one can match a given DT(0).
                 If DT(0) = "tabella" Then
 
-                    Dim FScelta As New FSceltaSuVGriglia
+                    Using FScelta As New FSceltaSuVGriglia
                     FScelta.Text = MMain.NT.TR("TABLE") & " (" & DT(1) & ")"
                     FScelta.AggiungiRiga(MMain.NT.TR("DISPLAYABLE"), "P1", FSceltaSuVGriglia.TipoRiga.CategorieUtenti, Nothing)
                     FScelta.AggiungiRiga(MMain.NT.TR("EDITABLE"), "P2", FSceltaSuVGriglia.TipoRiga.CategorieUtenti, Nothing)
@@ -47,6 +47,7 @@ Partial Friend Class CEditorUtenti
                     Nodo.Tag(4) = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P3"))
                     Nodo.Tag(5) = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P4"))
                     Nodo.Tag(6) = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P5"))
+                    End Using
 
                     Dim SQL As String = "UPDATE so_tables SET "
                     SQL &= "displayable=" & Nodo.Tag(2) & ","
@@ -77,7 +78,7 @@ Partial Friend Class CEditorUtenti
 
                 If DT(0) = "campo" Then
 
-                    Dim FScelta As New FSceltaSuVGriglia
+                    Using FScelta As New FSceltaSuVGriglia
                     FScelta.Text = MMain.NT.TR("FIELD") & " (" & DT(2) & " - " & DT(3) & ")"
                     FScelta.AggiungiRiga(MMain.NT.TR("DISPLAYABLE"), "P1", FSceltaSuVGriglia.TipoRiga.CategorieUtenti, Nothing)
                     FScelta.AggiungiRiga(MMain.NT.TR("EDITABLE"), "P2", FSceltaSuVGriglia.TipoRiga.CategorieUtenti, Nothing)
@@ -92,6 +93,7 @@ Partial Friend Class CEditorUtenti
                     Nodo.Tag(2) = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P1"))
                     Nodo.Tag(3) = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P2"))
                     Nodo.Tag(4) = MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P3"))
+                    End Using
 
                     Dim SQL As String = "UPDATE so_fields SET "
                     SQL &= "displayable=" & Nodo.Tag(2) & ","
@@ -118,15 +120,15 @@ Partial Friend Class CEditorUtenti
                     ' update and no sync happen when nothing changed.
                     If NewPermesso = Nodo.Tag(2) Or NewPermesso = -1 Then Exit Sub
 
-                    Nodo.Tag(2) = NewPermesso
-
                     Dim SQL As String = "UPDATE so_forms SET "
-                    SQL &= "displayable=" & Nodo.Tag(2) & ","
+                    SQL &= "displayable=" & NewPermesso & ","
                     SQL &= "tid=" & MMain.NT.NTID() & " WHERE gguid='" & Replace(CStr(DT(1)), "'", "''") & "'"
                     If MMain.NT.Sistema.EseguiSQL(SQL, MMain.Errore, "SCUT", False) = False Then
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                         Exit Sub
                     End If
+
+                    Nodo.Tag(2) = NewPermesso
 
                     MMain.FM.PaginaOpzioni.CEditorModuli1.CaricaModuli(MMain.Errore)
                     AggiornaNodiPermessi()
@@ -138,15 +140,15 @@ Partial Friend Class CEditorUtenti
 
                     Dim NewPermesso As Double = ImpostaPermessoVisualizzazione(Nodo.Tag(2), MMain.NT.TR("SCRIPT") & " (" & DT(2) & ")")
                     If NewPermesso = Nodo.Tag(2) Or NewPermesso = -1 Then Exit Sub
-                    Nodo.Tag(2) = NewPermesso
 
                     Dim SQL As String = "UPDATE so_scriptslua SET "
-                    SQL &= "scriptenable=" & Nodo.Tag(2) & ","
+                    SQL &= "scriptenable=" & NewPermesso & ","
                     SQL &= "tid=" & MMain.NT.NTID() & " WHERE gguid='" & Replace(CStr(DT(1)), "'", "''") & "'"
                     If MMain.NT.Sistema.EseguiSQL(SQL, MMain.Errore, "SCUT", False) = False Then
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                         Exit Sub
                     End If
+                    Nodo.Tag(2) = NewPermesso
 
                     ' PrimoCaricamento is set before CaricaScript, so this reload runs with it set
                     ' to True.
@@ -161,15 +163,15 @@ Partial Friend Class CEditorUtenti
 
                     Dim NewPermesso As Double = ImpostaPermessoVisualizzazione(Nodo.Tag(2), MMain.NT.TR("PRINTER") & " (" & DT(2) & ")")
                     If NewPermesso = Nodo.Tag(2) Or NewPermesso = -1 Then Exit Sub
-                    Nodo.Tag(2) = NewPermesso
 
                     Dim SQL As String = "UPDATE so_prints SET "
-                    SQL &= "displayable=" & Nodo.Tag(2) & ","
+                    SQL &= "displayable=" & NewPermesso & ","
                     SQL &= "tid=" & MMain.NT.NTID() & " WHERE gguid='" & Replace(CStr(DT(1)), "'", "''") & "'"
                     If MMain.NT.Sistema.EseguiSQL(SQL, MMain.Errore, "SCUT", False) = False Then
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                         Exit Sub
                     End If
+                    Nodo.Tag(2) = NewPermesso
 
                     AggiornaNodiPermessi()
                     MMain.FM.SincronizzaSilenzioso()
@@ -180,15 +182,15 @@ Partial Friend Class CEditorUtenti
 
                     Dim NewPermesso As Double = ImpostaPermessoVisualizzazione(Nodo.Tag(2), MMain.NT.TR("SCHEMES") & " (" & DT(2) & ")")
                     If NewPermesso = Nodo.Tag(2) Or NewPermesso = -1 Then Exit Sub
-                    Nodo.Tag(2) = NewPermesso
 
                     Dim SQL As String = "UPDATE so_schemesmo SET "
-                    SQL &= "displayable=" & Nodo.Tag(2) & ","
+                    SQL &= "displayable=" & NewPermesso & ","
                     SQL &= "tid=" & MMain.NT.NTID() & " WHERE gguid='" & Replace(CStr(DT(1)), "'", "''") & "'"
                     If MMain.NT.Sistema.EseguiSQL(SQL, MMain.Errore, "SCUT", False) = False Then
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                         Exit Sub
                     End If
+                    Nodo.Tag(2) = NewPermesso
 
                     AggiornaNodiPermessi()
                     MMain.FM.SincronizzaSilenzioso()
@@ -205,7 +207,7 @@ Partial Friend Class CEditorUtenti
     ''' </summary>
     Private Function ImpostaPermessoVisualizzazione(Permesso As Double, Titolo As String) As Double
 
-        Dim FScelta As New FSceltaSuVGriglia
+        Using FScelta As New FSceltaSuVGriglia
         FScelta.Text = Titolo
         FScelta.AggiungiRiga(MMain.NT.TR("DISPLAYABLE"), "P1", FSceltaSuVGriglia.TipoRiga.CategorieUtenti, Nothing)
         FScelta.Height = 250
@@ -213,6 +215,7 @@ Partial Friend Class CEditorUtenti
         FScelta.ShowDialog()
         If FScelta.ChiusoConX = True Then Return -1.0#
         Return MMain.DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, FScelta.Valore("P1"))
+        End Using
 
     End Function
 
