@@ -133,6 +133,7 @@ Partial Friend Class CAnagrafica
     End Sub
 
 
+    Private Shared ReadOnly FontNodoAttuale As New Font("Calibri", 10, FontStyle.Bold)
     ''' <summary>
     ''' Highlights only the current node, with the row focus colour and bold text.
     ''' </summary>
@@ -140,7 +141,7 @@ Partial Friend Class CAnagrafica
         If IsNothing(Me.NodoAttuale) = False Then
             If e.Node.Equals(Me.NodoAttuale) Then
                 e.Appearance.BackColor = NT.ColoreFocusSfondoRiga
-                e.Appearance.Font = New Font("Calibri", 10, FontStyle.Bold)
+                e.Appearance.Font = FontNodoAttuale
             End If
         End If
     End Sub
