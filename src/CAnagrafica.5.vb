@@ -325,13 +325,13 @@ Partial Class CAnagrafica
                         Eliminato = True
                     End If
                 End If
-                ' The after scripts run whether or not the delete was attempted or succeeded.
-                If NT.Sistema.IndiceScript.ContainsKey(Me.CTabella1.NomeTabella & "-" & 23) Then
+                ' The after scripts run only when the delete succeeded.
+                If Eliminato AndAlso NT.Sistema.IndiceScript.ContainsKey(Me.CTabella1.NomeTabella & "-" & 23) Then
                     If NT.Sistema.IndiceScript(Me.CTabella1.NomeTabella & "-" & 23).Execute(FM, NT, DB, Me.CTabella1, riga, Errore) = False Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                     End If
                 End If
-                If NT.Sistema.IndiceScriptLUA.ContainsKey(Me.CTabella1.NomeTabella & "-" & 23) Then
+                If Eliminato AndAlso NT.Sistema.IndiceScriptLUA.ContainsKey(Me.CTabella1.NomeTabella & "-" & 23) Then
                     For Each ScriptLUA As CLUA.CScriptLUA In NT.Sistema.IndiceScriptLUA.Item(Me.CTabella1.NomeTabella & "-" & 23)
                         CType(ScriptLUA.Script.Globals("tableview"), CLUA.TableView).Tabella = Me.CTabella1
                         CType(ScriptLUA.Script.Globals("datarow"), CLUA.DataRow).Riga = riga
@@ -368,12 +368,12 @@ Partial Class CAnagrafica
                         Eliminato = True
                     End If
                 End If
-                If NT.Sistema.IndiceScript.ContainsKey(Me.CTabella1.NomeTabella & "-" & 20) Then
+                If Eliminato AndAlso NT.Sistema.IndiceScript.ContainsKey(Me.CTabella1.NomeTabella & "-" & 20) Then
                     If NT.Sistema.IndiceScript(Me.CTabella1.NomeTabella & "-" & 20).Execute(FM, NT, DB, Me.CTabella1, riga, Errore) = False Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                     End If
                 End If
-                If NT.Sistema.IndiceScriptLUA.ContainsKey(Me.CTabella1.NomeTabella & "-" & 20) Then
+                If Eliminato AndAlso NT.Sistema.IndiceScriptLUA.ContainsKey(Me.CTabella1.NomeTabella & "-" & 20) Then
                     For Each ScriptLUA As CLUA.CScriptLUA In NT.Sistema.IndiceScriptLUA.Item(Me.CTabella1.NomeTabella & "-" & 20)
                         CType(ScriptLUA.Script.Globals("tableview"), CLUA.TableView).Tabella = Me.CTabella1
                         CType(ScriptLUA.Script.Globals("datarow"), CLUA.DataRow).Riga = riga
