@@ -112,6 +112,8 @@ Partial Friend Class CLUA
                     ' uses StreamReader's default UTF-8 decoding.
                     Dim reader As New StreamReader(ex.Response.GetResponseStream, System.Text.Encoding.Default)
                     Dim responseText As String = reader.ReadToEnd()
+                    reader.Close()
+                    ex.Response.Close()
                     If parse Then
                         Try
                             messageerror = ex.Message
@@ -132,10 +134,6 @@ Partial Friend Class CLUA
                                     CType(MMain.LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text &= vbCrLf & l.ToString(Formatting.Indented)
                                 End If
 
-                                If IsNothing(MMain.LUA.GestoreOutput.Testo) = False Then
-                                    Dim l As JToken = JToken.Parse(responseText)
-                                    CType(MMain.LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text &= vbCrLf & l.ToString(Formatting.Indented)
-                                End If
                                 MMain.FM.Cursor = Cursors.Default
                                 Return sistemadizionario(Dict_json)
                             End If
@@ -245,13 +243,13 @@ Partial Friend Class CLUA
                 dataStream.Close()
 
                 Dim response As HttpWebResponse = CType(request.GetResponse, HttpWebResponse)
-                Dim reader As New StreamReader(response.GetResponseStream, System.Text.Encoding.Default)
+                Dim reader As New StreamReader(response.GetResponseStream, System.Text.Encoding.UTF8)
 
                 If parse Then
                     Dim ress As String = reader.ReadToEnd
-                    Dim json_response As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ress)
                     reader.Close()
                     response.Close()
+                    Dim json_response As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ress)
                     If IsNothing(MMain.LUA.GestoreOutput.Testo) = False Then
                         Dim o As JToken = JToken.Parse(ress)
                         CType(MMain.LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text &= vbCrLf & o.ToString(Formatting.Indented)
@@ -270,6 +268,8 @@ Partial Friend Class CLUA
                 If IsNothing(ex.Response) = False Then
                     Dim reader As New StreamReader(ex.Response.GetResponseStream, System.Text.Encoding.Default)
                     Dim erjsons As String = reader.ReadToEnd
+                    reader.Close()
+                    ex.Response.Close()
                     If parse Then
                         Try
                             messageerror = ex.Message
