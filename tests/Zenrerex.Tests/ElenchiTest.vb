@@ -165,6 +165,23 @@ Public Class ElenchiTest
         Assert.Equal(3, CType(Trova(Of DevExpress.XtraGrid.GridControl)(A, Function(g) TypeOf g.MainView Is DevExpress.XtraGrid.Views.Layout.LayoutView).DataSource, DataTable).Rows.Count)
     End Sub
 
+    ' Job 5.1: a partial total whose filter matches no row shows 0, not the sum of the rows the list shows.
+    <Fact>
+    Public Sub TotaleParzialeSenzaRigheZero()
+        Apri(CDati.TipoModulo.Anagrafica, "{""TOTDATA"":""[quando]"",""FIELDP"":""[importo]"",""FSQLP"":""nome='Nessuno'""}")
+        ' A number field worth 5 on every row; the section is opened again to show it.
+        Dim S As CSistema = MMain.NT.Sistema, E As New CPocketSell.CErrore
+        Dim Cat As Double = MMain.DB.GeneraBitWiseCategorieUtenti(S, MMain.DB.GeneraStringaCategorieUtenti(S, S.CategoriaUtente))
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.NumeroVirgola, "clienti", "importo", "Importo") With {.VisualizzaColonna = True, .Visualizzabile = Cat, .Editabile = Cat}, S, E, False, False, False), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("UPDATE clienti SET importo=5", E, "T1"), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Assert.True(MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
+        MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Sezione"))
+        Dim A As CAnagrafica = MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0)
+        A.CalcolaTotali()
+        Assert.Equal(0.0, CDbl(Trova(Of CBoxInfo)(A).TextEdit1.EditValue))
+    End Sub
+
     ' Job 5.12: columns hidden and the width mode chosen are saved and come back when the section is opened again.
     <Fact>
     Public Sub ColonneSceltePersistono()
