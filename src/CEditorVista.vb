@@ -21,6 +21,7 @@ Partial Class CEditorVista
     ''' deletes it. Nothing means new tables go at the root.
     ''' </summary>
     Private NodoAttuale As TreeListNode = Nothing
+    Private Shared ReadOnly FontNodoAttuale As New Font("Calibri", 10, FontStyle.Bold)
     Public Vista As CVista = Nothing
     Public ContenitoreVista As CVista = Nothing
     Public PaginaTab As DevExpress.XtraTab.XtraTabPage = Nothing
@@ -966,7 +967,7 @@ Partial Class CEditorVista
         ' here.
         If e.Node.Equals(NodoAttuale) Then
             e.Appearance.BackColor = MMain.NT.ColoreFocusSfondoRiga
-            e.Appearance.Font = New Font("Calibri", 10, FontStyle.Bold)
+            e.Appearance.Font = FontNodoAttuale
         End If
     End Sub
 
