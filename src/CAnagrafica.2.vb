@@ -107,7 +107,7 @@ Partial Class CAnagrafica
                     ' loop does not apply the box's FiltroSQL, and the result is not rounded. For
                     ' example, rows holding 1.5 and 2.25 give 3.75.
                     If Fallback = True Then
-                        Dim Accumulo As Single = 0
+                        Dim Accumulo As Double = 0
                         For Riga As Integer = 0 To Me.CTabella1.VistaGriglia.RowCount - 1
                             Dim Dr As DataRow = Me.CTabella1.VistaGriglia.GetDataRow(Riga)
                             If Dr IsNot Nothing AndAlso Not IsDBNull(Dr(Box.CampoValore)) Then Accumulo += Dr(Box.CampoValore)
