@@ -257,7 +257,7 @@ Partial Class CAnagrafica
                 dtEntities.Columns.Add(uid)
                 If IsNothing(DB.AggiungiColonnaGriglia(NT.Sistema, selezione.CTabella1.VistaGriglia, selezione.CTabella1, New CDati.CCampo("utenti", NT.TR("USERS"), CDati.TipoCampo.Testo), False, Errore, False)) Then
                     FM.VisualizzaErrore(Errore.MessaggioErrore)
-
+                    selezione.Dispose()
                     Exit Sub
 
                 End If
@@ -306,7 +306,7 @@ Partial Class CAnagrafica
                     dtRow("gguid") = Guid.NewGuid.ToString
                     dtRow("ind") = Riga("ind")
                     dtRow("utenti") = Nome
-                    dtRow("oggetto") = ""
+                    dtRow("oggetto") = CStr(Riga("username"))
                     dtRow("CC") = 0
                     dtEntities.Rows.Add(dtRow)
                 Next
@@ -320,8 +320,8 @@ Partial Class CAnagrafica
                         ' Deleted rows are skipped; every other row has its ind written back and
                         ' is queued through SalvaMultiInSyncBox.
                         If riga.RowState <> DataRowState.Deleted Then
-                            NT.Sistema.EseguiSQL("UPDATE so_localusers set ind=" & riga("ind") & ",tid=" & NT.NTID & " WHERE username='" & NT.CONVAP(CStr(riga("utenti"))) & "'", Errore, "U1", False)
-                            DB.SalvaMultiInSyncBox(NT.Sistema, "so_localusers", "SELECT gguid FROM  so_localusers WHERE username='" & NT.CONVAP(CStr(riga("utenti"))) & "'", 0)
+                            NT.Sistema.EseguiSQL("UPDATE so_localusers set ind=" & riga("ind") & ",tid=" & NT.NTID & " WHERE username='" & NT.CONVAP(CStr(riga("oggetto"))) & "'", Errore, "U1", False)
+                            DB.SalvaMultiInSyncBox(NT.Sistema, "so_localusers", "SELECT gguid FROM  so_localusers WHERE username='" & NT.CONVAP(CStr(riga("oggetto"))) & "'", 0)
                         End If
                     Next
                     ImpostaAgenda()
@@ -330,6 +330,7 @@ Partial Class CAnagrafica
                         FM.PaginaOpzioni.CEditorUtenti1.CaricaUtenti(Errore)
                     End If
                 End If
+                selezione.Dispose()
             End If
 
 
