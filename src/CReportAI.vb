@@ -268,7 +268,7 @@ Friend Class CReportAI
                     Dim ColonneDB As New DataTable
                     ' Column types come from the first record only. A JSON string becomes String.
                     ' A value whose text is exactly 14 characters becomes DateTime if NumToTid
-                    ' accepts it, otherwise it gets no column and is left out of the table.
+                    ' accepts it, otherwise Double.
                     ' Anything else, including null and boolean, becomes Double.
                     For Each riga As JObject In records
                         For Each x In riga.Properties
@@ -278,15 +278,18 @@ Friend Class CReportAI
                                 colonna.DataType = System.Type.GetType("System.String")
                                 ColonneDB.Columns.Add(colonna)
                             ElseIf Len(x.Value.ToString) = 14 Then
-                                If Not IsNothing(MMain.NT.NumToTid(CDbl(x.Value), True)) Then
+                                If MMain.NT.NumToTid(CDbl(x.Value), True) <> Nothing Then
                                     Dim colonna As New DataColumn
                                     colonna.ColumnName = x.Name
                                     colonna.DataType = System.Type.GetType("System.DateTime")
                                     ColonneDB.Columns.Add(colonna)
+                                    colonnedatatime.Add(x.Name)
+                                Else
+                                    Dim colonna As New DataColumn
+                                    colonna.ColumnName = x.Name
+                                    colonna.DataType = System.Type.GetType("System.Double")
+                                    ColonneDB.Columns.Add(colonna)
                                 End If
-                                ' Added even when no column was created. The row loop only walks
-                                ' existing columns, so such a name is never read.
-                                colonnedatatime.Add(x.Name)
                             Else
                                 Dim colonna As New DataColumn
                                 colonna.ColumnName = x.Name
