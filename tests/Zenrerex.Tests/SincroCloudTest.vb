@@ -448,4 +448,14 @@ Public Class SincroCloudTest
             Assert.Contains("names no table", R("body")("result")("data")("error_message").ToString)
         End Using
     End Sub
+
+    ''' <summary>A chat table answer whose 14-digit number is no timestamp keeps the number.</summary>
+    <Fact>
+    Public Sub LaChatAIMostraUnCodiceDi14Cifre()
+        Using T As New CChatAITabella
+            T.Risposta = Newtonsoft.Json.Linq.JObject.Parse("{""body"":{""query"":""codici"",""result"":{""result"":""OK"",""data"":{""error"":false,""records"":[{""codice"":12345678901234}]}}}}")
+            Dim D As DataTable = T.Griglia.DataSource
+            Assert.Equal(12345678901234.0, D.Rows(0)("codice"))
+        End Using
+    End Sub
 End Class
