@@ -86,7 +86,7 @@ Partial Class CLUA
                     Dim r As Boolean = True
                     ' The scan restarts from the first field after every match, because removing a
                     ' field shifts the indexes of the fields after it. The loop ends only when a
-                    ' full pass finds no field whose name starts with "<".
+                    ' full pass finds no "<P>" field.
                     While r
                         r = False
                         For i As Integer = 0 To FM.TInizioReport.TextFields.Count - 1
@@ -99,9 +99,9 @@ Partial Class CLUA
                                     ' 3 and 1 pages writes "6".
                                     r1.Text = calcolapagenumber_prec.ToString
                                     FM.TInizioReport.TextFields.Remove(r1, True)
+                                    r = True
+                                    Exit For
                                 End If
-                                r = True
-                                Exit For
                             End If
                         Next
                     End While
@@ -187,9 +187,9 @@ Partial Class CLUA
                                 If r1.Name = "<P>" Then
                                     r1.Text = calcolapagenumber_prec.ToString
                                     FM.TInizioReport.TextFields.Remove(r1, True)
+                                    r = True
+                                    Exit For
                                 End If
-                                r = True
-                                Exit For
                             End If
                         Next
                     End While
@@ -308,9 +308,9 @@ Partial Class CLUA
                                 If r1.Name = "<P>" Then
                                     r1.Text = calcolapagenumber_prec.ToString
                                     f.Testo.TextFields.Remove(r1, True)
+                                    r = True
+                                    Exit For
                                 End If
-                                r = True
-                                Exit For
                             End If
                         Next
                     End While
