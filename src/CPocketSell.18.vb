@@ -305,9 +305,9 @@ Partial Class CPocketSell
                                     ' The field is removed but its text is kept, leaving the total
                                     ' as plain text in the document.
                                     MMain.FM.TestoCopia.TextFields.Remove(campo, True)
+                                    cont = True
+                                    Exit For
                                 End If
-                                cont = True
-                                Exit For
                             End If
                         Next
                     End While
