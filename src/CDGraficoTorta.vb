@@ -186,16 +186,16 @@ Friend Class CDGraficoTorta
       Dim ArrPoint As List(Of Object()) = New List(Of Object())()
       For Each Coppia As JObject In arrcampi
         Dim Tabella As String = Coppia("TABLE")
-        If IsNothing(Tabella) Or Tabella = "" Then Exit Sub
+        If IsNothing(Tabella) Or Tabella = "" Then Continue For
         Dim Ctb As CDati.CTabellaDB = DB.CreaCTabellaDB(NT.Sistema, Tabella)
         If IsNothing(Ctb) OrElse NT.NPER(Ctb.Visualizzabile) = False Then Continue For
         Dim Campodata As String = Coppia("CDATE")
-        If IsNothing(Campodata) Then Exit Sub
-        If Campodata = "" Or Campodata = "[]" Then Exit Sub
+        If IsNothing(Campodata) Then Continue For
+        If Campodata = "" Or Campodata = "[]" Then Continue For
         Campodata = NT.NPAR(Campodata)
         Dim CampoControllo As String = Coppia("CNUMBER")
-        If IsNothing(CampoControllo) Then Exit Sub
-        If CampoControllo = "" Or CampoControllo = "[]" Then Exit Sub
+        If IsNothing(CampoControllo) Then Continue For
+        If CampoControllo = "" Or CampoControllo = "[]" Then Continue For
         CampoControllo = NT.NPAR(CampoControllo)
         Dim xcolore As Color = NT.COLORE(Coppia("COLOR").ToObject(Of Integer))
         Dim FiltroSQL As String = Coppia("SQL").ToString
