@@ -20,13 +20,13 @@ Partial Class CDGraficoIstogramma
             Dim periodo As CDati.TipoPeriodo = _Parametri.Item("PERIOD").ToObject(Of Integer)
             For Each nS As JObject In SERIES
                 Dim NL As String = nS.Item("TABLE")
-                If IsNothing(NL) Or NL = "" Then Exit Sub
+                If IsNothing(NL) Or NL = "" Then Continue For
                 Dim T As CDati.CTabellaDB = DB.CreaCTabellaDB(NT.Sistema, NL)
                 If IsNothing(T) OrElse Not NT.NPER(T.Visualizzabile) Then Continue For
                 Dim [CDATE] As String = nS.Item("CDATE")
                 Dim CNUMBER As String = nS.Item("CNUMBER")
-                If IsNothing([CDATE]) Or IsNothing(CNUMBER) Then Exit Sub
-                If [CDATE] = "" Or [CDATE] = "[]" Or CNUMBER = "" Or CNUMBER = "[]" Then Exit Sub
+                If IsNothing([CDATE]) Or IsNothing(CNUMBER) Then Continue For
+                If [CDATE] = "" Or [CDATE] = "[]" Or CNUMBER = "" Or CNUMBER = "[]" Then Continue For
                 [CDATE] = NT.NPAR([CDATE])
                 CNUMBER = NT.NPAR(CNUMBER)
                 Dim FILTRO As String = nS.Item("SQL").ToString
