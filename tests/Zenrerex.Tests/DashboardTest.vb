@@ -94,6 +94,16 @@ Public Class DashboardTest
         Assert.Equal({12.5, 30.0}, CType(S.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CDbl(r(S.ValueDataMembers(0)))).OrderBy(Function(v) v))
     End Sub
 
+    ' Job 9.1: a line series left without a date field is skipped, and the series after it is still drawn.
+    <Fact>
+    Public Sub LineaSaltaSerieIncompleta()
+        Dim D As CDashBoard = Apri("{""USERS"":{""admin"":{""GRIDTYPE"":1,""WIDGET"":[{""TYPE"":5,""PARAM"":{""TITLE"":""Andamento"",""PERIOD"":3,""SERIES"":[" &
+            "{""TABLE"":""vendite"",""CDATE"":"""",""LABEL"":"""",""CNUMBER"":""[importo]"",""CARGUMENT"":"""",""COLOR"":-65536,""SQL"":""""}," &
+            "{""TABLE"":""vendite"",""CDATE"":""[quando]"",""LABEL"":"""",""CNUMBER"":""[importo]"",""CARGUMENT"":"""",""COLOR"":-16776961,""SQL"":""""}]}}]}}}")
+        Dim S = Trova(Of DevExpress.XtraCharts.ChartControl)(D.Pannelli(0).Controls(0)).Series.Single()
+        Assert.Equal("quando", S.ArgumentDataMember)
+    End Sub
+
     ' Job 9.5: a grid chosen from the menu is saved for the user and comes back, widgets and titles included, on reopening.
     <Fact>
     Public Sub LayoutSalvatoTornaAllaRiapertura()
