@@ -1926,7 +1926,7 @@ Partial Friend Class CDati
 
                     Dim REditBox As New RepositoryItemSpinEdit
 
-                    REditBox.Tag = "###numerointero##"
+                    REditBox.Tag = "##numerointero##"
                     REditBox.IsFloatValue = False
                     ' This is the 16-bit signed range, whole numbers only.
                     REditBox.MinValue = -32768
@@ -1960,7 +1960,7 @@ Partial Friend Class CDati
 
                     Dim REditBox As New RepositoryItemSpinEdit
 
-                    REditBox.Tag = "###numerointerob##"
+                    REditBox.Tag = "##numerointerob##"
                     REditBox.IsFloatValue = False
                     ' This is the 16-bit unsigned range, whole numbers only.
                     REditBox.MinValue = 0
