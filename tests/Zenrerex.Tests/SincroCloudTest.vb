@@ -201,6 +201,17 @@ Public Class SincroCloudTest
         Assert.Equal("Clienti", B.Tabella("SELECT formlabel FROM so_forms WHERE tablename='clienti'").Rows(0)(0))
     End Sub
 
+    ''' <summary>A row saved by a statement naming gguid after a value with a comma goes into the sync queue under its gguid.</summary>
+    <Fact>
+    Public Sub RigaConVirgolaPrimaDelGGUIDInCodaDiSincronizzazione()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim A As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        CopiaLocale(A, Account)
+        Dim G As String = Guid.NewGuid.ToString
+        Assert.True(A.EseguiSQL("INSERT INTO clienti (nome,gguid) VALUES ('Rossi, Mario','" & G & "')", E, "T"), E.MessaggioErrore)
+        Assert.Equal(1, A.Tabella("SELECT * FROM lo_syncbox WHERE tablename='clienti' AND gguid='" & G & "'").Rows.Count)
+    End Sub
+
     ''' <summary>
     ''' The file of a File field saved on one computer is sent with the sync and downloaded on another; when it is
     ''' replaced, the other computer's sync drops its local copy of the old one.
