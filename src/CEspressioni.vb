@@ -235,7 +235,7 @@ Class CEspressioni
                             End If
 
                         Case CDati.TipoCondizione.StrettamenteCompreso
-                            If (Riga(NT.NPAR(cond("C").ToString)) > NT.CONVI(cond("V1").ToString)) Or (Riga(NT.NPAR(cond("C").ToString)) < NT.CONVI(cond("V2").ToString)) Then
+                            If (Riga(NT.NPAR(cond("C").ToString)) > NT.CONVI(cond("V1").ToString)) And (Riga(NT.NPAR(cond("C").ToString)) < NT.CONVI(cond("V2").ToString)) Then
                                 Calcolo = False
                                 Exit For
                             End If
@@ -423,7 +423,7 @@ Class CEspressioni
                             End If
 
                         Case CDati.TipoCondizione.StrettamenteCompreso
-                            If (Dettaglio.ElencoCampi(NT.NPAR(cond("C").ToString))(False) > NT.CONVI(cond("V1").ToString)) Or (Dettaglio.ElencoCampi(NT.NPAR(cond("C").ToString))(False) < NT.CONVI(cond("V2").ToString)) Then
+                            If (Dettaglio.ElencoCampi(NT.NPAR(cond("C").ToString))(False) > NT.CONVI(cond("V1").ToString)) And (Dettaglio.ElencoCampi(NT.NPAR(cond("C").ToString))(False) < NT.CONVI(cond("V2").ToString)) Then
                                 Calcolo = False
                                 Exit For
                             End If
