@@ -320,11 +320,12 @@ Friend Class CElencoStati
                     Dim Colore As Color = MMain.NT.COLORE(Elemento("c"))
                     If PosIEM = -1 Then
                         Dim Immage As New Drawing.Bitmap(16, 16)
-                        Dim g As Graphics = Graphics.FromImage(Immage)
+                        Using g As Graphics = Graphics.FromImage(Immage)
                         Using nb As SolidBrush = New SolidBrush(Colore)
                             ' The fill starts at (1,1), leaving a one-pixel unpainted edge at the
                             ' top and left. The part beyond 16 pixels is clipped.
                             g.FillRectangle(nb, 1, 1, 16, 16)
+                        End Using
                         End Using
                         MMain.FM.ElencoImmagini.AddImage(Immage, Immagine)
                         NI.ImageIndex = Posizione
