@@ -140,4 +140,18 @@ Public Class SchedaTest
         Assert.True(Copia.Salva(E), E.MessaggioErrore)
         Assert.Equal(2, Righe.Count)
     End Sub
+
+    ''' <summary>An amount given as text with the local decimal comma keeps its cents in the card's field.</summary>
+    <Fact>
+    Public Sub ImportoConVirgolaLocaleTieneIDecimali()
+        Dim Prima As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+        Try
+            Dim Importo As New CDati.CCampoControllo With {.NomeCampo = "importo", .TipoCampo = CDati.TipoCampo.Valuta}
+            Importo(False) = "12,5"
+            Assert.Equal(12.5, CDbl(Importo(False)))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Prima
+        End Try
+    End Sub
 End Class
