@@ -72,7 +72,7 @@ Partial Friend Class CEDettaglioMobile
             If Scelta = FMessaggio.TipoMessaggio.Annulla Then Exit Sub
             If Scelta = FMessaggio.TipoMessaggio.Si Then
                 If Salva(MMain.Errore) = False Then
-                    MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+                    If Not String.IsNullOrEmpty(MMain.Errore.MessaggioErrore) Then MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                     Exit Sub
                 End If
             End If
