@@ -133,6 +133,26 @@ Public Class ImpostazioniTest
         S2.CN.Close()
     End Sub
 
+    ' 3.33: two archives of a table that swap their indices keep their own records.
+    <Fact>
+    Public Sub ArchiviScambiatiTengonoIRecord()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Dim A As CEditorArchivi = Mostra(New CEditorArchivi)
+        Assert.True(A.CaricaArchivi(E), E.MessaggioErrore)
+        For Each V In {({"vecchi", 1}), ({"persi", 2})}
+            Dim R = A.CTabella5.AggiungiRiga(True) : R("tablename") = "clienti" : R("archivename") = V(0) : R("arcindex") = V(1)
+        Next
+        Assert.True(A.Salva(E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,arc) VALUES ('v',1)", E, "") AndAlso S.EseguiSQL("INSERT INTO clienti (gguid,arc) VALUES ('p',2)", E, ""), E.MessaggioErrore)
+        Assert.True(A.CaricaArchivi(E), E.MessaggioErrore)
+        For Each R As DataRow In A.CTabella5.TabellaDati.Rows
+            R("arcindex") = 3 - R("arcindex") : R("NN") = True
+        Next
+        Assert.True(A.Salva(E), E.MessaggioErrore)
+        Assert.Equal({"v2", "p1"}, S.Tabella("SELECT gguid,arc FROM clienti ORDER BY gguid DESC").Rows.Cast(Of DataRow).Select(Function(R) R(0) & R(1)))
+    End Sub
+
     <Fact>
     Public Sub ValoriDellElencoOffertiDalCampo()
         Dim S = Sistema()
