@@ -318,6 +318,7 @@ Friend Class CETabella
             ctsc.Campo = Me
             Dim t As New ToolStripDropDown
             t.BackColor = Color.White
+            AddHandler t.Closed, Sub() Me.BeginInvoke(New MethodInvoker(Sub() t.Dispose()))
             ctsc.Contenitore = t
             Dim ctsh As New ToolStripControlHost(ctsc)
             t.Items.Add(ctsh)
