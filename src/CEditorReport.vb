@@ -423,9 +423,7 @@ Partial Class CEditorReport
     Public Function CaricaReport(ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
 
-        If PrimoCaricamento Then
-            PrimoCaricamento = False
-        Else
+        If Not PrimoCaricamento Then
             Return True
         End If
 
@@ -534,6 +532,7 @@ Partial Class CEditorReport
             Next
 
             CTabella1.TabellaDati = t
+            PrimoCaricamento = False
 
 
         Catch ex As Exception
