@@ -460,9 +460,7 @@ Partial Class CEditorScript
     End Sub
     Public Function CaricaScript(ByRef errore As CErrore) As Boolean
         errore.Reset()
-        If PrimoCaricamento Then
-            PrimoCaricamento = False
-        Else
+        If Not PrimoCaricamento Then
             Return True
         End If
         Try
@@ -488,11 +486,11 @@ Partial Class CEditorScript
                 If IsNothing(Col) Then Return False
 
                 Col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Check, "abilitato", NT.TR("ENABLE"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                Col.OptionsColumn.FixedWidth = True
                 If IsNothing(Col) Then Return False
+                Col.OptionsColumn.FixedWidth = True
                 Col = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tedita", NT.TR("SCRIPTBODY"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore, False)
-                Col.OptionsColumn.FixedWidth = True
                 If IsNothing(Col) Then Return False
+                Col.OptionsColumn.FixedWidth = True
                 Dim xip As New RepositoryItemHyperLinkEdit
                 AddHandler xip.Click, AddressOf PremutoEditazione
                 CTabella1.VistaGriglia.GridControl.RepositoryItems.Add(xip)
@@ -525,6 +523,7 @@ Partial Class CEditorScript
                 End If
             Next
             CTabella1.TabellaDati = TabellaScript
+            PrimoCaricamento = False
 
         Catch ex As Exception
             errore.CodiceErrore = "E356"
