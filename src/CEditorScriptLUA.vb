@@ -39,6 +39,7 @@ Partial Friend Class CEditorScriptLUA
             Next
             Me.CTabella1.vistagriglia.EndDataUpdate()
         Catch ex As Exception
+            Me.CTabella1.vistagriglia.EndDataUpdate()
             errore.CodiceErrore = "E204"
             errore.MessaggioErrore = ex.Message
             Return False
@@ -211,9 +212,7 @@ Partial Friend Class CEditorScriptLUA
 
     Public Function CaricaScript(ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
-        If PrimoCaricamento = True Then
-            PrimoCaricamento = False
-        Else
+        If PrimoCaricamento = False Then
             Return True
         End If
         Try
@@ -233,33 +232,33 @@ Partial Friend Class CEditorScriptLUA
                 Me.CTabella1.AggiungiBottone(mmain.nt.TR("SEARCH"), "CERCA", My.Resources.Resources.search16)
                 Me.CTabella1.AggiungiBottone(mmain.nt.TR(""), "ESPORTASCRIPT", My.Resources.Resources.esporta16)
                 Dim Colonna As DevExpress.XtraGrid.Columns.GridColumn = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "gguid", "GGUID", 50, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), False, errore, False)
+                If IsNothing(Colonna) = True Then Return False
                 Colonna.OptionsColumn.FixedWidth = False
                 Colonna.OptionsColumn.AllowEdit = True
                 Colonna.OptionsColumn.ReadOnly = True
                 Colonna.Width = 50
                 Colonna.ToolTip = ""
-                If IsNothing(Colonna) = True Then Return False
                 Colonna = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tablename", mmain.nt.TR("TABLENAME"), 50, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), False, errore, False)
-                Colonna.ToolTip = ""
                 If IsNothing(Colonna) = True Then Return False
+                Colonna.ToolTip = ""
                 Colonna = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "scriptname", mmain.nt.TR("SCRIPTNAME"), 100, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), False, errore, False)
-                Colonna.ToolTip = ""
                 If IsNothing(Colonna) = True Then Return False
+                Colonna.ToolTip = ""
                 Colonna = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tscripttype", mmain.nt.TR("SCRIPTTYPE"), 100, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), False, errore, False)
-                Colonna.ToolTip = ""
                 If IsNothing(Colonna) = True Then Return False
+                Colonna.ToolTip = ""
                 Colonna = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.CategorieUtenti, "tabilitato", mmain.nt.TR("ENABLE"), 100, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), True, errore, False)
+                If IsNothing(Colonna) = True Then Return False
                 Colonna.OptionsColumn.FixedWidth = True
                 Colonna.ToolTip = ""
-                If IsNothing(Colonna) = True Then Return False
                 Colonna = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.CategorieClientOS, "ttipo_client", mmain.nt.TR("CLIENTTYPE"), 150, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), True, errore, False)
+                If IsNothing(Colonna) = True Then Return False
                 Colonna.OptionsColumn.FixedWidth = True
                 Colonna.ToolTip = ""
-                If IsNothing(Colonna) = True Then Return False
                 Colonna = mmain.DB.AggiungiColonnaGriglia(mmain.nt.sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tedita", mmain.nt.TR("SCRIPTBODY"), 100, mmain.nt.ColoreTestoColonna, mmain.nt.ColoreSfondoColonna), True, errore, False)
+                If IsNothing(Colonna) = True Then Return False
                 Colonna.OptionsColumn.FixedWidth = True
                 Colonna.ToolTip = ""
-                If IsNothing(Colonna) = True Then Return False
                 Dim repElinkEdit As New RepositoryItemHyperLinkEdit()
                 AddHandler repElinkEdit.Click, AddressOf Me.PremutoEditazione
                 Me.CTabella1.vistagriglia.GridControl.RepositoryItems.Add(repElinkEdit)
@@ -302,6 +301,7 @@ Partial Friend Class CEditorScriptLUA
                 End If
             Next
             Me.CTabella1.TabellaDati = D
+            PrimoCaricamento = False
         Catch ex As Exception
             errore.CodiceErrore = "E402"
             errore.MessaggioErrore = ex.Message
