@@ -350,8 +350,12 @@ E:
                     End If
 
                     Dim SY As New CSincro
-                    Dim NuovaRigaSQLSYNCR = SY.Estrai_RigaXSynBOX(NT.Sistema, RigaRipartitoreAttuale, "so_allocators", CTabella4.TabellaDati, NT.Sistema.ElencoTipoCampi("so_allocators"), 0, Errore)
-                    RigaRipartitoreAttuale!gguid = gg
+                    Dim NuovaRigaSQLSYNCR As Dictionary(Of String, Object) = Nothing
+                    Try
+                        NuovaRigaSQLSYNCR = SY.Estrai_RigaXSynBOX(NT.Sistema, RigaRipartitoreAttuale, "so_allocators", CTabella4.TabellaDati, NT.Sistema.ElencoTipoCampi("so_allocators"), 0, Errore)
+                    Finally
+                        RigaRipartitoreAttuale!gguid = gg
+                    End Try
 
                     ' The package carries no table or field definitions, only the single
                     ' so_allocators row in sync_box.
