@@ -132,7 +132,7 @@ Partial Class FCampo
         Me.VGridControl1.Appearance.RowHeaderPanel.Options.UseFont = True
         Me.VGridControl1.Appearance.VertLine.Font = New System.Drawing.Font("Calibri", 10.0!)
         Me.VGridControl1.Appearance.VertLine.Options.UseFont = True
-        Me.VGridControl1.Cursor = System.Windows.Forms.Cursors.SizeNS
+        Me.VGridControl1.Cursor = System.Windows.Forms.Cursors.Default
         Me.VGridControl1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.VGridControl1.LayoutStyle = DevExpress.XtraVerticalGrid.LayoutViewStyle.SingleRecordView
         Me.VGridControl1.Location = New System.Drawing.Point(15, 15)
@@ -377,7 +377,7 @@ Partial Class FCampo
         Me.VGridControl2.Appearance.RowHeaderPanel.Options.UseFont = True
         Me.VGridControl2.Appearance.VertLine.Font = New System.Drawing.Font("Calibri", 10.0!)
         Me.VGridControl2.Appearance.VertLine.Options.UseFont = True
-        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.SizeNS
+        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.Default
         Me.VGridControl2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.VGridControl2.LayoutStyle = DevExpress.XtraVerticalGrid.LayoutViewStyle.SingleRecordView
         Me.VGridControl2.Location = New System.Drawing.Point(373, 15)
