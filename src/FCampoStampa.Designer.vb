@@ -85,7 +85,7 @@ Partial Class FCampoStampa
         '
         'VGridControl2
         '
-        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.SizeNS
+        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.Default
         Me.VGridControl2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.VGridControl2.LayoutStyle = DevExpress.XtraVerticalGrid.LayoutViewStyle.SingleRecordView
         Me.VGridControl2.Location = New System.Drawing.Point(15, 15)
