@@ -86,7 +86,7 @@ Partial Class FCodiceBarre
         '
         'VGridControl2
         '
-        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.SizeNS
+        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.Default
         Me.VGridControl2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.VGridControl2.LayoutStyle = DevExpress.XtraVerticalGrid.LayoutViewStyle.SingleRecordView
         Me.VGridControl2.Location = New System.Drawing.Point(15, 15)
