@@ -127,7 +127,7 @@ Partial Class FPromemoria
         Me.VGridControl2.Appearance.RowHeaderPanel.Options.UseFont = True
         Me.VGridControl2.Appearance.VertLine.Font = New System.Drawing.Font("Calibri", 10.0!)
         Me.VGridControl2.Appearance.VertLine.Options.UseFont = True
-        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.SizeNS
+        Me.VGridControl2.Cursor = System.Windows.Forms.Cursors.Default
         Me.VGridControl2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.VGridControl2.LayoutStyle = DevExpress.XtraVerticalGrid.LayoutViewStyle.SingleRecordView
         Me.VGridControl2.Location = New System.Drawing.Point(7, 7)
