@@ -585,28 +585,28 @@ Friend Class CEditorSettaggiLANVEBEX
 
                 CTabella2.SelezioneMultipla = False
                 GridColumn1 = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "tablename", NT.TR("TABLENAME"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-                GridColumn1.OptionsColumn.FixedWidth = True
                 If IsNothing(GridColumn1) Then
                     Return False
                 End If
+                GridColumn1.OptionsColumn.FixedWidth = True
 
                 GridColumn1 = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "key", NT.TR("KEY"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-                GridColumn1.OptionsColumn.FixedWidth = True
                 If IsNothing(GridColumn1) Then
                     Return False
                 End If
+                GridColumn1.OptionsColumn.FixedWidth = True
 
                 GridColumn1 = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Testo, "description", NT.TR("DESCRIPTION"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-                GridColumn1.OptionsColumn.FixedWidth = True
                 If IsNothing(GridColumn1) Then
                     Return False
                 End If
+                GridColumn1.OptionsColumn.FixedWidth = True
 
                 GridColumn1 = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella2.VistaGriglia, CTabella2, New CDati.CCampo(CDati.TipoCampo.Check, "easy", "Easy", 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-                GridColumn1.OptionsColumn.FixedWidth = True
                 If IsNothing(GridColumn1) Then
                     Return False
                 End If
+                GridColumn1.OptionsColumn.FixedWidth = True
 
 
                 '----------------------------------------------- sistema
@@ -696,16 +696,16 @@ Friend Class CEditorSettaggiLANVEBEX
 
                 CTabella1.SelezioneMultipla = False
                 GridColumn1 = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "nomegruppo", NT.TR("GROUPNAME"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-                GridColumn1.OptionsColumn.FixedWidth = True
                 If IsNothing(GridColumn1) Then
                     Return False
                 End If
+                GridColumn1.OptionsColumn.FixedWidth = True
 
                 GridColumn1 = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.NumeroIntero, "limite", NT.TR("LIMIT"), 50, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-                GridColumn1.OptionsColumn.FixedWidth = True
                 If IsNothing(GridColumn1) Then
                     Return False
                 End If
+                GridColumn1.OptionsColumn.FixedWidth = True
 
                 CTabella1.TabellaDati = groupdatatabella
 
