@@ -994,11 +994,11 @@ Friend Class CElencoStampe
             f.Text = NT.TR("SELECTPRINTTOOPEN")
 
             Dim C1 = DB.AggiungiColonnaGriglia(NT.Sistema, f.CTabella1.VistaGriglia, f.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "tablename", NT.TR("TABLENAME"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
-            C1.OptionsColumn.FixedWidth = True
-            C1.Width = 100
             If IsNothing(C1) Then
                 Return False
             End If
+            C1.OptionsColumn.FixedWidth = True
+            C1.Width = 100
 
             Dim C2 = DB.AggiungiColonnaGriglia(NT.Sistema, f.CTabella1.VistaGriglia, f.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "printname", NT.TR("PRINTNAME"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, errore)
             If IsNothing(C2) Then
