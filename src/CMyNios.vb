@@ -87,8 +87,8 @@ Partial Friend Class CMyNios
 
         'AGGIUNGI NUOVE COLONNE COME SOPRA
         Colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, Me.CTabella1.VistaGriglia, Me.CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "ttype", MMain.NT.TR("MYNIOSTYPE"), 200, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), False, MMain.Errore, False)
-        Colonna.OptionsColumn.FixedWidth = True
         If IsNothing(Colonna) Then MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore) : Exit Sub
+        Colonna.OptionsColumn.FixedWidth = True
 
         CaricaDati()
 
