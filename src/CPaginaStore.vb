@@ -50,11 +50,11 @@ Partial Class CPaginaStore
         Colonna.Visible = False
 
         Colonna = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Testo, "ttype", MMain.NT.TR("MYNIOSTYPE"), 200, MMain.NT.ColoreTestoColonna, MMain.NT.ColoreSfondoColonna), False, MMain.Errore, False)
-        Colonna.OptionsColumn.FixedWidth = True
         If IsNothing(Colonna) Then
             MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
             Exit Sub
         End If
+        Colonna.OptionsColumn.FixedWidth = True
 
         CaricaDati()
 
