@@ -99,13 +99,13 @@ Class CReportAD
 
             Dim gc As GridColumn
             gc = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(MMain.NT.NPAR(_Settaggi.Item("CDATE").ToString)), True, Errore, True)
-            gc.OptionsColumn.FixedWidth = True
-            gc.Width = 150
 
             If IsNothing(gc) Then
                 MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Property
             End If
+            gc.OptionsColumn.FixedWidth = True
+            gc.Width = 150
             ' Empty CVAL slots are skipped, so ListaValori holds only the filled ones. Entries are
             ' only appended here, and this class never clears the list.
             For i = 1 To 5
