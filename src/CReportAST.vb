@@ -59,23 +59,23 @@ Friend Class CReportAST
             ' The date column from the main table is always the first column. This matches its
             ' place first in the SELECT list and in ORDER BY.
             CO = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDBP.Campi(NT.NPAR(_Settaggi("CDATE").ToString)), True, Errore, True)
-            CO.OptionsColumn.FixedWidth = True
-            CO.Width = 150
             If IsNothing(CO) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Property
             End If
+            CO.OptionsColumn.FixedWidth = True
+            CO.Width = 150
             For T = 1 To 5
                 If _Settaggi("CTEXT" & T.ToString).ToString <> "" Then
                     ListaValori.Add(NT.NPAR(_Settaggi("CTEXT" & T.ToString).ToString))
                     CO = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(ListaValori(ListaValori.Count - 1)), True, Errore, True)
-                    CO.FieldName = CO.FieldName
-                    CO.OptionsColumn.FixedWidth = True
-                    CO.Width = 150
                     If IsNothing(CO) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Property
                     End If
+                    CO.FieldName = CO.FieldName
+                    CO.OptionsColumn.FixedWidth = True
+                    CO.Width = 150
                 End If
             Next
             Dim tesLabel As String = ""
