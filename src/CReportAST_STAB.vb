@@ -73,24 +73,24 @@ Friend Class CReportAST_STAB
 
             Dim c As DevExpress.XtraGrid.Columns.GridColumn
             c = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDBP.Campi(NT.NPAR(_Settaggi("CDATE").ToString)), True, Errore, True)
-            c.OptionsColumn.FixedWidth = True
-            c.Width = 150
             If IsNothing(c) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Property
             End If
+            c.OptionsColumn.FixedWidth = True
+            c.Width = 150
 
             For i = 1 To 5
                 If _Settaggi("CTEXT" & i.ToString).ToString <> "" Then
                     ListaValori.Add(NT.NPAR(_Settaggi("CTEXT" & i.ToString).ToString))
                     c = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(ListaValori(ListaValori.Count - 1)), True, Errore, True)
-                    c.FieldName = c.FieldName
-                    c.OptionsColumn.FixedWidth = True
-                    c.Width = 150
                     If IsNothing(c) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Property
                     End If
+                    c.FieldName = c.FieldName
+                    c.OptionsColumn.FixedWidth = True
+                    c.Width = 150
 
                 End If
             Next
