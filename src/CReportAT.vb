@@ -64,12 +64,12 @@ Class CReportAT
 
             Dim GC As DevExpress.XtraGrid.Columns.GridColumn
             GC = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(NT.NPAR(_Settaggi("CDATE").ToString)), True, Errore, True)
-            GC.OptionsColumn.FixedWidth = True
-            GC.Width = 150
             If IsNothing(GC) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Property
             End If
+            GC.OptionsColumn.FixedWidth = True
+            GC.Width = 150
 
             Dim i As Integer
             ' There are five optional text slots. An empty slot is skipped, so the slots in use
@@ -78,13 +78,13 @@ Class CReportAT
                 If _Settaggi("CTEXT" & i.ToString).ToString <> "" Then
                     ListaValori.Add(NT.NPAR(_Settaggi("CTEXT" & i.ToString).ToString))
                     GC = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(ListaValori(ListaValori.Count - 1)), True, Errore, True)
-                    GC.FieldName = GC.FieldName
-                    GC.OptionsColumn.FixedWidth = True
-                    GC.Width = 150
                     If IsNothing(GC) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Property
                     End If
+                    GC.FieldName = GC.FieldName
+                    GC.OptionsColumn.FixedWidth = True
+                    GC.Width = 150
                 End If
             Next
 
@@ -107,14 +107,14 @@ Class CReportAT
                             Lbl = NT.TR("COUNT") & " "
                     End Select
                     GC = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(NT.NPAR(_Settaggi("CNUM" & i.ToString).ToString)), True, Errore, True)
-                    GC.FieldName = _Settaggi("CGROUP" & i.ToString).ToString & "_" & GC.FieldName
-                    GC.Caption = Lbl & GC.Caption
-                    GC.OptionsColumn.FixedWidth = True
-                    GC.Width = 150
                     If IsNothing(GC) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Property
                     End If
+                    GC.FieldName = _Settaggi("CGROUP" & i.ToString).ToString & "_" & GC.FieldName
+                    GC.Caption = Lbl & GC.Caption
+                    GC.OptionsColumn.FixedWidth = True
+                    GC.Width = 150
 
                     ' The footer always sums the column, whatever function CGROUP applied to it.
                     GC.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum
