@@ -69,12 +69,12 @@ Friend Class CReportAT_STAB
 
             Dim C As DevExpress.XtraGrid.Columns.GridColumn
             C = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(NT.NPAR(_Settaggi("CDATE").ToString)), True, Errore, True)
-            C.OptionsColumn.FixedWidth = True
-            C.Width = 150
             If IsNothing(C) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Property
             End If
+            C.OptionsColumn.FixedWidth = True
+            C.Width = 150
 
             ' Up to five text columns. Empty slots are skipped, so the slots in use need not be
             ' consecutive.
@@ -82,13 +82,13 @@ Friend Class CReportAT_STAB
                 If _Settaggi("CTEXT" & CA.ToString).ToString <> "" Then
                     ListaValori.Add(NT.NPAR(_Settaggi("CTEXT" & CA.ToString).ToString))
                     C = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(ListaValori(ListaValori.Count - 1)), True, Errore, True)
-                    C.FieldName = C.FieldName
-                    C.OptionsColumn.FixedWidth = True
-                    C.Width = 150
                     If IsNothing(C) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Exit Property
                     End If
+                    C.FieldName = C.FieldName
+                    C.OptionsColumn.FixedWidth = True
+                    C.Width = 150
                 End If
             Next
 
