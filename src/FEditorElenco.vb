@@ -97,11 +97,11 @@ Friend Class FEditorElenco
             End If
 
             Dim gc As DevExpress.XtraGrid.Columns.GridColumn = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Colore, "colore", NT.TR("COLOR"), 150, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, Errore, False)
-            gc.OptionsColumn.FixedWidth = True
             If IsNothing(gc) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Property
             End If
+            gc.OptionsColumn.FixedWidth = True
             Dim i As Integer = 0
             ' Keys "v" and "c" match those written on save. ind numbers the rows 0, 1, 2 in their
             ' stored order.
