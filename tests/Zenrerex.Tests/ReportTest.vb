@@ -159,6 +159,18 @@ Public Class ReportTest
         Assert.Equal(0, S.Tabella("SELECT * FROM so_reports").Rows.Count)
     End Sub
 
+    ''' <summary>Delete pressed on an empty report list does nothing, and the list still takes a new report.</summary>
+    <Fact>
+    Public Sub EliminaSenzaReport()
+        Ambiente.NuovoSistema()
+        If MMain.FM Is Nothing OrElse MMain.FM.IsDisposed Then MMain.FM = New FMain
+        Dim ED As New CEditorReport
+        Assert.True(ED.CaricaReport(Errore), Errore.MessaggioErrore)
+        Premi(ED, "CTabella1_EventoBottonePremuto", Nothing, Nothing, "ELIMINA")
+        Premi(ED, "CTabella1_EventoBottonePremuto", Nothing, Nothing, "AGGIUNGI")
+        Assert.Equal(1, ED.CTabella1.VistaGriglia.RowCount)
+    End Sub
+
     <Fact>
     Public Sub ReportScriptConAzione()
         Dim S = Ambiente.NuovoSistema()
