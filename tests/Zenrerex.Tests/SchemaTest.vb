@@ -162,6 +162,28 @@ Public Class SchemaTest
         End Using
     End Sub
 
+    ' After "-" drops a table, the rest of the list keeps its permission columns and the page still saves.
+    <Fact>
+    Public Sub TabelleDopoEliminazione()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        MMain.FM = New FMain
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E, False), E.MessaggioErrore)
+        Dim T As New CEditorTabelle
+        Using F As New Form
+            F.Controls.Add(T) : F.Show()
+            Assert.True(T.CaricaTabelle(E), E.MessaggioErrore)
+            T.CTabella2.VistaGriglia.FocusedRowHandle = T.CTabella2.TabellaDati.Rows.IndexOf(T.CTabella2.TabellaDati.Select("tablename='clienti'")(0))
+            Rispondi(FMessaggio.TipoMessaggio.Si)
+            Premi(T.CTabella2, CTabella.TipoBottone.Elimina)
+            Assert.False(MMain.DB.EsisteTabella("clienti", S))
+            Dim R As DataRow = T.CTabella2.TabellaDati.Select("tablename='ordini'")(0)
+            Assert.Equal(MMain.DB.GeneraStringaCategorieUtenti(S, R("displayable")), R("tvisualizzabile"))
+            Assert.True(T.Salva(E), E.MessaggioErrore)
+        End Using
+    End Sub
+
     ' Names a normal user may not give a table; an existing field is reported, not made twice.
     <Fact>
     Public Sub NomiVietatiECampoEsistente()
