@@ -195,7 +195,7 @@ Friend Class CDTabellaRiassunto
                 Dim TB As CDati.CTabellaDB = DB.CreaCTabellaDB(NT.Sistema, _NomeTabellaDati)
 
                 If TB.ListaCampi.Contains(CampoData) Then
-                    Dim Formato As String = "data"
+                    Dim Formato As String = "d"
                     With TB.Campi(CampoData).Stile
                         If .ContainsKey("dtype") Then
                             Formato = .Item("dtype")
