@@ -981,6 +981,7 @@ Friend Class CEditorSezioni
             CTabella4.VistaGriglia.EndDataUpdate()
 
         Catch ex As Exception
+            CTabella4.VistaGriglia.EndDataUpdate()
             errore.CodiceErrore = "E204"
             errore.MessaggioErrore = ex.Message
             Return False

@@ -1702,6 +1702,7 @@ Partial Friend Class CEditorTabelle
             Me.CTabella2.MODATT = True
 
         Catch ex As Exception
+            Me.CTabella2.VistaGriglia.EndDataUpdate()
             errore.CodiceErrore = "E213"
             errore.MessaggioErrore = ex.Message
 
