@@ -180,15 +180,15 @@ Friend Class CColore : Implements IControlloCampo
         Set(ByVal value As Object)
             ' BloccoMODATT suppresses the EditValueChanged handler while EditValue is set below,
             ' so a value loaded from code is not written back to Campo or reported through
-            ' CambioValore. Bloccato is always False once this setter returns, whatever it held
-            ' before.
+            ' CambioValore. Bloccato goes back to what it held before once this setter returns.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
 
             _ValoreCampo = value
 
             TextEdit1.EditValue = MMain.NT.COLORE(_ValoreCampo)
 
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
 
         End Set
     End Property

@@ -182,18 +182,19 @@ Partial Class CContatoreGlobale
         Set(value As Object)
             ' Bloccato's backing field doubles as the flag that mutes EditValueChanged, so
             ' BloccoMODATT = True writes the value without updating Campo or raising CambioValore.
-            ' The flag always ends False, whatever Bloccato held before.
+            ' The flag then goes back to what Bloccato held before.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             ' This assignment fires EditValueChanged, so _Bloccato must already be set here and
-            ' only cleared afterwards.
+            ' only restored afterwards.
             Me.TextEdit1.EditValue = _ValoreCampo
             If _Campo.Stile.ContainsKey("CDT") Then
                 Me.TextEdit1.Properties.Appearance.ForeColor = MMain.NT.COLORE(CInt(_Campo.Stile("CDT")))
             Else
                 Me.TextEdit1.Properties.Appearance.ForeColor = MMain.NT.ColoreTestoCampo 'RESTITUISCO IL COLORE uniforme AI CAMPI
             End If
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

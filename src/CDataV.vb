@@ -239,14 +239,15 @@ Class CDataV
         Set(ByVal value As Object)
             ' BloccoMODATT is stored in _Bloccato before EditValue is written, so True keeps the
             ' EditValueChanged handler from copying the value back and raising its own event.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.EditValue = _ValoreCampo
             ' CambioValore fires on every assignment. With BloccoMODATT False, the handler below
             ' may fire it too, once more.
             RaiseEvent CambioValore(Campo)
-            ' _Bloccato always ends False here, which also clears any earlier Bloccato = True.
-            _Bloccato = False
+            ' _Bloccato goes back to what it held before, so an earlier Bloccato = True survives.
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

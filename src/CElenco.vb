@@ -239,6 +239,7 @@ Partial Friend Class CElenco
             Return _ValoreCampo
         End Get
         Set(ByVal value As Object)
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             ' Matches on the stored value, not the description. On a match the text shows the
             ' description; with no match the value is still stored but the displayed text is left
@@ -247,12 +248,12 @@ Partial Friend Class CElenco
                 If Elem.Valore = value Then
                     TextEdit1.Text = Elem.Descrizione
                     _ValoreCampo = Elem.Valore
-                    _Bloccato = False
+                    _Bloccato = bBloccatoPrecedente
                     Exit Property
                 End If
             Next
             _ValoreCampo = value
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

@@ -256,8 +256,8 @@ Partial Class CElencoCheck
         End Get
         Set(value As Object)
             ' While BloccoMODATT is True, _Bloccato stops TextChanged from converting the text
-            ' back and raising CambioValore. It is always reset to False at the end, whatever was
-            ' passed.
+            ' back and raising CambioValore. It goes back to what Bloccato held before at the end.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             ' mostro i valori scritti
             Dim testo = ""
@@ -296,7 +296,7 @@ Partial Class CElencoCheck
             ' This runs after the text is assigned, so the stored value is always the raw value
             ' passed in. It replaces anything TextChanged derived when it was not blocked.
             _ValoreCampo = value
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

@@ -233,11 +233,12 @@ Friend Class CElencoStati
         Set(value)
             ' BloccoMODATT is held in _Bloccato only while the text is set, so the
             ' EditValueChanged and SelectedIndexChanged handlers can be kept from firing back.
-            ' Afterwards _Bloccato is always False, whatever Bloccato held before.
+            ' Afterwards _Bloccato goes back to what Bloccato held before.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.Text = _ValoreCampo
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

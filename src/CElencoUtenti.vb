@@ -260,6 +260,7 @@ Partial Friend Class CElencoUtenti
             '  eventi in modo che non vengono scatenati MODIT e
             '  metto Bloccato a true in modo che anche il calcolato
             '  non scateni MODIT
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
 
 
@@ -275,7 +276,7 @@ Partial Friend Class CElencoUtenti
                     _ValoreCampo = nomeutente
                 End If
             End If
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
 
 
         End Set

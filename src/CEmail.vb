@@ -326,12 +326,13 @@ Friend Class CEmail
         Set(value As Object)
             ' While the text is assigned, _Bloccato takes BloccoMODATT, so a True argument stops
             ' EditValueChanged from raising CambioValore for a value loaded by code.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.Text = _ValoreCampo
-            ' Bloccato is always False after this setter, whatever it was before, including any
-            ' value set through the Bloccato property.
-            _Bloccato = False
+            ' Bloccato goes back afterwards to what it was before, including any value set through
+            ' the Bloccato property.
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

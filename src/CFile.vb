@@ -151,11 +151,12 @@ Friend Class CFile
             Return _ValoreCampo
         End Get
         Set(value As Object)
-            ' Bloccato holds BloccoMODATT only during the assignment and is always False
-            ' afterwards, whatever it was before.
+            ' Bloccato holds BloccoMODATT only during the assignment and then goes back to what it
+            ' was before.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
     Public Property Editabile As Boolean Implements IControlloCampo.Editabile

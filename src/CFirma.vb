@@ -245,17 +245,18 @@ Friend Class CFirma
     End Property
 
     ''' <summary>
-    ''' BloccoMODATT is held in _Bloccato only while the value is assigned. _Bloccato is always
-    ''' False once the setter returns.
+    ''' BloccoMODATT is held in _Bloccato only while the value is assigned. _Bloccato goes back to
+    ''' what it held before once the setter returns.
     ''' </summary>
     Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
         Set(value As Object)
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

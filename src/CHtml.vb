@@ -329,13 +329,14 @@ Class CHtml
 
         End Get
         Set(ByVal value As Object)
-            ' While HtmlText is replaced, Bloccato reports BloccoMODATT. Afterwards it is always
-            ' False, whatever it was before the call.
+            ' While HtmlText is replaced, Bloccato reports BloccoMODATT. Afterwards it goes back to
+            ' what it was before the call.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.HtmlText = Replace(CStr(value), "&quot;", "&amp;quot;")
             TextEdit1.Refresh()
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
     Public Property Editabile() As Boolean Implements IControlloCampo.Editabile

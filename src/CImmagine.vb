@@ -221,11 +221,12 @@ Friend Class CImmagine
             Return _ValoreCampo
         End Get
         Set(value As Object)
-            ' _Bloccato takes BloccoMODATT only while the value is assigned and is always False
-            ' afterward.
+            ' _Bloccato takes BloccoMODATT only while the value is assigned and then goes back to
+            ' what it was before.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
     Public Property Editabile As Boolean Implements IControlloCampo.Editabile

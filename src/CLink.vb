@@ -223,18 +223,19 @@ Friend Class CLink
     Dim _ValoreCampo As Object
     ''' <summary>
     ''' Setting the value with BloccoMODATT True makes the EditValueChanged handler skip, so Campo
-    ''' is not updated and CambioValore is not raised. The flag always ends False, whatever Bloccato
-    ''' held before the call.
+    ''' is not updated and CambioValore is not raised. The flag then goes back to what Bloccato held
+    ''' before the call.
     ''' </summary>
     Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
         Set(ByVal value As Object)
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.Text = CStr(_ValoreCampo)
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
     ''' <summary>

@@ -218,13 +218,14 @@ Friend Class CNota
         Set(value As Object)
             ' While the text is written below, Bloccato holds BloccoMODATT, so passing True keeps
             ' the EditValueChanged handler from storing the value and raising CambioValore.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             ' CStr turns Nothing into empty text; a value with no string conversion throws here,
             ' after _ValoreCampo has already been replaced.
             TextEdit1.Text = CStr(_ValoreCampo)
-            ' Bloccato is always False after this setter, whatever it was before the call.
-            _Bloccato = False
+            ' Bloccato goes back after this setter to what it was before the call.
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

@@ -172,11 +172,12 @@ Friend Class CNumeroIntero
 
 
             ' Blocking stops EditValueChanged from raising CambioValore for a value loaded by
-            ' code. Afterwards Bloccato is always False, even if it was True before.
+            ' code. Afterwards Bloccato goes back to what it was before.
+            Dim bBloccatoPrecedente As Boolean = Me._Bloccato
             Me._Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.EditValue = _ValoreCampo
-            Me._Bloccato = False
+            Me._Bloccato = bBloccatoPrecedente
         End Set
     End Property
     Private Sub TextEdit1_EditValueChanged(sender As System.Object, e As System.EventArgs) Handles TextEdit1.EditValueChanged

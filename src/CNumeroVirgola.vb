@@ -193,18 +193,19 @@ Friend Class CNumeroVirgola
     ''' <summary>
     ''' Assigning EditValue raises EditValueChanged at once. BloccoMODATT is stored in _Bloccato
     ''' first so that, when True, the handler neither copies the value back into Campo.Valore nor
-    ''' raises CambioValore. The flag is always reset to False afterwards, which also clears any
-    ''' Bloccato set earlier from outside.
+    ''' raises CambioValore. The flag then goes back to what it was, so a Bloccato set earlier from
+    ''' outside survives.
     ''' </summary>
     Public Property ValoreCampo(ByVal BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return _ValoreCampo
         End Get
         Set(ByVal value As Object)
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.EditValue = _ValoreCampo
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

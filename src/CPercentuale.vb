@@ -219,12 +219,13 @@ Friend Class CPercentuale
         End Get
         Set(ByVal value As Object)
             ' The flag is raised only for the assignment below, so the EditValueChanged handler
-            ' skips the change and CambioValore is not fired. It is always cleared afterwards,
-            ' which also resets any Bloccato value set from outside.
+            ' skips the change and CambioValore is not fired. It goes back afterwards to what it was,
+            ' so a Bloccato value set from outside survives.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.EditValue = _ValoreCampo
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
     Private Sub TextEdit1_EditValueChanged(sender As Object, e As EventArgs) Handles TextEdit1.EditValueChanged

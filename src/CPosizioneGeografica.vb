@@ -246,10 +246,11 @@ Friend Class CPosizioneGeografica
     Private _ValoreCampo As Object
     Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Set(value As Object)
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.Text = _ValoreCampo
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
 
         End Set
         Get

@@ -231,7 +231,8 @@ Friend Class CRipartitore
         Set(value As Object)
             ' While the text is written, _Bloccato holds BloccoMODATT, so with True the
             ' SelectedIndexChanged handler neither updates Campo nor raises CambioValore. Both
-            ' exits leave _Bloccato False, even if it was True before.
+            ' exits put back what _Bloccato held before.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             ' Values are matched on Valore, the raw allocator name. With no match the raw value is
             ' shown and kept as it is, for example a name that is not among the active allocators.
@@ -239,14 +240,14 @@ Friend Class CRipartitore
                 If cvalore.Valore = value Then
                     TextEdit1.Text = cvalore.Descrizione
                     _ValoreCampo = cvalore.Valore
-                    _Bloccato = False
+                    _Bloccato = bBloccatoPrecedente
                     Exit Property
                 End If
             Next
             '/se non trova valori corrispondenti
             TextEdit1.Text = value
             _ValoreCampo = value
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

@@ -255,15 +255,15 @@ Friend Class CSottoTabella
 
     ''' <summary>
     ''' The BloccoMODATT argument becomes _Bloccato only while the text is written, so True keeps
-    ''' EditValueChanged from raising CambioValore. Afterwards _Bloccato is always reset to False,
-    ''' even if it was True before this call. The text is written only when it differs from the new
-    ''' value.
+    ''' EditValueChanged from raising CambioValore. Afterwards _Bloccato goes back to what it was
+    ''' before this call. The text is written only when it differs from the new value.
     ''' </summary>
     Public Property ValoreCampo(BloccoMODATT As Boolean) As Object Implements IControlloCampo.ValoreCampo
         Get
             Return (_ValoreCampo)
         End Get
         Set(ByVal value As Object)
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
 
             _ValoreCampo = value
@@ -272,7 +272,7 @@ Friend Class CSottoTabella
                 TextEdit1.Text = _ValoreCampo
             End If
 
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
 

@@ -248,11 +248,12 @@ Friend Class CStatoDocumento
         End Get
         Set(ByVal value As Object)
             ' BloccoMODATT True makes the EditValueChanged handler ignore this programmatic write.
-            ' Afterwards _Bloccato is always reset to False, whatever Bloccato held before.
+            ' Afterwards _Bloccato goes back to what Bloccato held before.
+            Dim bBloccatoPrecedente As Boolean = _Bloccato
             _Bloccato = BloccoMODATT
             _ValoreCampo = value
             TextEdit1.EditValue = _ValoreCampo
-            _Bloccato = False
+            _Bloccato = bBloccatoPrecedente
         End Set
     End Property
     Private Sub TextEdit1_EditValueChanged(sender As Object, e As EventArgs) Handles TextEdit1.EditValueChanged

@@ -158,14 +158,14 @@ Partial Class CTelefono
             Return _ValoreCampo
         End Get
         Set(value As Object)
+            Dim bBloccatoPrecedente As Boolean = Me.Bloccato
             Me.Bloccato = BloccoMODATT
             _ValoreCampo = value
 
             Me.TextEdit1.Text = _ValoreCampo
 
-            ' The flag is always reset to False afterwards, even if Bloccato was True before this
-            ' call.
-            Me.Bloccato = False
+            ' The flag goes back afterwards to what Bloccato held before this call.
+            Me.Bloccato = bBloccatoPrecedente
         End Set
     End Property
     ''' <summary>

@@ -237,13 +237,14 @@ Friend Class CTesto
     End Get
     Set(ByVal value As Object)
       ' While BloccoMODATT is True, the EditValueChanged handler skips its work, so a programmatic
-      ' load neither rewrites Campo nor raises CambioValore. Bloccato is always False after this
-      ' setter, whatever it was before.
+      ' load neither rewrites Campo nor raises CambioValore. Bloccato goes back after this setter
+      ' to what it was before.
+      Dim bBloccatoPrecedente As Boolean = _Bloccato
       _Bloccato = BloccoMODATT
       _ValoreCampo = value
       Me.TextEdit1.EditValue = value
       Me.TextEdit1.Refresh()
-      _Bloccato = False
+      _Bloccato = bBloccatoPrecedente
     End Set
   End Property
 
