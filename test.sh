@@ -11,6 +11,8 @@ VBC="$HOME/.nuget/packages/microsoft.net.compilers.toolset/4.0.1/tasks/net472/vb
 sed "s#@VBC@#$VBC#" stubs/VBCompiler/vbnc > /usr/local/bin/vbnc && chmod +x /usr/local/bin/vbnc
 # The local certificate authority the vendor-services stand-in (stubs/Server) signs its HTTPS answers with.
 stubs/Server/setup-ca.sh
+# Mono's file dialogs open at the desktop folder; without it a dialog may stop on "does not exist".
+mkdir -p "$HOME/Desktop"
 export MONO_IOMAP=all
 xvfb-run -a dotnet test tests/Zenrerex.Tests/Zenrerex.Tests.vbproj 2>&1 | tee /tmp/zenrerex-test.log
 esito=${PIPESTATUS[0]}
