@@ -424,12 +424,17 @@ Partial Friend Class CElenco
                 Dim valore As String = TextEdit1.Text
                 Dim trovato As Boolean = False
                 TextEdit1.Properties.Items.Clear()
+                listavalori.Clear()
                 Dim elenco As List(Of Dictionary(Of String, Object)) = DB.RecuperaElenco(_Campo.Parametri("glist"), NT.Sistema, Errore)
                 For Each Riga As Dictionary(Of String, Object) In elenco
-                    If Riga("v").ToString = valore Then
+                    If NT.TRD(Riga("v").ToString) = valore Then
                         trovato = True
                     End If
-                    TextEdit1.Properties.Items.Add(NT.TRD(Riga("v").ToString))
+                    listavalori.Add(New CDati.CValoriElenco With {
+                                    .Valore = Riga("v").ToString,
+                                    .Descrizione = NT.TRD(Riga("v").ToString)
+                                    })
+                    TextEdit1.Properties.Items.Add(listavalori(listavalori.Count - 1))
                 Next
                 ' Refreshes only open tabs whose first control is a CAnagrafica whose table uses
                 ' the same list as this field.
@@ -456,6 +461,7 @@ Partial Friend Class CElenco
                 End If
                 If trovato Then TextEdit1.Text = valore
             End If
+            Editor.Dispose()
         End If
     End Sub
 End Class
