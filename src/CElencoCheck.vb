@@ -510,6 +510,7 @@ Partial Class CElencoCheck
                 End If
 
             End If
+            ed.Dispose()
         End If
     End Sub
 
