@@ -57,6 +57,7 @@ Class CElencoReport
     Public Function CaricaReport(ByRef errore As CPocketSell.CErrore)
         ' Cleared first so an error from an earlier call is not reported after a successful load.
         errore.Reset()
+        Dim InAggiornamento As Boolean = False
         Try
 
             Label1.Text = NT.TR("REPORTS")
@@ -70,6 +71,7 @@ Class CElencoReport
 
 
             AccordionControl2.BeginUpdate()
+            InAggiornamento = True
             AccordionControl2.Elements.Clear()
 
             ' Shared by both loops. A later report, database or add-on, whose group equals an
@@ -93,7 +95,7 @@ Class CElencoReport
 
 
                         For Each G As DevExpress.XtraBars.Navigation.AccordionControlElement In ListaGruppiReportELI
-                            If G.Text = R("reportgroup") Then
+                            If G.Text = NT.TRD(R("reportgroup")) Then
                                 Gruppo = G
                                 Esito = True
                                 Exit For
@@ -172,7 +174,7 @@ Class CElencoReport
                         Dim Esito As Boolean = False
 
                         For Each G As DevExpress.XtraBars.Navigation.AccordionControlElement In ListaGruppiReportELI
-                            If G.Text = NT.Sistema.ListaReportEsterni(K).ReportGroup Then
+                            If G.Text = NT.TRD(NT.Sistema.ListaReportEsterni(K).ReportGroup) Then
 
                                 Gruppo = G
                                 Esito = True
@@ -241,9 +243,11 @@ Class CElencoReport
             End If
 
             AccordionControl2.EndUpdate()
+            InAggiornamento = False
             ' No item should look selected while the placeholder page is shown.
             AccordionControl2.SelectedElement = Nothing
         Catch ex As Exception
+            If InAggiornamento Then AccordionControl2.EndUpdate()
             errore.CodiceErrore = "E334"
             errore.MessaggioErrore = ex.Message
             Return False
@@ -261,6 +265,7 @@ Class CElencoReport
             If XtraTabPage2.Controls.Count > 0 Then
                 XtraTabPage2.Controls.Clear()
             End If
+            ReportAttuale = Nothing
             Dim RETABB As CReportBase = Nothing
 
 
@@ -455,6 +460,7 @@ Class CElencoReport
                 Dim TagVoce As Object() = CType(VOCE.Tag, Object())
                 Me.Cursor = Cursors.WaitCursor
                 FM.PaginaStore.WebBrowser1.Navigate(TagVoce(1))
+                Me.Cursor = Cursors.Default
                 FM.PaginaStore.AccordionControl2.SelectedElement = VOCE
                 Exit For
             End If
