@@ -245,7 +245,7 @@ Friend Class CElencoStati
     Private Sub TextEdit1_EditValueChanged(sender As Object, e As EventArgs) Handles TextEdit1.EditValueChanged
         If Not _Bloccato Then
             ' The stored value is the item's raw Value, not the translated text shown.
-            _ValoreCampo = TextEdit1.SelectedItem.value
+            _ValoreCampo = If(TextEdit1.SelectedItem Is Nothing, Nothing, TextEdit1.SelectedItem.value)
             Me.Campo.ValoreCampo(False) = _ValoreCampo
             RaiseEvent CambioValore(Me.Campo)
         End If
@@ -442,7 +442,7 @@ Friend Class CElencoStati
         End If
         If e.Button.Index = 2 Then
             'Apertura elenco colori
-            Dim F As New FEditorElenco
+            Using F As New FEditorElenco
             F.Campo = _Campo
             F.ShowDialog()
             If F.ElencoSalvato Then
@@ -477,6 +477,7 @@ Friend Class CElencoStati
                     End If
                 Next
             End If
+            End Using
         End If
     End Sub
 
