@@ -48,9 +48,9 @@ Friend Class CEtichetta : Inherits System.Windows.Forms.UserControl : Implements
     End Property
 
     Private Sub BordoControllo_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        ' The border is drawn around DisplayRectangle, so it follows the padding set in the
+        ' The border is drawn one pixel outside DisplayRectangle, so it follows the padding set in the
         ' constructor rather than the outer edge of the control.
-        Windows.Forms.ControlPaint.DrawBorder(e.Graphics, Me.DisplayRectangle, _ColoreBordo, ButtonBorderStyle.Solid)
+        Windows.Forms.ControlPaint.DrawBorder(e.Graphics, Rectangle.Inflate(Me.DisplayRectangle, 1, 1), _ColoreBordo, ButtonBorderStyle.Solid)
     End Sub
 
     Public Property HeightC() As Integer Implements IControlloCampo.HeightC
