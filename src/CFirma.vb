@@ -392,6 +392,7 @@ Friend Class CFirma
                                     End If
                                 End If
                             End If
+                            FF.Dispose()
                         End If
                     Else
                         Dim NuovaImmagine As Image
@@ -408,6 +409,7 @@ Friend Class CFirma
                             F.BloccaSalvataggio = True
                             F.PictureEdit1.Image = NuovaImmagine
                             F.ShowDialog()
+                            F.Dispose()
                         Else
                             Dim FF As New FFirma
                             FF.PictureEdit1.Image = NuovaImmagine
@@ -422,6 +424,7 @@ Friend Class CFirma
                                     End If
                                 End If
                             End If
+                            FF.Dispose()
                         End If
                     End If
                 Else
@@ -431,6 +434,7 @@ Friend Class CFirma
                     FF.ShowDialog()
 
                     Dim NuovaImmagine As Image = FF.ImmagineFirma
+                    FF.Dispose()
                     If Not IsNothing(NuovaImmagine) Then
                         ' Each new drawing gets a fresh key. The previous key is kept in
                         ' GGUIDRifOLD, and its pending entry is dropped, so the field keeps at
@@ -500,7 +504,7 @@ Friend Class CFirma
                 Exit Sub
             End If
             ' An empty array means the cloud returned no image for this gguidfile.
-            If FileDaControllare.Length = 0 Then
+            If IsNothing(FileDaControllare) OrElse FileDaControllare.Length = 0 Then
                 MMain.FM.VisualizzaErrore(MMain.NT.TR("NOIMAGEINDB"))
                 MMain.FM.Cursor = Cursors.Default
                 Exit Sub
@@ -564,6 +568,7 @@ Friend Class CFirma
             F.gguidfile = Valori("gguidfile").ToString
             F.PictureEdit1.Image = NuovaImmagine
             F.ShowDialog()
+            F.Dispose()
         End If
     End Sub
 End Class
