@@ -324,7 +324,7 @@ Class CHtml
 
             ' Always re-exported from the current document, not taken from the last assigned
             ' value. This getter does not look at VisualizzaHTML; ReloadHtml does.
-            _ValoreCampo = TextEdit1.Document.GetHtmlText(TextEdit1.Document.Range, New CustomUriProvider, ro)
+            _ValoreCampo = Replace(TextEdit1.Document.GetHtmlText(TextEdit1.Document.Range, New CustomUriProvider, ro), "&amp;quot;", "&quot;")
             Return _ValoreCampo
 
         End Get
