@@ -338,10 +338,11 @@ Friend Class CImmagine
     End Sub
     ''' <summary>
     ''' Loads a picture from disk and queues it as a pending insert in Dettaglio.ElencoTEMPFile
-    ''' under a new gguidfile. Any exception is swallowed with no message, so on failure
-    ''' CambioValore is not raised and caricata keeps its old value.
+    ''' under a new gguidfile. On any exception the previous picture is restored and the message
+    ''' is shown, so on failure CambioValore is not raised and caricata keeps its old value.
     ''' </summary>
     Sub LoadImage(PercorsoFile As String)
+        Dim ImmaginePrecedente As Image = TextEdit1.Image
         Try
             ' img keeps the full-size picture for Rec.File, while TextEdit1 ends up with the
             ' resized copy built below.
@@ -397,6 +398,8 @@ Friend Class CImmagine
             caricata = True
             RaiseEvent CambioValore(_Campo)
         Catch ex As Exception
+            TextEdit1.Image = ImmaginePrecedente
+            If Not IsNothing(FM) Then FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
@@ -418,8 +421,9 @@ Friend Class CImmagine
                         gguidfile = VJS("gguidfile").ToString
                         ' A value carrying a "link" key queues no deletion record.
                         If Not VJS.ContainsKey("link") Then
-                            ' A deletion is queued only when no pending entry exists for this
-                            ' identifier, because Add would throw on a duplicate key.
+                            ' A pending entry for this identifier is dropped first, so the
+                            ' deletion replaces it and Add does not throw on a duplicate key.
+                            If Dettaglio.ElencoTEMPFile.ContainsKey(gguidfile) Then Dettaglio.ElencoTEMPFile.Remove(gguidfile)
                             If Not Dettaglio.ElencoTEMPFile.ContainsKey(gguidfile) Then
                                 Dim Rec As New CDati.CTEMPFile
                                 Rec.NomeFileIniziale = ""
@@ -515,9 +519,9 @@ Friend Class CImmagine
                     Dim VJS As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Replace(_ValoreCampo, "\", "\\"))
                     Dim cs As New CSincro
                     Dim Stream As Byte() = cs.ScaricaFile(NT.AccountMCP(NT.AccountAttuale), NT.Sistema, _Campo.NomeTabella, VJS("gguidfile").ToString, False, Errore)
-                    ' A missing stream counts as an error only when the code is not "E000"; a
-                    ' missing stream with "E000" falls through to FromStream.
-                    If IsNothing(Stream) And Errore.CodiceErrore <> "E000" Then
+                    ' A missing stream counts as an error whatever the code, so it never
+                    ' reaches FromStream.
+                    If IsNothing(Stream) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         FM.Cursor = Cursors.Default
                         Exit Sub
@@ -581,6 +585,7 @@ Friend Class CImmagine
 
             End Select
         Catch ex As Exception
+            FM.Cursor = Cursors.Default
             FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
