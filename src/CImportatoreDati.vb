@@ -291,6 +291,7 @@ Friend Class CImportatoreDati
 
     Public Function Importa(ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
+        DatiInCestino = False
         Try
             VGridControl2.CloseEditor()
             VGridControl2.PostEditor()
@@ -315,7 +316,7 @@ Friend Class CImportatoreDati
                         NomeDB = ""
                     End If
                 End If
-                If NomeDB <> "" And TabellaDatabaseAttiva.Campi.ContainsKey(NomeDB) Then
+                If NomeDB <> "" And (TabellaDatabaseAttiva.Campi.ContainsKey(NomeDB) OrElse NomeDB = "gguidp" OrElse NomeDB = "tap" OrElse NomeDB = "arc" OrElse NomeDB = "eli") Then
                     If TabellaDatabaseAttiva.Campi.ContainsKey(NomeDB) Then
                         CampiDaImportare.Add(Colonna, TabellaDatabaseAttiva.Campi(NomeDB))
                         If Rg("chiave") Then
@@ -486,7 +487,7 @@ Friend Class CImportatoreDati
                 Next
             End If
             For Each cid As String In MMain.NT.Sistema.IndiceScriptLUA.Keys
-                If Mid(cid, Len(cid) - 2, 4) = "-47" Then
+                If cid.EndsWith("-47") AndAlso cid <> "&&I-" & MMain.NomeProgramma & "-" & 47 AndAlso cid <> "**" & MMain.NomeProgramma & "-" & 47 Then
                     For Each Script As CLUA.CScriptLUA In MMain.NT.Sistema.IndiceScriptLUA(cid)
                         If Not MMain.LUA.Esegui(Script, errore, True) Then
                             Return (False)
@@ -789,6 +790,9 @@ Friend Class CImportatoreDati
             Me.VistaGriglia.CloseEditor()
             Me.VistaGriglia.PostEditor()
             ''''''ripulisco la tabella
+            For Each rr As DataRow In TabellaImmagine.Rows
+                If rr.RowState <> DataRowState.Deleted AndAlso TypeOf rr.Item("image") Is Image Then CType(rr.Item("image"), Image).Dispose()
+            Next
             TabellaImmagine.Rows.Clear()
 
             Dim TabellaImmagineDirectory() As String = Directory.GetFiles(PrendiLink.SelectedPath)
@@ -1018,6 +1022,7 @@ Friend Class CImportatoreDati
                                 If MMain.NT.CBOX(MMain.Errore.MessaggioErrore + " (" + br("filename") + ") 1", FMessaggio.TipoPulsanti.OKAnnulla, FMessaggio.TipoIcona.Errore, "OK") = FMessaggio.TipoMessaggio.Annulla Then
                                     Return
                                 End If
+                                Continue For
                             End If
 
                             If Not ImportaImmagine(NuovaRiga.Item("gguid"), br.Item("filename")) Then
@@ -1056,7 +1061,9 @@ Friend Class CImportatoreDati
     Public Function ImportaImmagine(GGUID As String, PercorsoImmagine As String) As Boolean
         Try
             MMain.Errore.Reset()
-            Dim NuovaImmagine As Image = MMain.NT.ScalaImmagine(New Bitmap(PercorsoImmagine), MMain.NT.Sistema.DimensioneThumb, MMain.NT.Sistema.DimensioneThumb, False)
+            Dim Originale As New Bitmap(PercorsoImmagine)
+            Dim NuovaImmagine As Image = MMain.NT.ScalaImmagine(Originale, MMain.NT.Sistema.DimensioneThumb, MMain.NT.Sistema.DimensioneThumb, False)
+            If Not Object.ReferenceEquals(NuovaImmagine, Originale) Then Originale.Dispose()
             Dim IDFILE As String = System.Guid.NewGuid().ToString()
 
             Dim Apex As String = Newtonsoft.Json.JsonConvert.SerializeObject(New Dictionary(Of String, String) From {
@@ -1070,10 +1077,13 @@ Friend Class CImportatoreDati
                 Return False
             End If
 
-            Dim NuovaImmagine1 As Image = MMain.NT.AdattaImmagine(New Bitmap(PercorsoImmagine), MaxH, MaxW, False)
+            Dim Originale1 As New Bitmap(PercorsoImmagine)
+            Dim NuovaImmagine1 As Image = MMain.NT.AdattaImmagine(Originale1, MaxH, MaxW, False)
+            If Not Object.ReferenceEquals(NuovaImmagine1, Originale1) Then Originale1.Dispose()
             If Not MMain.DB.InserisciFile(MMain.NT.Sistema, TabellaImmaginiArrivo, IDFILE, PercorsoImmagine, NuovaImmagine1, CDati.CTEMPFile.TipoFile.Immagine, MMain.NT.NTID(), MMain.Errore) Then
                 Return (False)
             End If
+            NuovaImmagine1.Dispose()
         Catch ex As Exception
             MMain.Errore.MessaggioErrore = ex.Message
             Return False
