@@ -100,19 +100,20 @@ Partial Friend Class CLRipartitore
     End Sub
 
     Sub ImpostaAbbinamenti(CampoPartenza As String, CampoArrivo As String)
-        Dim Valore As String
+        Dim Valore As Object
         Try
 
             Valore = CreaAbbinamenti(CampoPartenza)
             CampoArrivo = NT.NPAR(CampoArrivo)
 
             CTabella1.VistaGriglia.BeginDataUpdate()
+            Try
             For Each R As DataRow In CTabella1.TabellaDati.Rows
 
                 ' A DBNull target is checked first because comparing DBNull with <> would not give
                 ' a usable Boolean. NN marks the row as changed.
                 If Not IsDBNull(R(CampoArrivo)) Then
-                    If R(CampoArrivo) <> Valore Then
+                    If IsDBNull(Valore) OrElse R(CampoArrivo) <> Valore Then
                         R("NN") = True
                         R(CampoArrivo) = Valore
                     End If
@@ -121,7 +122,9 @@ Partial Friend Class CLRipartitore
                     R(CampoArrivo) = Valore
                 End If
             Next
-            CTabella1.VistaGriglia.EndDataUpdate()
+            Finally
+                CTabella1.VistaGriglia.EndDataUpdate()
+            End Try
 
         Catch ex As Exception
             MMain.Errore.CodiceErrore = "E321B"
@@ -189,7 +192,7 @@ Partial Friend Class CLRipartitore
 
                 For Each R As DataRow In CTabella1.TabellaDati.Rows
 
-                    If R(CConferma) <> Campo(False) Then
+                    If IsDBNull(R(CConferma)) OrElse R(CConferma) <> Campo(False) Then
                         R(CConferma) = Campo(False)
                         R("NN") = True
                     End If
@@ -205,9 +208,9 @@ Partial Friend Class CLRipartitore
             If Not trovato Then
 
                 For Each Abb As JObject In Abbinamenti
-                    ' A mapping is refreshed only when its FROM text occurs inside "[" plus the
-                    ' field name plus "]". For example, FROM "[X]" matches field X.
-                    If InStr("[" & Campo.NomeCampo & "]", Abb("FROM").ToString) > 0 Then
+                    ' A mapping is refreshed only when its FROM text contains "[" plus the
+                    ' field name plus "]". For example, FROM "[X] [Y]" matches field X.
+                    If InStr(Abb("FROM").ToString, "[" & Campo.NomeCampo & "]") > 0 Then
                         ImpostaAbbinamenti(Abb("FROM").ToString, Abb("TO").ToString)
                     End If
                 Next
@@ -234,7 +237,7 @@ Partial Friend Class CLRipartitore
                 Label1.Visible = False
 
                 Dim CampoTesta1 As Date = _Dettaglio.ElencoCampi(CampoData)(False)
-                Dim CampoTesta2 As Single = Val(_Dettaglio.ElencoCampi(CampoValore)(False))
+                Dim CampoTesta2 As Double = Val(_Dettaglio.ElencoCampi(CampoValore)(False))
                 Dim CampoTesta3 As Boolean = _Dettaglio.ElencoCampi(CampoConferma)(False)
                 Dim CampoTesta4 As String = _Dettaglio.ElencoCampi(CampoRipartitore)(False)
 
@@ -265,6 +268,7 @@ Partial Friend Class CLRipartitore
                     Dim Data1 As Date
                     Dim Conta As Integer
                     CTabella1.VistaGriglia.BeginDataUpdate()
+                    Try
                     Dim RigheCorrenti As New List(Of DataRow)
                     ' Rows in the Deleted state are skipped, because reading their fields throws.
                     For Each Riga In Dati.Rows
@@ -311,8 +315,8 @@ Partial Friend Class CLRipartitore
                             End If
                             CurRow(CData) = Data1
                             ' The share is the total divided by 100, times P. For example, a total
-                            ' of 1000 with P 30 gives 300. The arithmetic is in Single precision.
-                            CurRow(CValore) = CampoTesta2 / 100 * RipAtom("P").ToObject(Of Single)
+                            ' of 1000 with P 30 gives 300. The arithmetic is in Double precision.
+                            CurRow(CValore) = CampoTesta2 / 100 * RipAtom("P").ToObject(Of Double)
                             CurRow(CConferma) = _Dettaglio.ElencoCampi(CampoConferma)(False)
 
                             For Each Ris() As Object In ColonneDestinazione
@@ -320,9 +324,9 @@ Partial Friend Class CLRipartitore
                             Next
 
                             For Each Ris() As Object In AbbinamentiVal
-                                Dim Valore As Single = Val(_Dettaglio.ElencoCampi(CStr(Ris(1)))(False))
+                                Dim Valore As Double = Val(_Dettaglio.ElencoCampi(CStr(Ris(1)))(False))
                                 If Ribalta Then Valore = -Valore
-                                CurRow(Ris(0)) = Valore / 100 * RipAtom("P").ToObject(Of Single)
+                                CurRow(Ris(0)) = Valore / 100 * RipAtom("P").ToObject(Of Double)
                             Next
 
                             Conta += 1
@@ -346,7 +350,9 @@ Partial Friend Class CLRipartitore
                         Dati.Rows.Remove(RigheCorrenti(j))
                     Next
                     RigheCorrenti.Clear()
-                    CTabella1.VistaGriglia.EndDataUpdate()
+                    Finally
+                        CTabella1.VistaGriglia.EndDataUpdate()
+                    End Try
                 End If
             Else
                 CTabella1.Visible = False
