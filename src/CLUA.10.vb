@@ -221,7 +221,7 @@ Partial Class CLUA
                 ' Rows whose gguid is longer than 6 characters are copied into RigheEliminate
                 ' before removal. The copy is taken first because Remove detaches the original row
                 ' from the table. Any exception returns False.
-                If Tabella.TabellaDati.Columns.Contains("gguid") AndAlso (row.Riga("gguid") <> "" And Len(row.Riga("gguid")) > 6) Then
+                If Tabella.TabellaDati.Columns.Contains("gguid") AndAlso (row.Riga("gguid").ToString() <> "" And Len(row.Riga("gguid").ToString()) > 6) Then
                     Dim r As System.Data.DataRow = Tabella.TabellaDati.NewRow
                     r.ItemArray = row.Riga.ItemArray
                     Tabella.RigheEliminate.Add(r)
