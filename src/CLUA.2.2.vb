@@ -134,6 +134,10 @@ Partial Class CLUA
             MMain.NT.Sistema.FinestreHtmlLUA.Add(identifier, lusercontrol)
 
             lform.ShowDialog()
+            If MMain.NT.Sistema.FinestreHtmlLUA.ContainsKey(identifier) AndAlso MMain.NT.Sistema.FinestreHtmlLUA(identifier) Is lusercontrol Then
+                MMain.NT.Sistema.FinestreHtmlLUA.Remove(identifier)
+            End If
+            lform.Dispose()
         End Sub
         ''' <summary>
         ''' The window is hidden, closed and disposed before its key is removed. An unknown
@@ -382,7 +386,7 @@ Partial Class CLUA
             MMain.Errore.Reset()
             Try
 
-                Dim SpreadsheetControl As New SpreadsheetControl()
+                Using SpreadsheetControl As New SpreadsheetControl()
 
                 SpreadsheetControl.LoadDocument(pathfile)
                 Dim foglio As Worksheet = SpreadsheetControl.ActiveWorksheet
@@ -418,6 +422,7 @@ Partial Class CLUA
                 ridt.Tabella = tabellaFoglio
 
                 Return ridt
+                End Using
 
             Catch ex As Exception
                 MMain.Errore.CodiceErrore = "1"
