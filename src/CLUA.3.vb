@@ -159,6 +159,7 @@ Partial Class CLUA
 
         Public Sub setvalue(key As String, value As Object)
             Controllo.BeginDataUpdate()
+            Try
             For Each row() As Object In Righe
                 If row(0) = key Then
                     Dim er As EditorRow = row(1)
@@ -172,7 +173,7 @@ Partial Class CLUA
                                     ' value. Exit For leaves only the column loop, so a later
                                     ' matching row replaces an earlier one and the last match
                                     ' stays selected.
-                                    If r(c.ColumnName) = value Then
+                                    If StessoValore(r(c.ColumnName), value) Then
                                         cbs.RigaSelezionata = r
                                         er.Properties.Value = DB.CreaAbbinamenti(NT.Sistema, er, cbs.Abbinamento)
                                         ' cbs.Valore is cbs.Espressione followed by the row's
@@ -208,8 +209,19 @@ Partial Class CLUA
                     End If
                 End If
             Next
-            Controllo.EndDataUpdate()
+            Finally
+                Controllo.EndDataUpdate()
+            End Try
         End Sub
+
+        Private Shared Function StessoValore(a As Object, b As Object) As Boolean
+            If IsDBNull(a) OrElse IsDBNull(b) Then Return False
+            Try
+                Return a = b
+            Catch ex As InvalidCastException
+                Return False
+            End Try
+        End Function
 
         Public Function getvalue(key As String) As Object
             ' Commits a value still being typed, so it is returned rather than the previous one.
@@ -259,7 +271,7 @@ Partial Class CLUA
             ' The empty first item lets the user pick no value. The disabled text editor limits
             ' input to the list.
             tbi.Items.Add("")
-            If Not IsDBNull(values) Then
+            If Not IsNothing(values) Then
                 For Each v As String In values
                     tbi.Items.Add(v)
                 Next
