@@ -509,11 +509,15 @@ Partial Class CLUA
             End If
         End Sub
         Public Sub addvaluetemplatemail(key As String, value As Object)
-            ' Only a new key gets converted: numeric values are stored as Double, so "12" becomes
+            ' Values are converted: numeric values are stored as Double, so "12" becomes
             ' 12.0, and anything else is stored as text. An existing key is overwritten with the
-            ' value exactly as passed.
+            ' converted value.
             If ChiaviTemplate.TryGetValue(key, Nothing) = True Then
-                ChiaviTemplate(key) = value
+                If IsNumeric(value) Then
+                    ChiaviTemplate(key) = CDbl(value)
+                Else
+                    ChiaviTemplate(key) = CStr(value)
+                End If
             Else
                 If IsNumeric(value) Then
                     ChiaviTemplate.Add(key, CDbl(value))
