@@ -293,6 +293,10 @@ Partial Class CLUA
             Dim rx As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(expression)
             Dim match As Text.RegularExpressions.Match = rx.Match(vv)
             While (match.Success)
+                If match.Length = 0 Then
+                    match = match.NextMatch()
+                    Continue While
+                End If
                 If Not lista.Contains(match.Value) Then
                     lista.Add(match.Value)
                 End If
