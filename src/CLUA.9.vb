@@ -168,13 +168,13 @@ Partial Class CLUA
         ''' </summary>
         Public Function convertfiletobase64zip() As String
 
-            Dim MyZipFile As New ZipFile()
+            Using MyZipFile As New ZipFile()
 
             MyZipFile.FlattenFoldersOnExtract = True
 
             MyZipFile.AddFile(file.FullName)
 
-            Dim stream As New System.IO.MemoryStream()
+            Using stream As New System.IO.MemoryStream()
 
             MyZipFile.Save(stream)
 
@@ -183,6 +183,9 @@ Partial Class CLUA
             Dim dv As String = Convert.ToBase64String(stream.ToArray)
 
             Return dv
+
+            End Using
+            End Using
 
         End Function
 
