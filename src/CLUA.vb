@@ -97,13 +97,13 @@ Imports DevExpress.XtraEditors
                     ' default value still gets commented lines for its companion columns, which
                     ' the second pass never copies.
                     If TabellaArrivoDB.Campi(NomeCampoTabellaArrivo).TipoCampo = CDati.TipoCampo.Albero Or TabellaArrivoDB.Campi(NomeCampoTabellaArrivo).TipoCampo = CDati.TipoCampo.SottoTabella Then
-                        Testo = Testo & "--row_end.setvalue(""gguid_" & NomeCampoTabellaArrivo & """,""?""))" & vbCrLf
+                        Testo = Testo & "--row_end.setvalue(""gguid_" & NomeCampoTabellaArrivo & """,""?"")" & vbCrLf
                     End If
                     If TabellaArrivoDB.Campi(NomeCampoTabellaArrivo).TipoCampo = CDati.TipoCampo.File Then
-                        Testo = Testo & "--row_end.setvalue(""file_" & NomeCampoTabellaArrivo & """,""?""))" & vbCrLf
+                        Testo = Testo & "--row_end.setvalue(""file_" & NomeCampoTabellaArrivo & """,""?"")" & vbCrLf
                     End If
                     If TabellaArrivoDB.Campi(NomeCampoTabellaArrivo).TipoCampo = CDati.TipoCampo.StatoDocumento Or TabellaArrivoDB.Campi(NomeCampoTabellaArrivo).TipoCampo = CDati.TipoCampo.PosizioneGeografica Then
-                        Testo = Testo & "--row_end.setvalue(""dat_" & NomeCampoTabellaArrivo & """,""?""))" & vbCrLf
+                        Testo = Testo & "--row_end.setvalue(""dat_" & NomeCampoTabellaArrivo & """,""?"")" & vbCrLf
                     End If
                     If TabellaArrivoDB.Campi(NomeCampoTabellaArrivo).TipoCampo = CDati.TipoCampo.PosizioneGeografica Then
                         Testo = Testo & "--row_end.setvalue(""lat_" & NomeCampoTabellaArrivo & """,0)" & vbCrLf
