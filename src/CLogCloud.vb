@@ -291,7 +291,7 @@ Friend Class CLogCloud
                             ' value is not. A stored value with surrounding spaces therefore
                             ' always counts as a change. Fields whose current value is Nothing
                             ' never count.
-                            If Not IsNothing(Dettaglio.ElencoCampi(chiave)(False)) AndAlso Trim(Dettaglio.ElencoCampi(chiave)(False).ToString) <> rowv(chiave).ToString Then
+                            If Not IsNothing(Dettaglio.ElencoCampi(chiave)(False)) AndAlso Trim(Dettaglio.ElencoCampi(chiave)(False).ToString) <> Convert.ToString(rowv(chiave)) Then
                                 c = NT.TRD(Dettaglio.ElencoCampi(chiave).EtichettaCampo)
                                 dif &= "," & chiave
                                 nuovo = True
@@ -375,7 +375,7 @@ Friend Class CLogCloud
                     Dim dif() = Split(rigaTabella("xdifferenzax"), ",")
                     For Each campo In dif
                         If campo <> "" Then
-                            rigaTabella(campo) = rowv(campo).ToString
+                            rigaTabella(campo) = Convert.ToString(rowv(campo))
                         End If
                     Next
                 End If
@@ -622,6 +622,8 @@ Friend Class CLogCloud
             Dim stream = New StreamReader(resp.GetResponseStream)
 
             Dim risp As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(stream.ReadToEnd)
+            stream.Close()
+            resp.Close()
 
 
             If risp("error") Then
@@ -726,6 +728,8 @@ Friend Class CLogCloud
             Dim stream = New StreamReader(resp.GetResponseStream)
 
             Dim risp As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(stream.ReadToEnd)
+            stream.Close()
+            resp.Close()
 
 
             If risp("error") Then
@@ -865,6 +869,8 @@ Friend Class CLogCloud
             Dim stream = New StreamReader(resp.GetResponseStream)
 
             Dim risp As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(stream.ReadToEnd)
+            stream.Close()
+            resp.Close()
 
             If risp("error") Then
                 FM.VisualizzaErrore(risp("message"))
@@ -1113,6 +1119,8 @@ Friend Class CLogCloud
             Dim stream = New StreamReader(resp.GetResponseStream)
 
             Dim risp As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(stream.ReadToEnd)
+            stream.Close()
+            resp.Close()
 
             If risp("error") Then
                 FM.VisualizzaErrore(risp("message"))
@@ -1562,7 +1570,7 @@ Friend Class CLogCloud
                 resp = Nothing
 
                 If risp("error") Then
-                    Dettaglio.VisualizzaErrore(risp("error_message"))
+                    Dettaglio.VisualizzaErrore(risp("message"))
                     Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
@@ -1641,7 +1649,7 @@ Friend Class CLogCloud
                         rigaTabella("CC") = 1
                     End If
 
-                    rigaTabella("xdatax") = NT.NumToTid(History("tid_server"), False)
+                    rigaTabella("xdatax") = NT.NumToTid(History("tid_server"), False).ToLocalTime
                     rigaTabella("xuserx") = History("user_email").ToString
                     rigaTabella("xipx") = History("ip").ToString
                     rigaTabella("xdosx") = History("dos").ToString
@@ -1748,20 +1756,20 @@ Friend Class CLogCloud
                     If rigaTabella.RowState <> DataRowState.Deleted Then
                         Dim rowv As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(rigaTabella("xvalorix"))
                         Dim chiavi As New List(Of String)(rowv.Keys)
-                        rigaTabella("gguid") = rowv("gguid").ToString
-                        rigaTabella("eli") = rowv("eli").ToString
-                        rigaTabella("ut") = rowv("ut").ToString
-                        rigaTabella("arc") = rowv("arc").ToString
-                        rigaTabella("uta") = rowv("uta").ToString
-                        rigaTabella("exp") = rowv("exp").ToString
-                        rigaTabella("gguidp") = rowv("gguidp").ToString
-                        rigaTabella("ind") = rowv("ind").ToString
-                        rigaTabella("tap") = rowv("tap").ToString
-                        rigaTabella("dsc") = rowv("dsp").ToString
-                        rigaTabella("dsq1") = rowv("dsq1").ToString
-                        rigaTabella("dsq2") = rowv("dsq2").ToString
-                        rigaTabella("utc") = rowv("utc").ToString
-                        rigaTabella("tidc") = rowv("tidc").ToString
+                        If TabellaHistory.Columns.Contains("gguid") Then rigaTabella("gguid") = rowv("gguid").ToString
+                        If TabellaHistory.Columns.Contains("eli") Then rigaTabella("eli") = rowv("eli").ToString
+                        If TabellaHistory.Columns.Contains("ut") Then rigaTabella("ut") = rowv("ut").ToString
+                        If TabellaHistory.Columns.Contains("arc") Then rigaTabella("arc") = rowv("arc").ToString
+                        If TabellaHistory.Columns.Contains("uta") Then rigaTabella("uta") = rowv("uta").ToString
+                        If TabellaHistory.Columns.Contains("exp") Then rigaTabella("exp") = rowv("exp").ToString
+                        If TabellaHistory.Columns.Contains("gguidp") Then rigaTabella("gguidp") = rowv("gguidp").ToString
+                        If TabellaHistory.Columns.Contains("ind") Then rigaTabella("ind") = rowv("ind").ToString
+                        If TabellaHistory.Columns.Contains("tap") Then rigaTabella("tap") = rowv("tap").ToString
+                        If TabellaHistory.Columns.Contains("dsc") Then rigaTabella("dsc") = rowv("dsc").ToString
+                        If TabellaHistory.Columns.Contains("dsq1") Then rigaTabella("dsq1") = rowv("dsq1").ToString
+                        If TabellaHistory.Columns.Contains("dsq2") Then rigaTabella("dsq2") = rowv("dsq2").ToString
+                        If TabellaHistory.Columns.Contains("utc") Then rigaTabella("utc") = rowv("utc").ToString
+                        If TabellaHistory.Columns.Contains("tidc") Then rigaTabella("tidc") = rowv("tidc").ToString
                         If rigaTabella("xnuovax") = 1 Then
                             For Each c In chiavi
                                 If TabellaHistory.Columns.Contains(c) Then
