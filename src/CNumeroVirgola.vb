@@ -218,11 +218,11 @@ Friend Class CNumeroVirgola
 
             _ValoreCampo = TextEdit1.EditValue
 
-            ' CDbl parses with the current culture, so the dot becomes a comma to suit a comma
-            ' decimal separator, e.g. "3.5" becomes "3,5", which parses to 3.5. A string that is
-            ' not a number throws here.
+            ' CDbl parses with the current culture, so the dot becomes the culture's decimal
+            ' separator, e.g. "3.5" becomes "3,5" under a comma culture, which parses to 3.5. A
+            ' string that is not a number throws here.
             If TypeOf _ValoreCampo Is String Then
-                _ValoreCampo = CDbl(Replace(_ValoreCampo, ".", ","))
+                _ValoreCampo = CDbl(Replace(_ValoreCampo, ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             End If
 
             ' Campo.Valore is updated before the event, so CambioValore handlers already read the
