@@ -69,9 +69,12 @@ Class COpenAI
             dataStream.Write(datibytes, 0, datibytes.Length)
             dataStream.Close()
 
-            Dim response As Net.HttpWebResponse = Richiesta.GetResponse()
-            Dim reader As IO.StreamReader = New IO.StreamReader(response.GetResponseStream(), Text.Encoding.UTF8)
-            Dim risposta As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(reader.ReadToEnd())
+            Dim risposta As Newtonsoft.Json.Linq.JObject = Nothing
+            Using response As Net.HttpWebResponse = Richiesta.GetResponse()
+                Using reader As IO.StreamReader = New IO.StreamReader(response.GetResponseStream(), Text.Encoding.UTF8)
+                    risposta = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(reader.ReadToEnd())
+                End Using
+            End Using
 
             ' Add throws if the reply already holds "startdate" or "seconds", so the result
             ' becomes the error record.
