@@ -626,7 +626,10 @@ Friend Class COpzioni
                 ' The system table list is emptied and reloaded before the menu is rebuilt from
                 ' it.
                 MMain.NT.Sistema.ElencoTabelle.Clear()
-                MMain.DB.CaricaTabelleBase(MMain.NT.Sistema, MMain.Errore)
+                If Not MMain.DB.CaricaTabelleBase(MMain.NT.Sistema, MMain.Errore) Then
+                    MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+                    Exit Sub
+                End If
 
                 If Not MMain.FM.GeneraMenu(False, MMain.Errore) Then
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
@@ -767,6 +770,8 @@ Friend Class COpzioni
         ElseIf ContenitoreTAB.SelectedTabPage.Equals(XtraTabPage17) Then
             ConAzioniCustom = True
         ElseIf ContenitoreTAB.SelectedTabPage.Equals(XtraTabPage19) Then
+            ConAzioniCustom = True
+        ElseIf ContenitoreTAB.SelectedTabPage.Equals(XtraTabPage22) Then
             ConAzioniCustom = True
         End If
 
