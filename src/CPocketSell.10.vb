@@ -289,8 +289,8 @@ Partial Class CPocketSell
         Try
             If MMain.NT.Sistema.IndiceScript.ContainsKey(Dettaglio.NomeTabella & "-" & TipoScript.ChiudiScheda) Then
                 Dim SC As Zenrerex.IScript = MMain.NT.Sistema.IndiceScript(Dettaglio.NomeTabella & "-" & TipoScript.ChiudiScheda)
-                ' This script receives this object, not the view being closed.
-                Dim RIS As Boolean = SC.Execute(MMain.FM, MMain.NT, MMain.DB, Me, errore)
+                ' This script receives the view being closed.
+                Dim RIS As Boolean = SC.Execute(MMain.FM, MMain.NT, MMain.DB, Dettaglio, errore)
                 If RIS = False Then
                     If MsgBox(errore.MessaggioErrore & vbNewLine & MMain.NT.TR("CLOSE") & "?", MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo, MMain.NomeProgramma) = MsgBoxResult.No Then Return False
                 End If
