@@ -95,6 +95,8 @@ Partial Friend Class CPocketSell
                     End If
                 Next
             Catch ex As Exception
+                MMain.FM.VisualizzaErrore(ex.Message)
+                Exit Sub
 
             End Try
         End If
@@ -168,6 +170,7 @@ Partial Friend Class CPocketSell
                 ' recalculating again.
                 Dettaglio.BLOCCAMODATT = True
                 If Not MMain.CE.CalcolaEspressioniDettaglio(Dettaglio, MMain.Errore) Then
+                    Dettaglio.BLOCCAMODATT = False
                     Dettaglio.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                     Exit Sub
                 End If
@@ -293,7 +296,7 @@ Partial Friend Class CPocketSell
                     Dim Maschera As String = Chiave("MS").ToString
                     Dim Valore As String = ""
                     ' A column missing from the row is formatted as if it had no value.
-                    If Riga.Table.Columns.Contains(NomeCampo) Then
+                    If Riga.Table.Columns.Contains(NomeCampo) AndAlso Not IsDBNull(Riga(NomeCampo)) Then
                         Valore = FormattaCampoTemplateMail(TipoCampo, Riga(NomeCampo), Maschera)
                     Else
                         Valore = FormattaCampoTemplateMail(TipoCampo, Nothing, Maschera)
@@ -389,7 +392,7 @@ Partial Friend Class CPocketSell
                     Dim Mask As String = "c2"
                     ' These are the defaults when no mask is given.
                     Dim Locale As String = "it-IT"
-                    Dim Val As Single = Valore
+                    Dim Val As Decimal = Valore
                     ' Here the mask is JSON: ND is the complete format string and CU1 the culture
                     ' name, e.g. {"ND":"c3","CU1":"en-US"}. This differs from the "digits|culture"
                     ' form used above when there is no value.
