@@ -94,7 +94,7 @@ Partial Friend Class CPocketSell
                                 ' Select Case does not fall through. "exp" and "tap" keep the new
                                 ' card's default; they do not take the next case's value.
                                 Case "ind"
-                                    NDettaglio.ElencoCampi(NomeCampo)(False) = DB.RecuperaIND(Dettaglio.NomeTabella, Sistema)
+                                    NDettaglio.ElencoCampi(NomeCampo)(False) = DB.RecuperaIND(NDettaglio.NomeTabella, Sistema)
                                 Case "tap"
                                 Case "dsp"
                                     NDettaglio.ElencoCampi(NomeCampo)(False) = ""
@@ -145,16 +145,16 @@ Partial Friend Class CPocketSell
                     End If
                 Next
 
-                Try
-                    ' Runs after the same-name pass, so mapped values override it. One Try wraps
-                    ' the whole loop, so an exception here silently drops every remaining mapping.
+                    ' Runs after the same-name pass, so mapped values override it. Each mapping has
+                    ' its own Try, so a failure leaves that target at its default and the loop goes on.
                     For Each Campo() As Object In CampiDaDuplicare
+                        Try
                         If Dettaglio.ElencoCampi.ContainsKey(Campo(0)) And NDettaglio.ElencoCampi.ContainsKey(Campo(1)) And Not (CampiDaNonDuplicare.Contains(Campo(0) & "|" & Campo(1))) Then
                             If DB.GruppoCampo(NDettaglio.ElencoCampi(Campo(1)).TipoCampo, ElencoTipiCampi) = DB.GruppoCampo(Dettaglio.ElencoCampi(Campo(0)).TipoCampo, ElencoTipiCampi) And Not (NDettaglio.ElencoCampi(Campo(1)).TipoCampo = CDati.TipoCampo.ContatoreGlobale) Then
                                 NDettaglio.ElencoCampi(Campo(1))(False) = Dettaglio.ElencoCampi(Campo(0))(False)
                                 If Not IsNothing(NDettaglio.ElencoCampi(Campo(1)).Controllo) Then NDettaglio.ElencoCampi(Campo(1)).Controllo(True) = Dettaglio.ElencoCampi(Campo(0))(False)
                                 If NDettaglio.ElencoCampi(Campo(1)).TipoCampo = CDati.TipoCampo.Immagine Then
-                                    If Not IsNothing(Dettaglio.ElencoCampi(Campo(0)).Controllo) Then CType(NDettaglio.ElencoCampi(Campo(1)).Controllo, CImmagine).TextEdit1.Image = CType(Dettaglio.ElencoCampi(Campo(0)).Controllo, CImmagine).TextEdit1.Image
+                                    If Not IsNothing(Dettaglio.ElencoCampi(Campo(0)).Controllo) AndAlso Not IsNothing(NDettaglio.ElencoCampi(Campo(1)).Controllo) Then CType(NDettaglio.ElencoCampi(Campo(1)).Controllo, CImmagine).TextEdit1.Image = CType(Dettaglio.ElencoCampi(Campo(0)).Controllo, CImmagine).TextEdit1.Image
                                 End If
                                 If NDettaglio.ElencoCampi(Campo(1)).TipoCampo = CDati.TipoCampo.SottoTabella Then
                                     NDettaglio.ElencoCampi("gguid_" & Campo(1))(False) = Dettaglio.ElencoCampi("gguid_" & Campo(0))(False)
@@ -171,9 +171,9 @@ Partial Friend Class CPocketSell
                                 End If
                             End If
                         End If
+                        Catch ex As Exception
+                        End Try
                     Next
-                Catch ex As Exception
-                End Try
                 ' Copied only when both cards have the control.
                 If Not IsNothing(NDettaglio.ControlloUTA) And Not IsNothing(Dettaglio.ControlloUTA) Then NDettaglio.ControlloUTA.ValoreCampo = Dettaglio.ControlloUTA.ValoreCampo
             Catch ex As Exception
