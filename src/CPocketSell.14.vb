@@ -550,6 +550,7 @@ Partial Friend Class CPocketSell
                 ' Val reads the leading number of Tag(2), so non-numeric text gives 0.
                 If Not DB.InserisciInArchivio(NT.Sistema, d_obj, Val(e.Item.Tag(2)), Errore) Then
                     FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    Exit Sub
                 End If
                 d_obj.MODATT = True
                 FM.VisualizzaWarning(TR("CARDARCHIVED"))
@@ -578,6 +579,7 @@ Partial Friend Class CPocketSell
 
                 If Not DB.RipristinaDaCestino(d_obj, Errore) Then
                     FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    Exit Sub
                 End If
                 FM.VisualizzaWarning(TR("RESTOREDCARD"))
             ElseIf cm = "METTIINCESTINO" Then ' inserisce il documento nel cestino
@@ -626,6 +628,7 @@ Partial Friend Class CPocketSell
                 ' The record is identified by table name and the value of its gguid field.
                 If Not DB.EliminaDefinitivamente(NT.Sistema, d_obj.NomeTabella, CType(d_obj.ElencoCampi("gguid")(False), String), Errore) Then
                     FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    Exit Sub
                 End If
                 ' From here on, errors are shown but do not stop the sequence. The card is
                 ' still removed from the lists and closed.
