@@ -139,6 +139,7 @@ Partial Friend Class CPocketSell
                 .Tabella = Tabella
                 .Commento = Tabella.Commenti(0)
                 .ShowDialog()
+                .Dispose()
             End With
             Exit Sub
         End If
@@ -219,9 +220,8 @@ Partial Friend Class CPocketSell
                         If IsNothing(Dettaglio) = False Then
                             CE.InserisciValoriCampi(Dettaglio, Nothing, Nothing, link, CEspressioni.TipoFunzione.Nessuna, Errore, False, False)
                         End If
-                        ' The link is escaped with Uri.EscapeUriString and then handed to
-                        ' Process.Start.
-                        Process.Start(System.Uri.EscapeUriString(link))
+                        ' The link is handed to Process.Start as it is.
+                        Process.Start(link)
 
 
                     Case CAzioneCampo.TipoAzione.ScriptLua
@@ -365,6 +365,7 @@ Partial Friend Class CPocketSell
                             CD.TabellaDB = TabellaDB    ' Associo la tabella al bottone
                             CD.Etichetta = TabellaDB.EtichettaNuovo
                             FD.ShowDialog()
+                            FD.Dispose()
 
                         End If
 
