@@ -403,8 +403,6 @@ Partial Class CPocketSell
                                 For Each s() As Object In Schemi
                                     If NT.NPER(s(2)) And Not ListaTabelle.Contains(s(1)) Then
                                         ElencoSchemi.Add(s)
-                                        'v.2.2.0
-                                        ListaTabelle.Add(s(1))
                                     End If
                                 Next
                                 If ElencoSchemi.Count = 0 Then
