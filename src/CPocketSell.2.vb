@@ -61,7 +61,9 @@ Partial Friend Class CPocketSell
                             MMain.DB.InserisciFile(Sistema, elemento("tablename").ToString, elemento("gguidrif").ToString, elemento("filename").ToString, Immagine, CInt(elemento("type")), NTID, errore)
                             If Not listatabelle.Contains(elemento("tablename").ToString) Then listatabelle.Add(elemento("tablename").ToString)
                             listaguid.Add(elemento("gguidrif").ToString)
+                            Immagine.Dispose()
                         End If
+                        STRM.Dispose()
 
                     Else
                         ' Unlike images, a failed insert of any other file type stops the whole
@@ -101,7 +103,7 @@ Partial Friend Class CPocketSell
                                         Dim listabyte As Byte() = MMain.DB.RecuperaFile(Sistema, pezzi(0), dati)
                                         If Not IsNothing(listabyte) Then
                                             Dim STRChe As New MemoryStream(listabyte)
-                                            Image.FromStream(STRChe)
+                                            Image.FromStream(STRChe).Dispose()
                                             Dim immagine As Image = New Bitmap(STRChe)
                                             ' Scaled to fit a DimensioneThumb by DimensioneThumb
                                             ' box.
@@ -117,6 +119,9 @@ Partial Friend Class CPocketSell
                                             End If
                                             Dim CMD As New OleDbCommand(SQL, Sistema.CN)
                                             Dim ImmaginePerDB As Byte() = MMain.NT.BufferImmagine(IMM)
+                                            IMM.Dispose()
+                                            immagine.Dispose()
+                                            STRChe.Dispose()
                                             Dim PRM As New OleDbParameter("@immagine", SqlDbType.Image)
                                             PRM.Value = ImmaginePerDB
                                             CMD.Parameters.Add(PRM)
@@ -390,6 +395,7 @@ Partial Friend Class CPocketSell
             ElseIf LCase(Pezzi.EstensioneFile) = MMain.EstensionePacchetto Then
                 'ZIP (confezione di prodotti)
                 Dim Confezione As New ZipFile
+                Try
                 If Not IsNothing(listafilecampi) Then
                     If InserisciFileXEsportazione(Sistema, Confezione, Pacchetto, listafilecampi, errore) = False Then Return False
                 End If
@@ -406,6 +412,9 @@ Partial Friend Class CPocketSell
 
                 Confezione.Dispose()
                 Confezione = Nothing
+                Finally
+                    If Not IsNothing(Confezione) Then Confezione.Dispose()
+                End Try
             ElseIf LCase(Pezzi.EstensioneFile) = "ec" & LCase(MMain.EstensionePacchetto) Then
 
                 Dim Testo As String = JsonConvert.SerializeObject(Pacchetto)
