@@ -273,22 +273,25 @@ Partial Friend Class CPocketSell
         Dim pri As Boolean
 
         errore.Reset()
+        Dim ElencoRighecancellate As New List(Of DataRow)
         Try
             Call Tabella.VistaGriglia.BeginDataUpdate()
-            Dim ElencoRighecancellate As New List(Of DataRow)
             ' If no row is focused, nothing is removed and the copied rows are simply appended.
             Dim riga As DataRow = Tabella.VistaGriglia.GetDataRow(Tabella.VistaGriglia.FocusedRowHandle)
             If Not IsNothing(riga) Then
                 pri = False
                 Dim righeveldopivecchie As New List(Of DataRow)
                 For Each rw In Tabella.TabellaDati.Rows
-                    If pri Then
+                    If pri AndAlso rw.RowState <> DataRowState.Deleted Then
                         newRow = Tabella.TabellaDati.NewRow
                         ' The values are copied into a detached row so they stay readable after
                         ' the original row is removed below.
                         newRow.ItemArray = rw.ItemArray
                         Call ElencoRighecancellate.Add(newRow)
                         Call righeveldopivecchie.Add(rw)
+                        ' A copied row among them is pasted from its copy, since a removed row
+                        ' has no values left to read.
+                        If RigheCopiate.Contains(rw) Then RigheCopiate(RigheCopiate.IndexOf(rw)) = newRow
                     End If
                     ' This check comes after the copy step, so the focused row itself is kept.
                     ' Only the rows after it are collected.
@@ -328,11 +331,16 @@ Partial Friend Class CPocketSell
                     End If
                 End If
             Next
-            Call Tabella.VistaGriglia.EndDataUpdate()
         Catch ex As Exception
             errore.CodiceErrore = "E365"
             errore.MessaggioErrore = ex.Message
             Return False
+        Finally
+            ' The rows taken out go back even when the paste fails.
+            For Each newRow In ElencoRighecancellate
+                Call Tabella.TabellaDati.Rows.Add(newRow)
+            Next
+            Call Tabella.VistaGriglia.EndDataUpdate()
         End Try
 
         Return True
