@@ -169,11 +169,12 @@ Partial Class CPocketSell
                 Return False
             End If
 
-            Tabella.VistaGriglia.EndDataUpdate()
         Catch ex As Exception
             errore.CodiceErrore = "E291"
             errore.MessaggioErrore = ex.Message
             Return False
+        Finally
+            Tabella.VistaGriglia.EndDataUpdate()
         End Try
 
         Return True
@@ -245,11 +246,12 @@ Partial Class CPocketSell
                 Return False
             End If
 
-            Tabella.VistaGriglia.EndDataUpdate()
         Catch ex As Exception
             errore.CodiceErrore = "E366"
             errore.MessaggioErrore = ex.Message
             Return False
+        Finally
+            Tabella.VistaGriglia.EndDataUpdate()
         End Try
 
         Return True
@@ -578,7 +580,7 @@ Partial Class CPocketSell
     ''' sorted by name.
     ''' </summary>
     Function SceltaArchivio(NomeTabella As String) As String
-        Dim FScelta As New FSceltaSuTabella
+        Using FScelta As New FSceltaSuTabella
         FScelta.Text = TR("ARCHIVETABLE") & " " & NomeTabella
 
         Dim dt As New DataTable
@@ -615,5 +617,6 @@ Partial Class CPocketSell
         Else
             Return FScelta.RigaSelezionata("archivename")
         End If
+        End Using
     End Function
 End Class
