@@ -279,9 +279,9 @@ Partial Class CPocketSell
         ControlloCampo.BackColor = ControlloFocus.Properties.AppearanceFocused.BackColor
         If IsNothing(ContenitoreScroll) = False Then
             ' AutoScrollPosition reads back as negative offsets once scrolled, so Math.Abs gives
-            ' the scrolled distance. Example: scrolled 200, Bottom 400, field Top 580 and height
-            ' 40; 620 is past 600, so the view scrolls to 570.
-            If (ControlloCampo.Top + ControlloFocus.Height) > (Math.Abs(ContenitoreScroll.AutoScrollPosition.Y) + ContenitoreScroll.Bottom) Then
+            ' the scrolled distance. Example: scrolled 200, view height 400, field Top 580 and
+            ' height 40; 620 is past 600, so the view scrolls to 570.
+            If (ControlloCampo.Top + ControlloFocus.Height) > (Math.Abs(ContenitoreScroll.AutoScrollPosition.Y) + ContenitoreScroll.ClientSize.Height) Then
                 ' Positive coordinates are assigned here. The field lands 10 pixels below the
                 ' visible top, whether it was below or above the view.
                 ContenitoreScroll.AutoScrollPosition = New Point(0, ControlloCampo.Top - 10)
@@ -476,6 +476,7 @@ Partial Class CPocketSell
         Dim I As Integer = 0
 
         F1 = New Font(Font("F").ToString, Font("S").ToObject(Of Single))
+        F1.Dispose()
         ' FontStyle values are separate bits (Bold 1, Italic 2, Underline 4, Strikeout 8), so
         ' adding acts as Or. For example, B and U both true give 5.
         If Font("B").ToObject(Of Boolean) Then I = I + FontStyle.Bold
