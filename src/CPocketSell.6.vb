@@ -181,9 +181,9 @@ Partial Friend Class CPocketSell
         Dim m As Match = rgx.Match(Temp)
         While m.Success
             If ListaRitorno.Contains(m.Value) = False Then ListaRitorno.Add(m.Value)
-            ' Every occurrence of the match is removed before searching again, so the loop ends
-            ' and repeats are skipped. For example, "[A]+[A]*{B}" gives "[A]", "{B}".
-            Temp = Replace(Temp, m.Value, "")
+            ' The matched text is removed before searching again, so the loop ends, and repeats
+            ' are skipped by the check above. For example, "[A]+[A]*{B}" gives "[A]", "{B}".
+            Temp = Temp.Remove(m.Index, m.Length)
             m = rgx.Match(Temp)
         End While
         Return ListaRitorno
