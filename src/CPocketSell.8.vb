@@ -141,7 +141,7 @@ Partial Friend Class CPocketSell
             End If
         Next
 
-        Est = Mid(Temp(1), Pos + 1)
+        Est = If(Pos > 0, Mid(Temp(1), Pos + 1), "")
 
         Temp(3) = Est
 
@@ -156,7 +156,7 @@ Partial Friend Class CPocketSell
         r.EstensioneFile = Temp(3)
         r.NomeFile = Temp(4)
         r.PercorsoFile = Temp(2)
-        r.NomeFileCompleto = r.NomeFile & "." & r.EstensioneFile
+        r.NomeFileCompleto = Temp(1)
         Return r
 
     End Function
