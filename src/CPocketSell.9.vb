@@ -161,6 +161,7 @@ Partial Friend Class CPocketSell
         RimpiazzaCaratteri.Add("ù", "u")
         RimpiazzaCaratteri.Add("ú", "u")
         RimpiazzaCaratteri.Add("û", "u")
+        RimpiazzaCaratteri.Add("ü", "u")
         RimpiazzaCaratteri.Add("ý", "y")
         RimpiazzaCaratteri.Add("þ", "b")
         RimpiazzaCaratteri.Add("ÿ", "y")
@@ -182,7 +183,7 @@ Partial Friend Class CPocketSell
         RimpiazzaCaratteri.Add("<", "")
         RimpiazzaCaratteri.Add("=", "")
         RimpiazzaCaratteri.Add(">", "")
-        RimpiazzaCaratteri.Add("? ", "")
+        RimpiazzaCaratteri.Add("?", "")
         RimpiazzaCaratteri.Add("@", "")
         RimpiazzaCaratteri.Add("[", "")
         RimpiazzaCaratteri.Add("\", "")
@@ -390,8 +391,8 @@ Partial Friend Class CPocketSell
                 ' A new connection is always created. After this setter CNPRINTER is open, or
                 ' closed with no connection string when the file is missing, or Nothing when
                 ' opening failed.
+                If CNPRINTER IsNot Nothing AndAlso CNPRINTER.State <> ConnectionState.Closed Then CNPRINTER.Close()
                 CNPRINTER = New OleDbConnection
-                If CNPRINTER.State <> ConnectionState.Closed Then CNPRINTER.Close()
                 If File.Exists(_PercorsoCNP) Then
                     CNPRINTER.ConnectionString = "Provider= Microsoft.Jet.OLEDB.4.0;Data Source=" & _PercorsoCNP & ";Persist Security Info=False;Jet OLEDB:Database Password=YOUR_DB_PASSWORD"
                     CNPRINTER.Open()
@@ -411,8 +412,8 @@ Partial Friend Class CPocketSell
             _PercorsoMCP = value
             Try
                 ' Same three outcomes as PercorsoCNP: open, closed and empty, or Nothing.
+                If CNMCP IsNot Nothing AndAlso CNMCP.State <> ConnectionState.Closed Then CNMCP.Close()
                 CNMCP = New OleDbConnection
-                If CNMCP.State <> ConnectionState.Closed Then CNMCP.Close()
 
                 If File.Exists(_PercorsoMCP) Then
                     CNMCP.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _PercorsoMCP & ";Persist Security Info=False;Jet OLEDB:Database Password=YOUR_DB_PASSWORD"
