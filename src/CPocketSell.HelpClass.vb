@@ -22,6 +22,7 @@ Partial Friend Class CPocketSell
 		' ControlliHelp, so they are reused across calls.
 		For Each c In ControlliHelp
 			Contenitore.Controls.Remove(c)
+			c.Dispose()
 		Next
 		ControlliHelp.Clear()
 
@@ -115,7 +116,7 @@ Partial Friend Class CPocketSell
 			Contenitore.Controls.Add(lblCampoRitornoFunzione)
 			ControlliHelp.Add(lblCampoRitornoFunzione)
 
-			yLast = lblRitornoFunzione.Top + lblRitornoFunzione.Height
+			yLast = Math.Max(lblRitornoFunzione.Top + lblRitornoFunzione.Height, lblCampoRitornoFunzione.Top + lblCampoRitornoFunzione.Height)
 
 		End If
 
@@ -343,7 +344,7 @@ Partial Friend Class CPocketSell
 				If ImmagineIniziale.Width >= ImmagineIniziale.Height Then
 					TargetWidth = CInt(TargetHeight * (ImmagineIniziale.Width / ImmagineIniziale.Height))
 				Else
-					TargetWidth = CInt(TargetHeight * (ImmagineIniziale.Height / ImmagineIniziale.Width))
+					TargetWidth = CInt(TargetHeight * (ImmagineIniziale.Width / ImmagineIniziale.Height))
 				End If
 			End If
 
@@ -353,7 +354,7 @@ Partial Friend Class CPocketSell
 				If ImmagineIniziale.Width >= ImmagineIniziale.Height Then
 					TargetHeight = CInt(TargetWidth * (ImmagineIniziale.Height / ImmagineIniziale.Width))
 				Else
-					TargetHeight = CInt(TargetWidth * (ImmagineIniziale.Width / ImmagineIniziale.Height))
+					TargetHeight = CInt(TargetWidth * (ImmagineIniziale.Height / ImmagineIniziale.Width))
 				End If
 			End If
 
