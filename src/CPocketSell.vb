@@ -2,6 +2,7 @@ Imports System.Data.OleDb
 Imports DevExpress.XtraEditors
 Imports MoonSharp.Interpreter
 Imports Newtonsoft.Json.Linq
+Imports System.Linq
 
 Partial Friend Class CPocketSell
 
@@ -94,13 +95,17 @@ Function SistemaDizionario(Dizionario)
                 Dizionario(Elemento) = SistemaDizionario(DirectCast(Dizionario(Elemento), JObject).ToObject(Of Dictionary(Of String, Object)))
             End If
             If TypeOf Dizionario(Elemento) Is JArray Then
-                Dim Temp = New List(Of Dictionary(Of String, Object))
-                ' Every JArray element is cast to JObject, so an array of plain values such as
-                ' numbers or strings throws InvalidCastException here.
-                For Each Temp2 As JObject In Dizionario(Elemento)
-                    Temp.Add(SistemaDizionario(Temp2))
-                Next
-                Dizionario(Elemento) = Temp
+                ' An array made only of objects becomes a list of dictionaries; any other array
+                ' becomes a list of its values.
+                If DirectCast(Dizionario(Elemento), JArray).All(Function(x) TypeOf x Is JObject) Then
+                    Dim Temp = New List(Of Dictionary(Of String, Object))
+                    For Each Temp2 As JObject In Dizionario(Elemento)
+                        Temp.Add(SistemaDizionario(Temp2))
+                    Next
+                    Dizionario(Elemento) = Temp
+                Else
+                    Dizionario(Elemento) = DirectCast(Dizionario(Elemento), JArray).ToObject(Of List(Of Object))()
+                End If
             End If
             If TypeOf Dizionario(Elemento) Is DateTime Then
                 Dim TEMPOR = CType(Dizionario(Elemento), DateTime)
