@@ -22,6 +22,7 @@ Friend Class CPromemoria
                 ' With an empty GGUID the list is left as it was.
                 If _Dettaglio.GGUID <> "" Then
                     Me.AccordionControl2.BeginUpdate()
+                    Try
                     ' Only elements tracked in Elenco are removed, so the designer's header
                     ' element survives every reload.
                     For Each el As AccordionControlElement In Elenco
@@ -46,7 +47,9 @@ Friend Class CPromemoria
                         el.Tag = row
                         Elenco.Add(el)
                     Next
+                    Finally
                     Me.AccordionControl2.EndUpdate()
+                    End Try
                 End If
             End If
         End Set
@@ -56,7 +59,7 @@ Friend Class CPromemoria
         ' Tag is the two-item array {"NUOVOP", template} built in ContextButtonClick; the second
         ' item is Nothing for a blank reminder.
         If e.Item.Tag(0) = "NUOVOP" Then
-            Dim frm As New FPromemoria
+            Using frm As New FPromemoria
             frm.TabellaPadre = _Dettaglio.NomeTabella
             frm.GGUIDPadre = _Dettaglio.GGUID
             frm.TabellaDettaglio = _Dettaglio.NomeTabella
@@ -94,6 +97,7 @@ Friend Class CPromemoria
                     End If
                 End If
             End If
+            End Using
         End If
     End Sub
 
@@ -112,7 +116,7 @@ Friend Class CPromemoria
                 MMain.FM.PM.AddItems(MMain.FM.BottoniMenuPop.ToArray())
                 MMain.FM.PM.ShowPopup(Control.MousePosition)
             Else
-                Dim frm As New FPromemoria
+                Using frm As New FPromemoria
                 frm.Dettaglio = _Dettaglio
                 frm.ShowDialog()
                 If frm.PromemoriaCorretto = True Then
@@ -134,6 +138,7 @@ Friend Class CPromemoria
                         End If
                     End If
                 End If
+                End Using
             End If
         End If
     End Sub
@@ -180,7 +185,7 @@ Friend Class CPromemoria
         If TypeOf DirectCast(e.Element, AccordionControlElement).Tag Is Integer Then
             Exit Sub
         End If
-        Dim frm As New FPromemoria
+        Using frm As New FPromemoria
         frm.Dettaglio = _Dettaglio
         ' On Nothing the message is read from MMain.Errore.
         Dim notifica As CDati.CNotifica = MMain.DB.CreaCNotifica(DirectCast(DirectCast(e.Element, AccordionControlElement).Tag, DataRow), MMain.Errore)
@@ -209,6 +214,7 @@ Friend Class CPromemoria
                 End If
             End If
         End If
+        End Using
     End Sub
 
 End Class
