@@ -265,10 +265,11 @@ Partial Class CPocketSell
         errore.Reset()
 
         Dim Ris As List(Of Dictionary(Of Integer, Object)) = New List(Of Dictionary(Of Integer, Object))
+        Dim Wb As DevExpress.XtraSpreadsheet.SpreadsheetControl = Nothing
 
         Try
 
-            Dim Wb = New DevExpress.XtraSpreadsheet.SpreadsheetControl
+            Wb = New DevExpress.XtraSpreadsheet.SpreadsheetControl
 
             Wb.LoadDocument(PercorsoFile)
 
@@ -287,9 +288,9 @@ Partial Class CPocketSell
 
                     Do While Lavora = True
 
-                        ' Values come from the active worksheet at the matched cell's row index,
+                        ' Values come from the matched cell's worksheet at its row index,
                         ' starting at column 0.
-                        Dim ValoreCella As CellValue = Wb.ActiveWorksheet.GetCellValue(NumeroCella, Riga.RowIndex)
+                        Dim ValoreCella As CellValue = Riga.Worksheet.GetCellValue(NumeroCella, Riga.RowIndex)
 
                         ' Reading stops at the first empty cell, so cells after a gap are not
                         ' read. For A="X", B=5, C empty, the result is {0:"X", 1:5.0}.
@@ -323,6 +324,7 @@ Partial Class CPocketSell
             Return Ris
 
         Catch ex As Exception
+            If Wb IsNot Nothing Then Wb.Dispose()
             errore.CodiceErrore = "EEXCEL"
             errore.MessaggioErrore = ex.Message
             Return Nothing

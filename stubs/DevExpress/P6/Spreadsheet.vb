@@ -68,8 +68,9 @@ Namespace DevExpress.Spreadsheet
     Public Class Cell
         Public ReadOnly Property RowIndex As Integer
         Public ReadOnly Property ColumnIndex As Integer
-        Friend Sub New(r As Integer, c As Integer)
-            RowIndex = r : ColumnIndex = c
+        Public ReadOnly Property Worksheet As Worksheet
+        Friend Sub New(r As Integer, c As Integer, f As Worksheet)
+            RowIndex = r : ColumnIndex = c : Worksheet = f
         End Sub
     End Class
 
@@ -105,8 +106,8 @@ Namespace DevExpress.Spreadsheet
         ''' <summary>Cells of all sheets whose text equals the searched one (case-insensitive).</summary>
         Public Function Search(testo As String) As IEnumerable(Of Cell)
             If Cartella Is Nothing Then Return New List(Of Cell)
-            Return Cartella.Worksheets.First().CellsUsed().Where(Function(c) String.Equals(c.GetFormattedString(), testo, StringComparison.CurrentCultureIgnoreCase)).
-                Select(Function(c) New Cell(c.Address.RowNumber - 1, c.Address.ColumnNumber - 1)).ToList()
+            Return Cartella.Worksheets.SelectMany(Function(f) f.CellsUsed().Where(Function(c) String.Equals(c.GetFormattedString(), testo, StringComparison.CurrentCultureIgnoreCase)).
+                Select(Function(c) New Cell(c.Address.RowNumber - 1, c.Address.ColumnNumber - 1, New Worksheet(f)))).ToList()
         End Function
     End Class
 End Namespace
