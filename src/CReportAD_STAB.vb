@@ -142,7 +142,7 @@ Class CReportAD_STAB
                     c.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum
                     c.SummaryItem.FieldName = c.FieldName
                     Dim formatto As String = "{0:n2}"
-                    If TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).TipoCampo = CDati.TipoCampo.Valuta Or TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).TipoCampo = CDati.TipoCampo.NumeroVirgola AndAlso TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).Parametri.ContainsKey("ND") Then formatto = "{0:n" & TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).Parametri("ND").ToString & "}"
+                    If (TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).TipoCampo = CDati.TipoCampo.Valuta Or TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).TipoCampo = CDati.TipoCampo.NumeroVirgola) AndAlso TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).Parametri.ContainsKey("ND") Then formatto = "{0:n" & TabellaDB.Campi(ListaValori(ListaValori.Count - 1)).Parametri("ND").ToString & "}"
                     c.SummaryItem.DisplayFormat = formatto
 
                 End If
@@ -411,7 +411,7 @@ Class CReportAD_STAB
 
         Try
 
-            Dim FImpostazioni As New FSceltaSuVGriglia()
+            Using FImpostazioni As New FSceltaSuVGriglia()
             AddHandler FImpostazioni.ControllaValori, AddressOf ControllaValori
             FImpostazioni.Text = NT.TR("REPORTSETTING")
 
@@ -474,6 +474,7 @@ Class CReportAD_STAB
             Dim Ris As New Dictionary(Of String, Object) From {{"TAB", FImpostazioni.Valore("TABELLA")}, {"CDATE", FImpostazioni.Valore("CAMPODATA")}, {"FSQL", FImpostazioni.Valore("FILTROSQL")}, {"CVAL1", FImpostazioni.Valore("CAMPOVALORE1")}, {"CVAL2", FImpostazioni.Valore("CAMPOVALORE2")}, {"CVAL3", FImpostazioni.Valore("CAMPOVALORE3")}, {"CVAL4", FImpostazioni.Valore("CAMPOVALORE4")}, {"CVAL5", FImpostazioni.Valore("CAMPOVALORE5")}, {"CSUBT", FImpostazioni.Valore("CAMPOSOTTO")}, {"CCHECK", FImpostazioni.Valore("CAMPOCONFERMA")}}
 
             Return JsonConvert.SerializeObject(Ris)
+            End Using
         Catch ex As Exception
             errore.CodiceErrore = "E339"
             errore.MessaggioErrore = ex.Message
