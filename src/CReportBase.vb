@@ -140,7 +140,7 @@ Friend Class CReportBase
                 Dots.Tag = "0"
                 itemBox.Buttons.Add(Dots)
                 Dim Clean As New EditorButton
-                Clean.Kind = DevExpress.XtraEditors.Controls.ButtonPredefines.Combo
+                Clean.Kind = DevExpress.XtraEditors.Controls.ButtonPredefines.Delete
                 Clean.Tag = "1"
                 itemBox.Buttons.Add(Clean)
                 AddHandler itemBox.ButtonClick, AddressOf BottoneRigaSottoTabella
