@@ -190,7 +190,7 @@ Class CRigaVerticale
 
             Dim valore As Boolean = _Riga.OptionsRow.AllowFocus
             If Not IsNothing(_Riga.Properties.RowEdit) Then
-                valore = _Riga.Properties.RowEdit.ReadOnly
+                valore = Not _Riga.Properties.RowEdit.ReadOnly
 
             End If
             Return valore
@@ -201,7 +201,7 @@ Class CRigaVerticale
 
 
             If Not IsNothing(_Riga.Properties.RowEdit) Then
-                _Riga.Properties.RowEdit.ReadOnly = value
+                _Riga.Properties.RowEdit.ReadOnly = Not value
             End If
 
             ' Only the default field background is swapped for the disabled colour. A row that
@@ -349,7 +349,7 @@ Class CRigaVerticale
                 ' and clears the flag. Later assignments also push the value into the grid cell
                 ' through SetCellValue.
                 If Not BloccaRicalcolo Then
-                    Me._Riga.Grid.SetCellValue(Me.Riga, 0, value)
+                    Me._Riga.Grid.SetCellValue(Me.Riga, 0, _Riga.Properties.Value)
                 Else
                     BloccaRicalcolo = False
                 End If
