@@ -278,13 +278,15 @@ Friend Class CRipartitore
             _Bloccato = True
             ' Only allocators with eli=0 are offered, ordered by name.
             Dim dt As DataTable = NT.Sistema.Tabella("SELECT allocatorname FROM so_allocators WHERE eli=0 ORDER BY allocatorname")
+            TextEdit1.Properties.Items.Clear()
+            listavalori.Clear()
             For Each dr As DataRow In dt.Rows
                 ' Valore keeps the stored name and Descrizione its translation. The selection
                 ' handler maps the shown text back through Descrizione, so two names that
                 ' translate to the same text resolve to the first one.
                 Dim CValo As New CDati.CValoriElenco With {.Valore = dr("allocatorname"), .Descrizione = NT.TRD(dr("allocatorname"))}
                 ' Items and listavalori are filled in step and must stay aligned. Each assignment
-                ' of Campo appends the rows again, and nothing here clears either list.
+                ' of Campo clears both lists before the rows are added again.
                 TextEdit1.Properties.Items.Add(CValo)
                 listavalori.Add(CValo)
             Next
