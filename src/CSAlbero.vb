@@ -2,6 +2,7 @@ Friend Class CSAlbero
     Private tabella As DataTable               'Tutti i nodi
     Private NodoRadice As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
     Private GGUIDRadiceAlbero As String = ""
+    Private FontEvidenziato As New System.Drawing.Font("Calibri", 10.0!, System.Drawing.FontStyle.Bold)
     Public NodoAttuale As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
     Public Event RinominatoNodoRadice(ByVal Senderd As Object,
                                ByVal ValoreOLD As String,
@@ -73,7 +74,7 @@ Friend Class CSAlbero
         ' appearance is turned off in the designer.
         If e.Node.Equals(NodoAttuale) Then
             e.Appearance.BackColor = NT.ColoreFocusSfondoRiga
-            e.Appearance.Font = New System.Drawing.Font("Calibri", 10.0!, System.Drawing.FontStyle.Bold)
+            e.Appearance.Font = FontEvidenziato
         End If
     End Sub
     Private Sub AlberoN_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Albero.MouseLeave
@@ -165,6 +166,7 @@ Friend Class CSAlbero
             Dim GGUDIPS As String = NodoScambio.Tag(1)
             Dim INDS As Single = NodoScambio.Tag(2)
             Albero.BeginUpdate()
+            Try
             ' The swap leaves both tree nodes where they are and exchanges their text and the
             ' gguid and gguidp in their Tags, while each keeps its own ind. So ind stays tied to
             ' the position and the identity moves. GetValue(0) is the node text, despite the gguid
@@ -188,6 +190,9 @@ Friend Class CSAlbero
             If Not NT.Sistema.EseguiSQL("UPDATE so_trees SET ind=" & INDS & " WHERE gguid='" & GGUDIDN & "'",
                                         Errore, "ETR1", False) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
+                NT.Sistema.EseguiSQL("UPDATE so_trees SET ind=" & INDS & " WHERE gguid='" & GGUDIDNS & "'",
+                                        Errore, "ETR1", False)
+                CaricaAlbero(GGUIDRadiceAlbero, Errore)
                 Exit Sub
             End If
             'Ok, hanno gli stessi ID nel DB i due nodi scambiati. Ora ricarichero tutto l'albero
@@ -199,7 +204,9 @@ Friend Class CSAlbero
             CaricaNodi(GGUDIDNS, Nodo)
             NodoScambio.Expanded = True
             Nodo.Expanded = True
-            Albero.EndUpdate()
+            Finally
+                Albero.EndUpdate()
+            End Try
 
 
             'Ora lo rimetto qui
@@ -361,7 +368,7 @@ Friend Class CSAlbero
                         End If
                     Next
                     ' The tree node is removed only after every row has been deleted.
-                    Albero.Nodes.Remove(NodoAttuale)
+                    NodoAttuale.ParentNode.Nodes.Remove(NodoAttuale)
                     NodoAttuale = Nothing
                     RiallineaAlberiSezione()
 
