@@ -26,6 +26,14 @@ Partial Class CSQL
             If ButtonEdit1.Text = "" Then Return
 
             Dim MySql As String = ButtonEdit1.Text
+            Dim Comando As String = LCase(MySql.Trim())
+            If Not NT.SuperU Then
+                Dim Verifica As String = Comando.TrimEnd(";"c).TrimEnd()
+                If Not Verifica.StartsWith("select") OrElse Verifica.Contains(";") Then
+                    visualizzaerrore("NO SQL UPDATE/INSERT/DELETE/DROP!")
+                    Return
+                End If
+            End If
             If InStr(LCase(MySql), "update") > 0 Or InStr(LCase(MySql), "insert") > 0 Or InStr(LCase(MySql), "delete") > 0 Or InStr(LCase(MySql), "drop") > 0 Then
                 If Not NT.SuperU Then
                     visualizzaerrore("NO SQL UPDATE/INSERT/DELETE/DROP!")
@@ -37,7 +45,7 @@ Partial Class CSQL
 
             VistaGriglia.Columns.Clear()
 
-            If InStr(LCase(MySql), "update") > 0 Or InStr(LCase(MySql), "insert") > 0 Or InStr(LCase(MySql), "delete") > 0 Then
+            If Comando.StartsWith("update") Or Comando.StartsWith("insert") Or Comando.StartsWith("delete") Then
                 If Not NT.Sistema.EseguiSQL(MySql, Errore, "SQLERR", True) Then
                     visualizzaerrore(Errore.MessaggioErrore)
                     Return
