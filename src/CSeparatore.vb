@@ -254,6 +254,7 @@ Friend Class CSeparatore
             ' The leading space pads the caption away from the left edge; this text replaces
             ' whatever Etichetta last set, so the later of the two assignments wins.
             Me.LabelControl1.Text = " " + _Campo.EtichettaCampo
+            Me.LabelControl1.Visible = True
             ' The CDT and CDS style values must convert to Integer, or CInt throws and the
             ' remaining style steps are skipped.
             Me.LabelControl1.Appearance.ForeColor = NT.COLORE(CInt(_Campo.Stile("CDT")))
@@ -298,6 +299,8 @@ Friend Class CSeparatore
             ' asterisk.
             If Trim(_Etichetta) = "" Then
                 Me.LabelControl1.Visible = False
+            Else
+                Me.LabelControl1.Visible = True
             End If
         End Set
     End Property
