@@ -271,7 +271,7 @@ Partial Class CSezioneMobile
                     ' starts 10 below the tallest control in the previous control's row.
                     If LeftNuovaCoord + WidthControllo > LarghezzaUtilizzata Then
                         LeftNuovaCoord = 0
-                        NewTop = TopControllo(Me.ElencoCampiSchema(i - 1).Controllo.TopC) + 10
+                        NewTop = TopControllo(TopCol) + 10
                         TopCol = NewTop
                     End If
 
@@ -307,7 +307,7 @@ Partial Class CSezioneMobile
                         Dim TubaRiga As Boolean = True
 
                         For k As Integer = 1 To UBound(Me.ElencoCampiSchema)
-                            If Me.ElencoCampiSchema(k).Controllo.TopC = Me.ElencoCampiSchema(i).Controllo.TopC And
+                            If Not IsNothing(Me.ElencoCampiSchema(k).Controllo) AndAlso Me.ElencoCampiSchema(k).Controllo.TopC = Me.ElencoCampiSchema(i).Controllo.TopC And
                                 Me.ElencoCampiSchema(k).TipoCampo <> CDati.TipoCampo.Separatore And
                                 Me.ElencoCampiSchema(k).TipoCampo <> CDati.TipoCampo.Pulsante Then
 
@@ -324,7 +324,7 @@ Partial Class CSezioneMobile
                             Dim Tubato As Boolean = False
 
                             For k As Integer = 1 To UBound(Me.ElencoCampiSchema)
-                                If Me.ElencoCampiSchema(k).Controllo.TopC = TopMax Then
+                                If Not IsNothing(Me.ElencoCampiSchema(k).Controllo) AndAlso Me.ElencoCampiSchema(k).Controllo.TopC = TopMax Then
                                     If Not Tubato And Not ControlloSuTuttaRiga Then
                                         ' The -10 and +10 cancel, so the next row moves up by a
                                         ' third of the control height. With a height of 30 it
