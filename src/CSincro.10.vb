@@ -447,14 +447,16 @@ Partial Friend Class CSincro
             Dim Response As HttpWebResponse = Request.GetResponse
 
             Dim ResponseStream As New IO.StreamReader(Response.GetResponseStream, System.Text.Encoding.Default)
-            Dim JsonRisp As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ResponseStream.ReadToEnd())
-
-
-            'CHIUDO LE CONNESSIONI
-            ResponseStream.Close()
-            Response.Close()
-            ResponseStream.Dispose()
-            Response.Dispose()
+            Dim JsonRisp As Dictionary(Of String, Object)
+            Try
+                JsonRisp = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ResponseStream.ReadToEnd())
+            Finally
+                'CHIUDO LE CONNESSIONI
+                ResponseStream.Close()
+                Response.Close()
+                ResponseStream.Dispose()
+                Response.Dispose()
+            End Try
             Response = Nothing
             Request = Nothing
 
