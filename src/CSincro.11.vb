@@ -53,8 +53,15 @@ Partial Friend Class CSincro
             dataStream.Close()
 
             Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
-            Dim reader As StreamReader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.Default)
-            Dim result = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Dim reader As StreamReader = Nothing
+            Dim result As Dictionary(Of String, Object) = Nothing
+            Try
+                reader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
+                result = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Finally
+                If reader IsNot Nothing Then reader.Close()
+                response.Close()
+            End Try
 
             reader.Close()
             response.Close()
@@ -120,8 +127,15 @@ Partial Friend Class CSincro
             dataStream.Close()
 
             Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
-            Dim reader As StreamReader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.Default)
-            Dim result = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Dim reader As StreamReader = Nothing
+            Dim result As Dictionary(Of String, Object) = Nothing
+            Try
+                reader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
+                result = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Finally
+                If reader IsNot Nothing Then reader.Close()
+                response.Close()
+            End Try
 
             reader.Close()
             response.Close()
