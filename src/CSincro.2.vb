@@ -2,6 +2,7 @@ Imports System.Net
 Imports System.IO
 Imports System.Text
 Imports System.Globalization
+Imports System.Threading.Tasks
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 
@@ -38,7 +39,7 @@ Partial Class CSincro
             newStream.Close()
 
             Dim oResponse As HttpWebResponse = oRequest.GetResponse()
-            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.Default)
+            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.UTF8)
 
             Dim richiesta = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
             sr.Close()
@@ -108,6 +109,8 @@ Partial Class CSincro
             Dim oResponse As HttpWebResponse = oRequest.GetResponse()
             Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.Default)
             Dim richiesta = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
+            sr.Close()
+            oResponse.Close()
 
             ' AndAlso means label_duplicate is read only when error is true. If that key is then
             ' missing, the exception leads to False.
@@ -331,11 +334,13 @@ Partial Class CSincro
             ' The db parameter is added only for cloud systems. Otherwise the URL carries no db
             ' name.
             If Sistema.Cloud Then
-                db = "&db=" & Sistema.NomeSistema
+                db = "&db=" & Uri.EscapeDataString(If(Sistema.NomeSistema, ""))
             End If
             Dim url As String
-            url = "https://app.storeservice.example/_master/?action=stat&system=" & LCase(SiglaProgramma) & "&ida=" & NT.IDAnonimo & "&user_mail=" & Utente & "&event=db_created&lang=" & NT.Lingua & "&seed=" & Sistema.Seme & "&locale=" & NT.Lingua & "_" & UCase(NT.Localita) & "&dos=Windows" & db
-            NT.CreaConnessioneHTTP(url).GetResponseAsync()
+            url = "https://app.storeservice.example/_master/?action=stat&system=" & LCase(SiglaProgramma) & "&ida=" & NT.IDAnonimo & "&user_mail=" & Uri.EscapeDataString(If(Utente, "")) & "&event=db_created&lang=" & NT.Lingua & "&seed=" & Sistema.Seme & "&locale=" & NT.Lingua & "_" & UCase(NT.Localita) & "&dos=Windows" & db
+            NT.CreaConnessioneHTTP(url).GetResponseAsync().ContinueWith(Sub(t)
+                                                                            If t.Status = TaskStatus.RanToCompletion Then t.Result.Dispose()
+                                                                        End Sub)
         Catch ex As Exception
 
         End Try
