@@ -46,9 +46,13 @@ Partial Class CSincro
 
             Dim responseRest As HttpWebResponse = request.GetResponse()
             Dim responseStream As StreamReader = New StreamReader(responseRest.GetResponseStream(), System.Text.Encoding.Default)
-            Dim risultato As Dictionary(Of String, Object) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(responseStream.ReadToEnd)
-            responseStream.Close()
-            responseRest.Close()
+            Dim risultato As Dictionary(Of String, Object) = Nothing
+            Try
+                risultato = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(responseStream.ReadToEnd)
+            Finally
+                responseStream.Close()
+                responseRest.Close()
+            End Try
             responseStream.Dispose()
             responseRest.Dispose()
             responseRest = Nothing
@@ -461,7 +465,7 @@ Partial Class CSincro
         errore.Reset()
         Dim Risultato As Dictionary(Of String, Object) = Nothing
         Try
-            Dim uriString As String = "https://app.cloud-service.example/_master/?action=mynios_package_list&token=" & Settaggi.TokenAccount & "&system=" & LCase(SiglaProgramma) & "&user_mail=" & Settaggi.NomeAccount
+            Dim uriString As String = "https://app.cloud-service.example/_master/?action=mynios_package_list&token=" & Settaggi.TokenAccount & "&system=" & LCase(SiglaProgramma) & "&user_mail=" & System.Uri.EscapeDataString(Settaggi.NomeAccount)
             Dim request As HttpWebRequest = NT.CreaConnessioneHTTP(uriString)
             Dim response As HttpWebResponse = request.GetResponse()
             Dim responseStream As StreamReader = New StreamReader(response.GetResponseStream, System.Text.Encoding.Default)
