@@ -66,9 +66,9 @@ Partial Friend Class CSincro
 
             'IL FILE IN POCKETSELL
             If Not MMain.DebugMode Then
-                InvioJson = "https://app.packages.example/_master/?action=mynios_package_upload&token=" & Settaggi.TokenAccount & "&system=" & LCase(MMain.SiglaProgramma) & "&user_mail=" & Settaggi.NomeAccount & "&gguid=" & GGUIDPacchetto & "&name=" & NomePacchetto & "&seed=" & Sistema.Seme & "&released=1" & "&type=" & TipoPacchetto.ToString
+                InvioJson = "https://app.packages.example/_master/?action=mynios_package_upload&token=" & Settaggi.TokenAccount & "&system=" & LCase(MMain.SiglaProgramma) & "&user_mail=" & Uri.EscapeDataString(Settaggi.NomeAccount) & "&gguid=" & GGUIDPacchetto & "&name=" & Uri.EscapeDataString(NomePacchetto) & "&seed=" & Sistema.Seme & "&released=1" & "&type=" & TipoPacchetto.ToString
             Else
-                InvioJson = "https://app.packages.example/_master/?action=mynios_package_upload&token=" & Settaggi.TokenAccount & "&system=" & LCase(MMain.SiglaProgramma) & "&user_mail=" & Settaggi.NomeAccount & "&gguid=" & GGUIDPacchetto & "&name=" & NomePacchetto & "&seed=" & Sistema.Seme & "&released=1" & "&type=" & TipoPacchetto.ToString
+                InvioJson = "https://app.packages.example/_master/?action=mynios_package_upload&token=" & Settaggi.TokenAccount & "&system=" & LCase(MMain.SiglaProgramma) & "&user_mail=" & Uri.EscapeDataString(Settaggi.NomeAccount) & "&gguid=" & GGUIDPacchetto & "&name=" & Uri.EscapeDataString(NomePacchetto) & "&seed=" & Sistema.Seme & "&released=1" & "&type=" & TipoPacchetto.ToString
             End If
 
             Dim httpWR As HttpWebRequest = MMain.NT.CreaConnessioneHTTP(InvioJson)
@@ -85,8 +85,8 @@ Partial Friend Class CSincro
             StreamDati.Close()
 
             Dim httpResponse As HttpWebResponse = httpWR.GetResponse()
-            ' The reply is decoded with the system ANSI code page, not UTF-8.
-            Dim reader As New StreamReader(httpResponse.GetResponseStream(), System.Text.Encoding.Default)
+            ' The reply is decoded as UTF-8.
+            Dim reader As New StreamReader(httpResponse.GetResponseStream(), System.Text.Encoding.UTF8)
 
             Dim jsonDati As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd)
 
