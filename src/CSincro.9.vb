@@ -193,7 +193,7 @@ Partial Friend Class CSincro
                         ds.SottoTabella = New List(Of String)
                         ds.Parametri = dizionario
                         TabelleRicalcolo.Add(riga.Item("tablename"), ds)
-                    Else
+                    ElseIf Not TabelleRicalcolo.Item(riga.Item("tablename")).NomiCampi.Contains(riga.Item("fieldname")) Then
                         TabelleRicalcolo.Item(riga.Item("tablename")).NomiCampi.Add(riga.Item("fieldname"))
                     End If
                     If Not CampiSottoRicalcolo.Contains(riga.Item("tablename") & "-" & riga.Item("fieldname")) Then
@@ -225,7 +225,7 @@ Partial Friend Class CSincro
             Dim tabella As CDati.CTabellaDB = DB.CreaCTabellaDB(Sistema, Pacchetto.Item("tablename").ToString)
             Dim keys As New List(Of String)
             For Each key In Pacchetto.Item("keys_list")
-
+                keys.Add(key.ToString)
             Next
             For Each vls As Newtonsoft.Json.Linq.JObject In Pacchetto.Item("values_list")
                 Dim Codice As String = ""
@@ -285,12 +285,13 @@ Partial Friend Class CSincro
 
             'Aggiunta modifica 20240923 per gestire i vari formati (anche i vecchi file caricati)
             If Not IsNothing(buffer) Then
-                Dim im As Image = Image.FromStream(New MemoryStream(buffer))
+                Using ms As New MemoryStream(buffer), im As Image = Image.FromStream(ms)
                 Dim estensione As String = "jpg"
                 If NT.TipoImmagine(im).Equals(System.Drawing.Imaging.ImageFormat.Png) Then
                     estensione = "png"
                 End If
                 If DB.InserisciFile(Sistema, "*welcome*", "welcome", "welcome." & estensione, buffer, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID(), Errore) = False Then Return False
+                End Using
             End If
 
             '----------------------------------------------
@@ -299,12 +300,13 @@ Partial Friend Class CSincro
                 buffer = ScaricaFile(Settaggi, Sistema, "*welcome*", "welcome" & progre.ToString, False, Errore)
                 If IsNothing(buffer) And Errore.CodiceErrore <> "E000" Then Return False
                 If Not IsNothing(buffer) Then
-                    Dim im As Image = Image.FromStream(New MemoryStream(buffer))
+                    Using ms As New MemoryStream(buffer), im As Image = Image.FromStream(ms)
                     Dim estensione As String = "jpg"
                     If NT.TipoImmagine(im).Equals(System.Drawing.Imaging.ImageFormat.Png) Then
                         estensione = "png"
                     End If
                     If DB.InserisciFile(Sistema, "*welcome*", "welcome" & progre.ToString, "welcome" & progre.ToString & "." & estensione, buffer, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID(), Errore) = False Then Return False
+                    End Using
                 End If
             Next
 
@@ -312,12 +314,13 @@ Partial Friend Class CSincro
             buffer = ScaricaFile(Settaggi, Sistema, "*logo*", "logo1", False, Errore)
             If IsNothing(buffer) And Errore.CodiceErrore <> "E000" Then Return False
             If Not IsNothing(buffer) Then
-                Dim im As Image = Image.FromStream(New MemoryStream(buffer))
+                Using ms As New MemoryStream(buffer), im As Image = Image.FromStream(ms)
                 Dim estensione As String = "jpg"
                 If NT.TipoImmagine(im).Equals(System.Drawing.Imaging.ImageFormat.Png) Then
                     estensione = "png"
                 End If
                 If DB.InserisciFile(Sistema, "*logo*", "logo1", "logo1." & estensione, buffer, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID(), Errore) = False Then Return False
+                End Using
             End If
 
 
