@@ -115,6 +115,10 @@ Partial Class CSincro
 
                                         End If
                                     Else
+                                        If Not IsNothing(SistemaInterno.CN) AndAlso SistemaInterno.CN IsNot Sistema.CN Then
+                                            SistemaInterno.CN.Close()
+                                            SistemaInterno.CN.Dispose()
+                                        End If
                                         SistemaInterno.CN = Sistema.CN
 
                                     End If
@@ -288,7 +292,13 @@ Partial Class CSincro
             ' Encoding.Default is the system ANSI code page, so non-ASCII text in the reply is
             ' read by that page rather than as UTF-8.
             Dim WSR As New StreamReader(WReq.GetResponseStream, System.Text.Encoding.Default)
-            Dim Risposta = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(WSR.ReadToEnd)
+            Dim Risposta As Dictionary(Of String, Object) = Nothing
+            Try
+                Risposta = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(WSR.ReadToEnd)
+            Finally
+                WSR.Close()
+                WReq.Close()
+            End Try
 
             WSR.Close()
             WReq.Close()
