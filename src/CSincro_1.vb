@@ -156,11 +156,17 @@ Partial Friend Class CSincro
         errore.Reset()
 
         Try
-            Dim smartURL As String = Uri.EscapeUriString("https://app.cloudsync.example/_master/?action=db_rename&token=" & Settaggi.TokenAccount & "&db=" & Sistema.NomeSistema & "&label=" & Etichetta & "&system=" & LCase(SiglaProgramma))
+            Dim smartURL As String = "https://app.cloudsync.example/_master/?action=db_rename&token=" & Uri.EscapeDataString(Settaggi.TokenAccount) & "&db=" & Uri.EscapeDataString(Sistema.NomeSistema) & "&label=" & Uri.EscapeDataString(Etichetta) & "&system=" & Uri.EscapeDataString(LCase(SiglaProgramma))
             Dim response As System.Net.HttpWebResponse = NT.CreaConnessioneHTTP(smartURL).GetResponse()
-            Dim sr As StreamReader = New StreamReader(response.GetResponseStream, System.Text.Encoding.Default)
-            Dim datiJson As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd)
-            sr.Close() : response.Close() : sr.Dispose() : response.Dispose()
+            Dim sr As StreamReader = Nothing
+            Dim datiJson As Dictionary(Of String, Object) = Nothing
+            Try
+                sr = New StreamReader(response.GetResponseStream, System.Text.Encoding.Default)
+                datiJson = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd)
+            Finally
+                If Not IsNothing(sr) Then sr.Close() : sr.Dispose()
+                response.Close() : response.Dispose()
+            End Try
             response = Nothing
 
             If CBool(datiJson("error")) Then
@@ -360,6 +366,7 @@ Partial Friend Class CSincro
     ''' </summary>
     Public Function AggiornaPasswordAccount(ByRef Settaggi As CPocketSell.CSettaggi, Sistema As CSistema, ByRef errore As CPocketSell.CErrore) As Boolean
         errore.Reset()
+        Dim ErroreSistemi As String = ""
 
         Try
 
@@ -389,9 +396,9 @@ Partial Friend Class CSincro
                             If DebugMode And si.PercorsoDataBase <> "" Then If Not File.Exists(si.PercorsoDataBase) Then si.CN.ConnectionString = Replace(si.CN.ConnectionString, Mid(si.PercorsoDataBase, 1, 3), NT.VolumeProgramma & "\")
                         End If
                         If si.CN.State = ConnectionState.Closed Then si.CN.Open()
-                        si.EseguiSQL("UPDATE so_users SET password_hash='" & NT.ConvertiPassWordPHP(nuovapass) & "',tid=" & NT.NTID & " WHERE [username]='" & Replace(Settaggi.NomeAccount, "'", "''") & "' AND id=" & Settaggi.IdAccount, errore, "147", False)
-                        DB.SalvainSyncBOX(NT.Sistema, "so_users", "*" & Settaggi.IdAccount.ToString, 0)
-                        si.EseguiSQL("UPDATE so_localusers SET password_hash='" & NT.ConvertiPassWordPHP(nuovapass) & "',tid=" & NT.NTID & " WHERE [username]='" & Replace(Settaggi.NomeAccount, "'", "''") & "' AND id=" & Settaggi.IdAccount, errore, "143", False)
+                        If Not si.EseguiSQL("UPDATE so_users SET password_hash='" & NT.ConvertiPassWordPHP(nuovapass) & "',tid=" & NT.NTID & " WHERE [username]='" & Replace(Settaggi.NomeAccount, "'", "''") & "' AND id=" & Settaggi.IdAccount, errore, "147", False) Then ErroreSistemi = errore.MessaggioErrore
+                        DB.SalvainSyncBOX(si, "so_users", "*" & Settaggi.IdAccount.ToString, 0)
+                        If Not si.EseguiSQL("UPDATE so_localusers SET password_hash='" & NT.ConvertiPassWordPHP(nuovapass) & "',tid=" & NT.NTID & " WHERE [username]='" & Replace(Settaggi.NomeAccount, "'", "''") & "' AND id=" & Settaggi.IdAccount, errore, "143", False) Then ErroreSistemi = errore.MessaggioErrore
 
                         If Not IsNothing(Sistema) Then
                             If Sistema.NomeSistema <> si.NomeSistema Then
@@ -408,7 +415,9 @@ Partial Friend Class CSincro
                         End If
                     End If
                 Catch ex As Exception
-
+                    errore.CodiceErrore = "E268D"
+                    errore.MessaggioErrore = ex.Message
+                    ErroreSistemi = errore.MessaggioErrore
                 End Try
             Next
 
@@ -420,6 +429,13 @@ Partial Friend Class CSincro
             Return False
         End Try
 
+        If ErroreSistemi <> "" Then
+            ' The systems' own updates reset errore, so the failing one's message is given back here.
+            errore.Reset()
+            errore.MessaggioErrore = ErroreSistemi
+            errore.CodiceErrore = "E268D"
+            Return False
+        End If
         Return True
     End Function
 
