@@ -369,7 +369,7 @@ Friend Class CSottoTabella
                     TextEdit1.Properties.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.Standard
                 End If
 
-                If _Campo.Parametri.ContainsKey("ntab") Then
+                If Not IsNothing(_Campo.Parametri) AndAlso _Campo.Parametri.ContainsKey("ntab") Then
                     If MMain.DB.EsisteTabella(_Campo.Parametri("ntab"), MMain.NT.Sistema) Then
                         Dim Tabella As CDati.CTabellaDB = MMain.DB.CreaCTabellaDB(MMain.NT.Sistema, _Campo.Parametri("ntab"))
                         ' Button indexes follow the designer order: 0 = Delete, 1 = plain button,
