@@ -196,6 +196,7 @@ Partial Friend Class CStampa
                                         Dim CMD As New OleDbCommand(SQLImmagine, MMain.NT.CNPRINTER)
                                         Dim rimm As Image = New Bitmap(im)
                                         Dim bufferim As Byte() = MMain.NT.BufferImmagine(rimm)
+                                        rimm.Dispose()
                                         Dim param As New OleDbParameter("@immagine", SqlDbType.Image)
                                         param.Value = bufferim
                                         CMD.Parameters.Add(param)
@@ -217,7 +218,7 @@ Partial Friend Class CStampa
             'Salviamo le tabelle aggiuntive
             For Each DET As String In ListaDettagli
 
-                If ListaTabelleCreate.Contains(Dettaglio.TabelleAggiuntive(DET).NomeTabella) And ListaTabelleCopiate.Contains(Dettaglio.TabelleAggiuntive(DET).NomeTabella) = False Then
+                If ListaTabelleCreate.Contains(LCase(Dettaglio.TabelleAggiuntive(DET).NomeTabella)) And ListaTabelleCopiate.Contains(Dettaglio.TabelleAggiuntive(DET).NomeTabella) = False Then
 
                     If SalvaTabellaAggiuntivaPerStampa(Sistema, Dettaglio.TabelleAggiuntive(DET).TabellaDati, Dettaglio.TabelleAggiuntive(DET).NomeTabella, GGUIDP, Dettaglio.NomeTabella, errore) = False Then
                         Return Nothing
@@ -227,7 +228,7 @@ Partial Friend Class CStampa
                 End If
             Next
             For Each R As CLRipartitore In Dettaglio.Ripartitori
-                If ListaTabelleCreate.Contains(R.CTabella1.NomeTabella) And ListaTabelleCopiate.Contains(R.CTabella1.NomeTabella) = False Then
+                If ListaTabelleCreate.Contains(LCase(R.CTabella1.NomeTabella)) And ListaTabelleCopiate.Contains(R.CTabella1.NomeTabella) = False Then
 
                     If SalvaTabellaAggiuntivaPerStampa(Sistema, R.CTabella1.TabellaDati, R.CTabella1.NomeTabella, GGUIDP, Dettaglio.NomeTabella, errore) = False Then
                         Return Nothing
@@ -246,7 +247,7 @@ Partial Friend Class CStampa
 
                         'Cancello i record che esistono
                         If CInt(A("R")) = 1 Then
-                            If EseguiSQL("DELETE FROM " & A("TO").ToString & " WHERE gguidp='" & MMain.NT.CONVAP(Dettaglio.ElencoCampi("gguid")(False)) & "'", errore) = False Then
+                            If EseguiSQL("DELETE FROM " & A("TO").ToString & " WHERE gguidp='" & GGUIDP & "'", errore) = False Then
                                 Return Nothing
                             End If
                         End If
@@ -317,7 +318,7 @@ Partial Friend Class CStampa
                             End If
 
                         Catch ex As Exception
-
+                            Throw
                         End Try
 
                         Dim InserisciRecord As Boolean = False
@@ -340,7 +341,7 @@ Partial Friend Class CStampa
                                             For Each CC As Object() In ListaGruppi
                                                 SQLControllo &= CC(1) & "=" & MMain.DB.PreparaCampoXSQL(RX.Table.Columns(CC(0)), RX.Item(CC(0))) & " AND "
                                             Next
-                                            Dim TV As DataTable = TabellaStampa(Mid(SQLControllo, 1, Len(SQLControllo) - 4) & " AND gguidp='" & Dettaglio.ElencoCampi("gguid")(False) & "'")
+                                            Dim TV As DataTable = TabellaStampa(Mid(SQLControllo, 1, Len(SQLControllo) - 4) & " AND gguidp='" & GGUIDP & "'")
                                             If TV.Rows.Count = 0 Then
                                                 'NON CI SONO RECORD
                                                 InserisciRecord = True
@@ -396,7 +397,7 @@ Partial Friend Class CStampa
                                         SQLTemp &= "'" & Replace(Sistema.NomeUtente, "'", "''") & "',"
                                         SQLTemp &= "'" & Sistema.IDUtente & "',"
                                         SQLTemp &= "'',"
-                                        SQLTemp &= "'" & Dettaglio.ElencoCampi("gguid")(False) & "',"
+                                        SQLTemp &= "'" & GGUIDP & "',"
                                         SQLTemp &= CM.ToString & ","
                                         SQLTemp &= "'" & Replace(Sistema.NomeUtente, "'", "''") & "',"
                                         SQLTemp &= MMain.NT.NTID & ","
