@@ -364,6 +364,7 @@ Partial Friend Class CStampa
     Catch ex As Exception
       errore.CodiceErrore = "E163"
       errore.MessaggioErrore = ex.Message
+      Return False
     End Try
     Return True
   End Function
