@@ -117,7 +117,7 @@ Partial Friend Class CStampa
                                             ' formatting below, so numbers can still print as "0".
                                             If Sbianca Then VA = Nothing
 
-                                            If IsNothing(VA) Then
+                                            If IsNothing(VA) OrElse IsDBNull(VA) Then
                                                 Select Case TipoCampo
                                                     Case CDati.TipoCampo.Testo,
                                                          CDati.TipoCampo.Nota,
@@ -154,6 +154,7 @@ Partial Friend Class CStampa
                                                         If MascheraDefinita <> "" Then
                                                             Maschera = MascheraDefinita
                                                             Maschera = Replace(Maschera, "p", "n")
+                                                            Maschera = Replace(Maschera, "P", "n")
                                                         End If
                                                         If Maschera = "P0" Then Maschera = "n"
 
@@ -394,8 +395,12 @@ Partial Friend Class CStampa
 
                 ' Image slots use the same JSON naming. A name that isn't valid JSON is ignored,
                 ' and that image is left unchanged.
-                For kk = 0 To Testo.Images.Count - 1
-                    Dim Immagine As TXTextControl.Image = Testo.Images(kk)
+                Dim ElencoImmagini As New List(Of TXTextControl.Image)
+                For ii = 0 To Testo.Images.Count - 1
+                    ElencoImmagini.Add(Testo.Images(ii))
+                Next
+                For kk = 0 To ElencoImmagini.Count - 1
+                    Dim Immagine As TXTextControl.Image = ElencoImmagini(kk)
                     Dim m1 As Dictionary(Of String, Object) = Nothing
                     If IsNothing(Immagine) Then
                         m1 = Nothing
