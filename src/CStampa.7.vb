@@ -158,11 +158,11 @@ Partial Friend Class CStampa
                                         If IsNothing(ImmagineSerer) And errore.CodiceErrore <> "E000" Then
                                             Return RigaDati.Item(NomeCampo)
                                         End If
-                                        Dim Immagine As Image
-                                        Immagine = Image.FromStream(New IO.MemoryStream(ImmagineSerer))
-                                        ' The downloaded image is saved locally so that later
-                                        ' prints find it in the database.
-                                        DB.InserisciFile(NT.Sistema, Nometabella, InfoImmagine("gguidfile").ToString, InfoImmagine("nomefile").ToString, Immagine, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID, errore)
+                                        Using StreamImmagine As New IO.MemoryStream(ImmagineSerer), Immagine As Image = Image.FromStream(StreamImmagine)
+                                            ' The downloaded image is saved locally so that later
+                                            ' prints find it in the database.
+                                            DB.InserisciFile(NT.Sistema, Nometabella, InfoImmagine("gguidfile").ToString, InfoImmagine("nomefile").ToString, Immagine, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID, errore)
+                                        End Using
                                         Return ImmagineSerer
                                     End If
                                 Else
@@ -311,7 +311,7 @@ Partial Friend Class CStampa
                                 If InfoImmagine = "" Then
                                     Exit Select
                                 End If
-                                Dim ImmagineContainer As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(InfoImmagine)
+                                Dim ImmagineContainer As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Replace(InfoImmagine, "\", "\\"))
                                 If IsNothing(ImmagineContainer) Then Exit Select
                                 Dim NomeImmagine As String = ImmagineContainer("gguidfile").ToString
                                 'si controlla se l'immagine è inserita nel DB altrimenti la si inserisce
@@ -323,21 +323,23 @@ Partial Friend Class CStampa
                                     ' On SQL Server the named placeholder becomes "?", because the
                                     ' OleDb command binds parameters by position.
                                     If Sistema.TipoDB = CDati.TipoDataBase.SQLServer Then CMD = Replace(CMD, "@immagine", "?")
-                                    Dim CMD2 As New OleDbCommand(CMD, MMain.NT.CNPRINTER)
-                                    Dim pa1 As OleDbParameter = New OleDbParameter("@immagine", SqlDbType.Image)
-                                    pa1.Value = ImmagineDB
-                                    CMD2.Parameters.Add(pa1)
-                                    CMD2.ExecuteNonQuery()
+                                    Using CMD2 As New OleDbCommand(CMD, MMain.NT.CNPRINTER)
+                                        Dim pa1 As OleDbParameter = New OleDbParameter("@immagine", SqlDbType.Image)
+                                        pa1.Value = ImmagineDB
+                                        CMD2.Parameters.Add(pa1)
+                                        CMD2.ExecuteNonQuery()
+                                    End Using
                                 ElseIf Not IsDBNull(Riga.Item(C.ColumnName)) Then
                                     'si inserisce l'immagine nel database
                                     Dim Immagine = CType(Riga(C.ColumnName), Byte())
                                     Dim CMD = "UPDATE " & NomeTabella & " SET thumb_" & NomeCampoImmagine & "=@immagine WHERE GGUID='" & Replace(GGUID, "'", "''") & "'"
                                     If Sistema.TipoDB = CDati.TipoDataBase.SQLServer Then CMD = Replace(CMD, "@immagine", "?")
-                                    Dim CMD2 As New OleDbCommand(CMD, MMain.NT.CNPRINTER)
-                                    Dim pa1 As OleDbParameter = New OleDbParameter("@immagine", SqlDbType.Image)
-                                    pa1.Value = Immagine
-                                    CMD2.Parameters.Add(pa1)
-                                    CMD2.ExecuteNonQuery()
+                                    Using CMD2 As New OleDbCommand(CMD, MMain.NT.CNPRINTER)
+                                        Dim pa1 As OleDbParameter = New OleDbParameter("@immagine", SqlDbType.Image)
+                                        pa1.Value = Immagine
+                                        CMD2.Parameters.Add(pa1)
+                                        CMD2.ExecuteNonQuery()
+                                    End Using
                                 End If
                             ' An unhandled type shows a message and is skipped, but it still
                             ' counts toward the batch size.
