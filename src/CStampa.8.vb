@@ -53,7 +53,7 @@ Partial Friend Class CStampa
                     If (Tabella.Parametri.ContainsKey("extractions")) Then
                         ' Extraction entries name their target table under the "TO" key.
                         For Each TK As JObject In Tabella.Parametri("extractions")
-                            If Not ListaTabelleElaborate.Contains(TK("TO").ToString()) Then
+                            If Not ListaTabelleElaborate.Contains(LCase(TK("TO").ToString())) Then
                                 If Not CreaTabellaStampa(Sistema, TK("TO").ToString(), errore) Then
                                     Return Nothing
                                 End If
@@ -96,7 +96,7 @@ Partial Friend Class CStampa
                         End If
                         If (Tabella.Parametri.ContainsKey("extractions")) Then
                             For Each TK As JObject In Tabella.Parametri("extractions")
-                                If ListaTabelleElaborate.Contains(TK("TO").ToString()) Then
+                                If ListaTabelleElaborate.Contains(LCase(TK("TO").ToString())) Then
                                     For Each RD As DataRow In TAB.Rows
                                         Dim TABEX As DataTable = Sistema.Tabella("SELECT * FROM " & TK("TO").ToString() & " WHERE gguidp='" & Replace(RD("gguid").ToString(), "'", "''") & "'")
                                         If Not SalvaTabellaAggiuntivaPerStampa(Sistema, TABEX, TK("TO").ToString(), RD("gguid"), JO("tablename").ToString(), errore) Then
@@ -194,7 +194,7 @@ Partial Friend Class CStampa
             If (Tabella.Parametri.ContainsKey("extractions")) Then
 
                 For Each TK As JObject In Tabella.Parametri("extractions")
-                    If Not ListaTabelleElaborate.Contains(TK("TO").ToString()) And IsCopiaTabella(TK("TO").ToString(), TemplateStampa) Then
+                    If Not ListaTabelleElaborate.Contains(LCase(TK("TO").ToString())) And IsCopiaTabella(TK("TO").ToString(), TemplateStampa) Then
                         If Not CreaTabellaStampa(Sistema, TK("TO").ToString(), errore) Then
                             Return Nothing
                         End If
@@ -209,7 +209,7 @@ Partial Friend Class CStampa
             'carica le tabelle aggiuntive
             Dim ListaTabelleAggiuntiveElaborate As List(Of String) = New List(Of String)
             If TAB.Rows.Count > 0 Then
-                If ListaTabelleElaborate.Contains(NomeTabella) And IsCopiaTabella(NomeTabella, TemplateStampa) Then
+                If ListaTabelleElaborate.Contains(LCase(NomeTabella)) And IsCopiaTabella(NomeTabella, TemplateStampa) Then
                     If Not SalvaTabellaAggiuntivaPerStampa(Sistema, TAB, NomeTabella, "", "", errore) Then
                         Return Nothing
                     End If
@@ -236,7 +236,7 @@ Partial Friend Class CStampa
                 If (Tabella.Parametri.ContainsKey("extractions")) Then
 
                     For Each TK As JObject In Tabella.Parametri("extractions")
-                        If ListaTabelleElaborate.Contains(TK("TO").ToString()) And Not ListaTabelleAggiuntiveElaborate.Contains(TK("TO").ToString()) And IsCopiaTabella(TK("TO").ToString(), TemplateStampa) Then
+                        If ListaTabelleElaborate.Contains(LCase(TK("TO").ToString())) And Not ListaTabelleAggiuntiveElaborate.Contains(TK("TO").ToString()) And IsCopiaTabella(TK("TO").ToString(), TemplateStampa) Then
                             Dim TABEX As DataTable = Sistema.Tabella("SELECT * FROM " & TK("TO").ToString() & " WHERE gguidp='" & Replace(GGUIDRiferimento, "'", "''") & "'")
                             If Not SalvaTabellaAggiuntivaPerStampa(Sistema, TABEX, TK("TO").ToString(), GGUIDRiferimento, NomeTabella, errore) Then
                                 Return Nothing
