@@ -74,11 +74,13 @@ Partial Friend Class CStampa
         End If
 
         Try
-            Dim cmd2 As System.Data.OleDb.OleDbCommand = MMain.NT.CNPRINTER.CreateCommand
-            cmd2.CommandText = StringaSQL
-            ' Any provider exception becomes E156 and carries the provider's own message.
-            Dim reader As System.Data.OleDb.OleDbDataReader = cmd2.ExecuteReader
-            Dim nraff As Integer = reader.RecordsAffected
+            Using cmd2 As System.Data.OleDb.OleDbCommand = MMain.NT.CNPRINTER.CreateCommand
+                cmd2.CommandText = StringaSQL
+                ' Any provider exception becomes E156 and carries the provider's own message.
+                Using reader As System.Data.OleDb.OleDbDataReader = cmd2.ExecuteReader
+                    Dim nraff As Integer = reader.RecordsAffected
+                End Using
+            End Using
 
         Catch ex As Exception
             errore.CodiceErrore = "E156"
