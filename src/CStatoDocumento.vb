@@ -275,7 +275,7 @@ Friend Class CStatoDocumento
             End If
 
             ' A state without an entry keeps the previous movement array.
-            If Movimentazioni.ContainsKey(_ValoreCampo) Then
+            If _ValoreCampo IsNot Nothing AndAlso Movimentazioni.ContainsKey(_ValoreCampo) Then
                 MovimentazioneAttuale = Movimentazioni.Item(_ValoreCampo)
             End If
             Me.Campo.ValoreCampoControllo(False) = _ValoreCampo
@@ -331,6 +331,7 @@ Friend Class CStatoDocumento
                     ' list.
                     Dim NomeImmagine As String = Me.Campo.NomeTabella & "|" & Me.Campo.NomeCampo & "|" & jobj.Item("statename").ToString
                     i = 0
+                    trovato = -1
                     For Each key In MMain.FM.ElencoImmagini.Images.Keys
                         If key = NomeImmagine Then
                             trovato = i
@@ -349,6 +350,7 @@ Friend Class CStatoDocumento
                             ' bitmap transparent, and the part past 16 pixels is clipped.
                             g.FillRectangle(b, 1, 1, 16, 16)
                         End Using
+                        g.Dispose()
                         MMain.FM.ElencoImmagini.AddImage(bmp, NomeImmagine)
                         ' When no image matched, i has counted every key in the shared list, so
                         ' the bitmap just added is expected at that index. With 12 images already
