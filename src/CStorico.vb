@@ -273,5 +273,6 @@ Class CStorico
         CDet.TabellaDB = TDB
         CDet.GGUID = Riga("gguidd")
         FA.ShowDialog()
+        FA.Dispose()
     End Sub
 End Class
