@@ -75,7 +75,7 @@ Partial Friend Class CTabella
                         If Riga2("gguid_" & CodiceBarre_CampoSottoTabella) = RigaSoriginaria("gguid") Then
                             'Sono io
                             Riga2(CodiceBarre_CampoQta) += 1
-                            ForzaRicalcoloEspressioniRiga(RigaAttualeTabella, Errore, False)
+                            ForzaRicalcoloEspressioniRiga(Riga2, Errore, False)
                             Fatto = True
                         End If
                     End If
@@ -120,9 +120,11 @@ Partial Friend Class CTabella
                     End If
                     CDS.MODATT = True
                     FD.ShowDialog()
+                    Dim GGUIDNuovo = CDS.GGUID
+                    FD.Dispose()
                     ' An empty GGUID after the dialog closes means no record was saved. The method
                     ' leaves without adding a line or recalculating.
-                    If CDS.GGUID = "" Then
+                    If GGUIDNuovo = "" Then
                         ' nessun record inserito
                         Exit Sub
                     Else
@@ -151,7 +153,7 @@ Partial Friend Class CTabella
                 End If
             End If
         Catch ex As Exception
-
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
     Private Sub TextEdit1_ButtonPressed(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles TextEdit1.ButtonPressed
