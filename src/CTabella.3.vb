@@ -154,9 +154,6 @@ Partial Friend Class CTabella
                     Dim wb As DevExpress.XtraBars.Docking2010.WindowsUIButton = b
                     If wb.Tag = Tipo Then
                         wb.Visible = value
-                        ' Unlike the other setters, only the first button with this tag is
-                        ' changed.
-                        Exit Property
                     End If
                 End If
             Next
