@@ -20,6 +20,7 @@ Partial Friend Class CTabella
     Implements Zenrerex.IControlloCampo
 
     Public Function AggiungiRiga(Optional ByVal CalcolaEspressioni As Boolean = True) As DataRow
+        Dim AggiornamentoAperto As Boolean = False
         Try
             If IsNothing(TabellaDati) Then Return Nothing
 
@@ -28,12 +29,15 @@ Partial Friend Class CTabella
             VistaGriglia.CloseEditor()
             VistaGriglia.PostEditor()
             VistaGriglia.BeginDataUpdate()
+            AggiornamentoAperto = True
             Dim Riga As DataRow
             Dim IndV As Integer
 
             Riga = MMain.DB.AggiungiRigaVuota(MMain.NT.Sistema, TabellaDati, MMain.Errore)
             If IsNothing(Riga) Then
                 MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+                VistaGriglia.EndDataUpdate()
+                Return Nothing
             End If
 
             ' ind is the count of rows not in the Deleted state, so deleted rows not yet
@@ -99,6 +103,7 @@ Partial Friend Class CTabella
             End If
 
             VistaGriglia.EndDataUpdate()
+            AggiornamentoAperto = False
 
 
             ' The auto-filter row is shown only when the grid has rows.
@@ -145,6 +150,7 @@ Partial Friend Class CTabella
 
             Return Riga
         Catch ex As Exception
+            If AggiornamentoAperto Then VistaGriglia.EndDataUpdate()
             ' On an exception the error is only recorded, not shown; callers get Nothing and
             ' must check it.
             MMain.Errore.CodiceErrore = "E172X"
@@ -154,11 +160,13 @@ Partial Friend Class CTabella
 
     End Function
     Public Sub EliminaRighe()
+        Dim AggiornamentoAperto As Boolean = False
         Try
 
             VistaGriglia.CloseEditor()
             VistaGriglia.PostEditor()
             VistaGriglia.BeginDataUpdate()
+            AggiornamentoAperto = True
 
             Dim VetSel() As Integer
             Dim SelRow As Integer
@@ -169,7 +177,10 @@ Partial Friend Class CTabella
 
             Dim TB As DataTable
             TB = TabellaDati
-            If IsNothing(TB) Then Exit Sub
+            If IsNothing(TB) Then
+                VistaGriglia.EndDataUpdate()
+                Exit Sub
+            End If
 
             Dim RigheEliminareDefinitivamente As New List(Of DataRow)
             Dim RigheEliminare As New List(Of DataRow)
@@ -188,13 +199,6 @@ Partial Friend Class CTabella
                         '** nel caso ci fosse un salvataggio parziale (quello che elimina le righe via sql) 
                         'desterebbe proprio le chiavi esterne meglio far apparire un messaggio di 
                         '** conferma dell'elimazione
-                        If RigaCancellata("gguid") <> "" And Len(RigaCancellata("gguid")) > 6 Then
-                            RaiseEvent RigaEliminata(Me, RigaCancellata)
-                            Dim RigaE As DataRow
-                            RigaE = TB.NewRow
-                            RigaE.ItemArray = RigaCancellata.ItemArray
-                            RigheEliminate.Add(RigaE)
-                        End If
                         RigheEliminareDefinitivamente.Add(RigaCancellata)
                         '** prima di eliminare la riga lancio l'evento che serve
                         '** a far controllare se è possiblie eliminare la riga
@@ -220,6 +224,13 @@ Partial Friend Class CTabella
                 End If
                 ControlloEliminazione = Nothing
                 If SiElimina Then
+                    If RigaCancellata("gguid") <> "" And Len(RigaCancellata("gguid")) > 6 Then
+                        RaiseEvent RigaEliminata(Me, RigaCancellata)
+                        Dim RigaE As DataRow
+                        RigaE = TB.NewRow
+                        RigaE.ItemArray = RigaCancellata.ItemArray
+                        RigheEliminate.Add(RigaE)
+                    End If
                     '**
                     '** passo alle proprietà la riga eliminata
                     'Verifica Proprietà
@@ -259,6 +270,7 @@ Partial Friend Class CTabella
             Next
 
             VistaGriglia.EndDataUpdate()
+            AggiornamentoAperto = False
 
             If VistaGriglia.RowCount > 0 Then
                 VistaGriglia.OptionsView.ShowAutoFilterRow = True
@@ -276,7 +288,7 @@ Partial Friend Class CTabella
 
             If Not IsNothing(Dettaglio) Then
                 ' BLOCCAMODATT stays True while detail expressions and splitters are
-                ' recalculated; MODATT is set only once they have all succeeded.
+                ' recalculated; MODATT is set afterwards, also when a splitter fails.
                 Dettaglio.BLOCCAMODATT = True
                 If Not MMain.CE.CalcolaEspressioniDettaglio(Dettaglio, MMain.Errore) Then
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
@@ -284,6 +296,8 @@ Partial Friend Class CTabella
                 For Each RP As CLRipartitore In Dettaglio.Ripartitori
                     If Not RP.ValoreCambiato(Dettaglio.ElencoCampi(RP.CampoData), MMain.Errore) Then
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+                        Dettaglio.BLOCCAMODATT = False
+                        Dettaglio.MODATT = True
                         Exit Sub
                     End If
                 Next
@@ -292,6 +306,7 @@ Partial Friend Class CTabella
             End If
 
         Catch ex As Exception
+            If AggiornamentoAperto Then VistaGriglia.EndDataUpdate()
             ' The error message is shown only if the main form exists.
             MMain.Errore.CodiceErrore = "E123X"
             MMain.Errore.MessaggioErrore = ex.Message
