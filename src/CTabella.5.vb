@@ -222,6 +222,7 @@ Partial Class CTabella
             ' error is shown by the Catch.
             If (D.GGUID <> "") And (D.Salvato = True) Then
                 VistaGriglia.BeginDataUpdate()
+                Try
                 Dim TabD As DataTable = NT.Sistema.Tabella("SELECT * FROM " & TabellaDB.NomeTabella & " WHERE gguid='" & Replace(D.GGUID, "'", "''") & "'")
                 If TabD.Rows.Count > 0 Then
                     For Each C As DataColumn In TabD.Columns
@@ -232,9 +233,12 @@ Partial Class CTabella
                         RigaDaEditare("NN") = True
                     End If
                 End If
-                VistaGriglia.EndDataUpdate()
+                Finally
+                    VistaGriglia.EndDataUpdate()
+                End Try
                 ForzaRicalcoloEspressioni(Errore)
             End If
+            F.Dispose()
         Catch ex As Exception
             FM.VisualizzaErrore(ex.Message)
         End Try
@@ -314,6 +318,8 @@ Partial Class CTabella
         VistaGriglia.PostEditor()
         Dim SR() As Integer = VistaGriglia.GetSelectedRows
         If SR.Count = 0 Then Exit Sub
+        Array.Sort(SR)
+        If Passo > 0 Then Array.Reverse(SR)
         Dim MaxInd As Integer = VistaGriglia.RowCount - 1
         Dim IndiceVettore As Integer = 0
         ' Slot 0 stays empty and moves are stored from index 1, so an empty selection still yields
