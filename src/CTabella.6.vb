@@ -65,7 +65,7 @@ Partial Friend Class CTabella
 
                     Else
                         'uso i colori della lista
-                        If ListaColoriRiga.ContainsKey(DR(NomeCampoColoriRiga)) Then
+                        If Not IsDBNull(DR(NomeCampoColoriRiga)) AndAlso ListaColoriRiga.ContainsKey(DR(NomeCampoColoriRiga)) Then
                             ' Only values present in the colour list are coloured. Other values
                             ' keep the default, and the CC column is ignored while a list is
                             ' loaded.
@@ -289,9 +289,9 @@ Partial Friend Class CTabella
 
                 _MODATT = True
 
-                ' The field comes from the focused column's Tag. A Tag that is not a
+                ' The field comes from the changed column's Tag. A Tag that is not a
                 ' CCampoControllo throws, and the Catch swallows it.
-                Dim Campo As CDati.CCampoControllo = DirectCast(Me.VistaGriglia.FocusedColumn.Tag, CDati.CCampoControllo)
+                Dim Campo As CDati.CCampoControllo = DirectCast(e.Column.Tag, CDati.CCampoControllo)
                 If IsNothing(Campo) Then Exit Sub
                 ' Editing a geographic field clears its stored description and coordinates, so the
                 ' row must have the dat_, lat_ and lng_ columns.
@@ -302,7 +302,7 @@ Partial Friend Class CTabella
                 End If
 
                 ' Any error in the whole chain is swallowed by the Catch below.
-                CambioValoriRiga(DirectCast(Me.VistaGriglia.FocusedColumn.Tag, CDati.CCampoControllo), RowCorrente, True)
+                CambioValoriRiga(DirectCast(e.Column.Tag, CDati.CCampoControllo), RowCorrente, True)
 
             End If
         Catch ex As Exception
