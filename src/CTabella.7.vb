@@ -152,8 +152,8 @@ Partial Class CTabella
                         Dim ToolRigaTabella As List(Of String)
                         Dim ColonnaIND As DevExpress.XtraGrid.Columns.GridColumn
 
-                        ' Only the last step of the Try clears this flag, so it stays True when
-                        ' the build stops early through Exit Property or an exception.
+                        ' The last step of the Try and the early Exit Property clear this flag,
+                        ' so it stays True only when the build stops through an exception.
                         BloccaRiordinoColonne = True
 
                         Tabella = MMain.NT.Sistema.Tabella("SELECT * FROM " & _NomeTabella & " WHERE gguid='' AND eli=0")
@@ -222,6 +222,7 @@ Partial Class CTabella
                             Next
                         End If
 
+                        Commenti.Clear()
                         If _TabellaDB.Parametri.ContainsKey("NOTE") Then
                             Dim ArrayTemp As JArray = _TabellaDB.Parametri("NOTE")
                             For Each Commento As JObject In ArrayTemp
@@ -404,6 +405,7 @@ Partial Class CTabella
                                     Dim Colonna As GridColumn = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, VistaGriglia, Me, Campo, FirstTime, MMain.Errore, False)
                                     If IsNothing(Colonna) Then
                                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+                                        BloccaRiordinoColonne = False
                                         ' Leaving here skips expression keys, read-only marking,
                                         ' row clearing and format rules, and leaves the grid with
                                         ' only the columns added so far.
@@ -490,8 +492,8 @@ Partial Class CTabella
                                     Dim fcrv As New FormatConditionRuleValue()
                                     gr.Column = VistaGriglia.Columns(MMain.NT.NPAR(Regola("COL1").ToString))
                                     gr.ColumnApplyTo = VistaGriglia.Columns(MMain.NT.NPAR(Regola("COL2").ToString))
-                                    ' Rules whose COL1 names no grid column are skipped.
-                                    If Not IsNothing(gr.Column) Then
+                                    ' Rules whose COL1 or COL2 names no grid column are skipped.
+                                    If Not IsNothing(gr.Column) AndAlso Not IsNothing(gr.ColumnApplyTo) Then
                                         ColonneFormattate.Add(gr.ColumnApplyTo.FieldName)
                                         fcrv.Appearance.Options.UseBackColor = True
                                         fcrv.Appearance.Options.UseForeColor = True
@@ -565,8 +567,9 @@ Partial Class CTabella
                 _ChiaviEspressioni.Add(NomeChiave, Nothing)
             End If
         Next
-        ' CampiChiaviEspressioni is only appended to here and is never cleared, so keys from
-        ' earlier calls remain.
+        ' CampiChiaviEspressioni is cleared and refilled here, so keys from earlier calls do
+        ' not remain.
+        CampiChiaviEspressioni.Clear()
         For Each Espressione As JObject In Espressioni
             CampiChiaviEspressioni.Add(MMain.NT.NPAR(Espressione("key").ToString))
         Next
