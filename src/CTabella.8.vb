@@ -188,10 +188,10 @@ Partial Friend Class CTabella
                                                 End If
                                             End If
                                             ' CDate(Nothing) yields the default Date when no date
-                                            ' field is configured or the column is absent. A
-                                            ' DBNull date throws instead and ends in the E173
-                                            ' branch.
-                                            If DB.ControlloSingolaRigaDoppiContatori(NT.Sistema, riga("gguid"), riga(ElencoCampi(c).NomeCampo), ElencoCampi(c), CDate(datadoc), campodata) = False Then
+                                            ' field is configured or the column is absent. An
+                                            ' empty date is checked without the date field, as
+                                            ' the record's own counters are.
+                                            If DB.ControlloSingolaRigaDoppiContatori(NT.Sistema, riga("gguid"), riga(ElencoCampi(c).NomeCampo), ElencoCampi(c), If(IsDBNull(datadoc), Nothing, CDate(datadoc)), If(IsDBNull(datadoc), Nothing, campodata)) = False Then
                                                 riga.Item("CC") = 1
                                                 ' Only the message is set here. CodiceErrore stays
                                                 ' as Reset left it, unlike the in-table duplicate
@@ -240,7 +240,7 @@ Partial Friend Class CTabella
                     If riga.RowState <> DataRowState.Deleted Then
                         If riga(c) <> "" Then
                             For Each sr As DataRow In dttb.Rows
-                                If Not riga.Equals(sr) Then
+                                If Not riga.Equals(sr) AndAlso sr.RowState <> DataRowState.Deleted Then
                                     If sr(c) = riga(c) Then
                                         ' The row flagged is the other one holding the value, not
                                         ' the row being scanned.
@@ -252,19 +252,21 @@ Partial Friend Class CTabella
                                 End If
                             Next
                             ' For a detail table the database is also searched for non-deleted
-                            ' rows with the same value. Only the first returned row is compared:
-                            ' if its gguidp is not the current master's gguid, the value already
+                            ' rows with the same value. Every returned row is compared: if any
+                            ' gguidp is not the current master's gguid, the value already
                             ' belongs to another master.
                             If Not IsNothing(Dettaglio) Then
                                 'se la tabella è un dettaglio verifico se il valore è già stato usato in un'altra riga
                                 Dim dtts As DataTable = NT.Sistema.Tabella("SELECT gguid,gguidp,[" & c & "] FROM " & _NomeTabella & " WHERE eli=0 AND [" & c & "]='" & NT.CONVAP(riga(c)) & "'")
                                 If dtts.Rows.Count > 0 Then
-                                    If dtts.Rows(0).Item("gguidp") <> Dettaglio.ElencoCampi("gguid")(False) Then
-                                        riga.Item("CC") = 1
-                                        errore.MessaggioErrore = Replace(Replace(NT.TR("FINDDOUBLEVALUET2"), "*v*", riga(c)), "*c*", c)
-                                        VistaGriglia.EndDataUpdate()
-                                        Return False
-                                    End If
+                                    For Each dr As DataRow In dtts.Rows
+                                        If dr.Item("gguidp") <> Dettaglio.ElencoCampi("gguid")(False) Then
+                                            riga.Item("CC") = 1
+                                            errore.MessaggioErrore = Replace(Replace(NT.TR("FINDDOUBLEVALUET2"), "*v*", riga(c)), "*c*", c)
+                                            VistaGriglia.EndDataUpdate()
+                                            Return False
+                                        End If
+                                    Next
                                 End If
                             End If
                         End If
@@ -320,7 +322,9 @@ Partial Friend Class CTabella
             Next
             VistaGriglia.EndDataUpdate()
         Catch ex As Exception
-
+            errore.MessaggioErrore = ex.Message
+            VistaGriglia.EndDataUpdate()
+            Return False
         End Try
 
         Return True
