@@ -41,6 +41,7 @@ Partial Friend Class CTabella
                 ' index 4 to 1 shifts indexes 1..3 to 2..4, so four fields are saved.
                 For Each Colonna2 As GridColumn In VistaGriglia.Columns
                     Dim Campo As CDati.CCampoControllo = CType(Colonna2.Tag, CDati.CCampoControllo)
+                    If IsNothing(Campo) Then Continue For
                     If Colonna2.VisibleIndex <> Campo.IndiceColonna Or Colonna2.FieldName = Colonna.FieldName Then
                         If Colonna2.VisibleIndex = -1 Then
                             Campo.VisualizzaColonna = False
@@ -124,7 +125,8 @@ Partial Friend Class CTabella
                 ' Suspends grid updates while the editor items and the cell change. Every path
                 ' after this must reach EndDataUpdate.
                 VistaGriglia.BeginDataUpdate()
-                Dim VecchioValore As String = Riga(Campo.NomeCampo)
+                Try
+                Dim VecchioValore As String = If(IsNothing(Riga), "", Riga(Campo.NomeCampo).ToString)
                 Dim TrovatoVecchioValore As Boolean = False
                 If Campo.TipoCampo = CDati.TipoCampo.Elenco Or Campo.TipoCampo = CDati.TipoCampo.ElencoCheck Then
                     Dim ComboColonna As RepositoryItemComboBox = VistaGriglia.FocusedColumn.ColumnEdit
@@ -137,11 +139,11 @@ Partial Friend Class CTabella
                         End If
                         ComboColonna.Items.Add(OValue("v").ToString)
                     Next
-                    If TrovatoVecchioValore = True Then
+                    If TrovatoVecchioValore = True AndAlso Not IsNothing(Riga) Then
                         Riga(Campo.NomeCampo) = VecchioValore
                     End If
 
-                    Riga("NN") = True
+                    If Not IsNothing(Riga) Then Riga("NN") = True
                 ElseIf Campo.TipoCampo = CDati.TipoCampo.ElencoStati Then
 
                     Dim ComboColonna As RepositoryItemImageComboBox = VistaGriglia.FocusedColumn.ColumnEdit
@@ -201,6 +203,7 @@ Partial Friend Class CTabella
                             Using PennelloColore = New SolidBrush(ColoreImage)
                                 GrafDaImage.FillRectangle(PennelloColore, 1, 1, 16, 16)
                             End Using
+                            GrafDaImage.Dispose()
                             FM.ElencoImmagini.AddImage(Immagine, ValoreChiave)
                             ' i is the image count before AddImage, which is the index the
                             ' appended image receives.
@@ -219,12 +222,14 @@ Partial Friend Class CTabella
 
                     Next
 
-                    If TrovatoVecchioValore = True Then
+                    If TrovatoVecchioValore = True AndAlso Not IsNothing(Riga) Then
                         Riga(Campo.NomeCampo) = VecchioValore
                     End If
 
                 End If
+                Finally
                 VistaGriglia.EndDataUpdate()
+                End Try
 
             End If
         End If
@@ -311,10 +316,11 @@ Partial Friend Class CTabella
         ' Blocks the column-position handler so the widths and appearance set here are not saved
         ' back as a user reorder.
         BloccaRiordinoColonne = True
+        Try
         If Parametri("AW").ToObject(Of Integer) = 1 Then
             VistaGriglia.OptionsView.ColumnAutoWidth = True
         Else
-            VistaGriglia.OptionsView.ColumnAutoWidth = True
+            VistaGriglia.OptionsView.ColumnAutoWidth = False
         End If
         VistaGriglia.RowHeight = Parametri("HR").ToObject(Of Integer)
         Dim Colonne As JArray = CType(Parametri("CO"), JArray)
@@ -330,7 +336,9 @@ Partial Friend Class CTabella
                 End If
             Next
         Next
+        Finally
         BloccaRiordinoColonne = False
+        End Try
     End Sub
 
     Private Sub VistaGriglia_SelectionChanged(sender As Object, e As DevExpress.Data.SelectionChangedEventArgs) Handles VistaGriglia.SelectionChanged
@@ -362,6 +370,7 @@ Partial Friend Class CTabella
                     ' Sort order is copied for every column, not only ColonnaAttuale, because
                     ' sorting one column can clear the sort of the others.
                     For Each Colonna As GridColumn In VistaGriglia.Columns
+                        If IsNothing(Colonna.Tag) Then Continue For
                         Campo = Colonna.Tag
                         Campo.Ordinamento = Colonna.SortOrder
                         If DB.ElencoTabelleDB.ContainsKey(NT.Sistema.NomeSistema & "|" & Campo.NomeTabella) And Campo.NomeCampo <> "ind" Then
