@@ -188,7 +188,7 @@ Partial Class CTelefono
     End Sub
     Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
-            Return Me.TextEdit1.Enabled
+            Return Not Me.TextEdit1.Properties.ReadOnly
         End Get
         Set(value As Boolean)
             Me.TextEdit1.Properties.ReadOnly = Not value
