@@ -141,6 +141,9 @@ Friend Class CTestone
             ' BloccaTesto is raised so the TextChanged caused by EditValue does not overwrite the
             ' stored value.
             Testo.Properties.Appearance.ForeColor = NT.ColoreTestoCampo
+            If _UsaCarPassword AndAlso _TestoInserito <> "" Then
+                Testo.Properties.UseSystemPasswordChar = visualizzapassword
+            End If
             BloccaTesto = True
             Testo.EditValue = _TestoInserito
             BloccaTesto = False
@@ -164,8 +167,12 @@ Friend Class CTestone
             If value Then
                 Testo.Properties.Buttons(1).Visible = True
                 Testo.Properties.Buttons(1).Image = My.Resources.Resources.eye_chiuso16
+                If _TestoInserito <> "" Then
+                    Testo.Properties.UseSystemPasswordChar = visualizzapassword
+                End If
             Else
                 Testo.Properties.Buttons(1).Visible = False
+                Testo.Properties.UseSystemPasswordChar = False
             End If
         End Set
     End Property
