@@ -100,6 +100,7 @@ Partial Class CUTASingolo
         End Get
         Set(value As List(Of Object()))
             _ListaUtenti = value
+            Me.ComboBoxEdit1.Properties.Items.Clear()
             Dim lst As New List(Of String)
             For Each uteCod In _ListaUtenti
                 ' Each display name is listed once. If two codes share a name, ValoreCampo returns
