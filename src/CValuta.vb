@@ -181,10 +181,11 @@ Partial Class CValuta
     Private Sub TextEdit1_EditValueChanged(sender As Object, e As EventArgs) Handles TextEdit1.EditValueChanged
         If Bloccato = False Then
             Me._ValoreCampo = Me.TextEdit1.EditValue
-            ' A String edit value has its dots turned into commas before CDbl converts it, and
-            ' CDbl reads the text with the current culture. A non-numeric string throws here.
+            ' A String edit value has its dots turned into the culture's decimal separator before
+            ' CDbl converts it, and CDbl reads the text with the current culture. A non-numeric
+            ' string throws here.
             If TypeOf Me._ValoreCampo Is String Then
-                Me._ValoreCampo = CDbl(Replace(CStr(Me._ValoreCampo), ".", ","))
+                Me._ValoreCampo = CDbl(Replace(CStr(Me._ValoreCampo), ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             End If
             ' The bound field object is updated before CambioValore is raised, so handlers receive
             ' the new value.
