@@ -28,6 +28,7 @@ Friend Class CWebView
             If CBoxWebView1.InvokeRequired Then
                 Dim d As New CallBackInizializza(AddressOf Inizializza)
                 MMain.FM.Invoke(d, New Object() {})
+                Exit Sub
             Else
                 CBoxWebView1.GGUIDModulo = VoceMenu.Modulo.GGUIDModulo
                 If IsNothing(VoceMenu.Modulo.Parametri) Then
