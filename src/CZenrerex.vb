@@ -147,9 +147,12 @@ Public Class CZenrerex
             FRecord.ShowDialog()
 
             If FRecord.ChiusoConX Then
+                FRecord.Dispose()
                 Return Nothing
             Else
-                Return FRecord.CTabella1.VistaGriglia.GetDataRow(FRecord.CTabella1.VistaGriglia.FocusedRowHandle)
+                Dim riga As DataRow = FRecord.CTabella1.VistaGriglia.GetDataRow(FRecord.CTabella1.VistaGriglia.FocusedRowHandle)
+                FRecord.Dispose()
+                Return riga
             End If
         End Function
         Public Function GetBitwiseCategories(Categories As String) As Double
@@ -459,6 +462,7 @@ Public Class CZenrerex
                 Dim command As OleDb.OleDbCommand = CN.CreateCommand()
                 command.CommandText = sql
                 Dim ff As OleDb.OleDbDataReader = command.ExecuteReader
+                ff.Close()
                 Dim a = ff.RecordsAffected
             Catch ex As Exception
                 ErrorN4.Message = ex.Message
