@@ -29,6 +29,7 @@ Friend Class FAbbinamenti
                 rigaselezionata.Item("valori") = F.Testo.Text
                 CTabella1.VistaGriglia.EndDataUpdate()
             End If
+            F.Dispose()
         End If
     End Sub
     ''' <summary>
@@ -361,10 +362,9 @@ Friend Class FAbbinamenti
             CTabella1.VistaGriglia.BeginDataUpdate()
             Dim Tabella As DataTable = CTabella1.TabellaDati
             For Each Riga As DataRow In Tabella.Rows
-                ' The test uses CampiValidi rather than the combo, so a target found only in
-                ' CampiAggiuntiviPadre is cleared here as well. A cleared target then blocks the
-                ' OK check until a new one is picked.
-                If Not (CampiValidi.Contains(Riga.Item("nomecampo"))) Then
+                ' The test uses the combo, so a target found only in CampiAggiuntiviPadre is
+                ' kept. A cleared target then blocks the OK check until a new one is picked.
+                If Not (Combo.Items.Contains(Riga.Item("nomecampo"))) Then
                     Riga.Item("nomecampo") = ""
                 End If
             Next
@@ -510,6 +510,7 @@ Friend Class FAbbinamenti
                         Riga.Item("valori") = ""
                         CTabella1.TabellaDati.Rows.Add(Riga)
                     End If
+                    F.Dispose()
 
                 Case "EDITACAMPO" 'modifico e ELIMINO UN CAMPO
 
@@ -547,6 +548,7 @@ Friend Class FAbbinamenti
                         ' Refreshing clears every pairing whose target was deleted.
                         AggiornaElencoCampiTabellaPadre()
                     End If
+                    F.Dispose()
             End Select
         Catch ex As Exception
             FM.VisualizzaErrore(ex.Message)
@@ -669,6 +671,7 @@ Friend Class FAbbinamenti
                         ' field.
                         NomeTabellaFiglio = _NomeTabellaFiglio
                     End If
+                    F.Dispose()
                 Case "EDITACAMPO"
                     If IsNothing(CTabella2.RigaAttualeTabella) Then
                         FM.VisualizzaErrore(NT.TR("SELFIELDTOEDIT"))
@@ -763,6 +766,7 @@ Friend Class FAbbinamenti
                             CTabella2.VistaGriglia.EndDataUpdate()
                         End If
                     End If
+                    F.Dispose()
             End Select
         Catch ex As Exception
             FM.VisualizzaErrore(ex.Message)
