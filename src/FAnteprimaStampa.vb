@@ -29,10 +29,11 @@ Friend Class FAnteprimaStampa
             For I As Integer = 0 To TestoAnteprima.GetPages.Count - 1
                 Dim P As Page = Pagina.Current
                 ' Only a page of exactly one character is cleared, by deleting that character. The
-                ' enumerator is not advanced after a deletion.
+                ' enumerator is advanced after a deletion too.
                 If P.Length = 1 Then
                     TestoAnteprima.Select(P.Start - 1, 1)
                     TestoAnteprima.Selection.Text = ""
+                    Pagina.MoveNext()
                 ElseIf P.Length <> 0 Then
                     Pagina.MoveNext()
                 End If
