@@ -24,6 +24,7 @@ Friend Class FAttivazione
     End Sub
 
     Private Sub FAttivazione_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Me.Label1.Text = Replace(MMain.NT.TR("SENDCONFMAIL"), "**I**", Username)
 
 
     End Sub
@@ -37,7 +38,9 @@ Friend Class FAttivazione
         Try
             System.Diagnostics.Process.Start("https://accounts.example/index.php?page=signup&action=resend&email=" + Uri.EscapeDataString(Me.Username) + "&lang=" + NT.Lingua)
         Catch ex As Exception
-
+            Me.TileNavPane1.Appearance.BackColor = Color.IndianRed
+            Me.Timer1.Start()
+            Me.NavTesto.Caption = ex.Message
         End Try
     End Sub
 
@@ -64,7 +67,13 @@ Friend Class FAttivazione
 
     End Sub
 
+    Private Sub FAttivazione_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Me.Timer1.Stop()
+        Me.Timer1.Dispose()
+    End Sub
+
     Private Sub Timer1_Tick(obj As Object, e As EventArgs)
+        Me.Timer1.Stop()
         Me.NavTesto.Caption = ""
         Me.TileNavPane1.Appearance.BackColor = Color.FromArgb(255, 70, 73, 88)
     End Sub
