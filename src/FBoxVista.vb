@@ -702,7 +702,7 @@ Friend Class FBoxVista
                         If CC1.TipoCampo <> CDati.TipoCampo.Data Then
                             ' A field whose ValoreCampoOLD is Nothing counts as changed whenever
                             ' it holds a value.
-                            If CC1(False) <> CC1.ValoreCampoOLD Or IsNothing(CC1.ValoreCampoOLD) Then
+                            If IsNothing(CC1.ValoreCampoOLD) OrElse IsDBNull(CC1.ValoreCampoOLD) OrElse CC1(False) <> CC1.ValoreCampoOLD Then
                                 If CC1.NomeCampo <> "gguid" And CC1.NomeCampo <> "tidc" And CC1.NomeCampo <> "utc" Then
                                     modificato = True
                                     query &= "[" & CC1.NomeCampo & "]=" & MMain.DB.PreparaCampoXSQL(CC1.TipoCampo, MMain.NT.Sistema.TipoDB, CC1(False)) & ","
