@@ -26,7 +26,7 @@ Partial Friend Class FCampo
             _Campo = value
             Try
                 ' Both grids batch their row changes. The matching EndDataUpdate calls close them
-                ' in reverse order at the end of the Try.
+                ' in reverse order in the Finally.
                 VGridControl1.BeginDataUpdate()
                 VGridControl2.BeginDataUpdate()
 
@@ -374,9 +374,6 @@ Partial Friend Class FCampo
                     End If
                 Next
 
-                VGridControl2.EndDataUpdate()
-                VGridControl1.EndDataUpdate()
-
             Catch ex As Exception
                 ' The message is prefixed with table and field, e.g. "(Clienti-Nome) " followed by
                 ' the exception text. It is shown only when MMain.FM exists; otherwise it is only
@@ -385,6 +382,9 @@ Partial Friend Class FCampo
                 MMain.Errore.MessaggioErrore = "(" & _Campo.NomeTabella & "-" & _Campo.NomeCampo & ") " & ex.Message
                 If Not IsNothing(MMain.FM) Then MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
 
+            Finally
+                VGridControl2.EndDataUpdate()
+                VGridControl1.EndDataUpdate()
             End Try
         End Set
     End Property
