@@ -137,6 +137,7 @@ Friend Class FCelleStampa
         VistaGriglia.PostEditor()
         For Each gc As GridColumn In VistaGriglia.Columns
             Dim cella As cel = gc.Tag
+            If IsDBNull(riga(gc.FieldName)) Then Continue For
             ' Each entry carries either a cell or a column, depending on which property was set.
             If Not IsNothing(cella.Cella) Then
                 cella.Cella.Width = riga(gc.FieldName) * 56.6925562674
