@@ -120,7 +120,7 @@ Friend Class FChiaveCifratura
 		End If
 	End Sub
 
-	Private Sub NavNO_Disposed(sender As Object, e As EventArgs) Handles NavNO.Disposed
+	Private Sub NavNO_Disposed(sender As Object, e As EventArgs) Handles NavNO.ElementClick
 		Confermato = False
 		Me.Close()
 	End Sub
