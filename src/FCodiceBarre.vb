@@ -98,7 +98,7 @@ Friend Class FCodiceBarre
     End Sub
 
     Private Sub RepositoryItemButtonEdit1_ButtonPressed(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles RepositoryItemButtonEdit1.ButtonPressed
-        Dim FTestoStampa As New FSceltaCampoStampa
+        Using FTestoStampa As New FSceltaCampoStampa
         FTestoStampa.Scp = Scp
         FTestoStampa.ShowDialog()
 
@@ -110,6 +110,7 @@ Friend Class FCodiceBarre
             row12.Properties.Value = FTestoStampa.Campo.NomeTabella
             VGridControl2.EndDataUpdate()
         End If
+        End Using
     End Sub
 
 End Class
