@@ -268,8 +268,8 @@ Friend Class FConStatoDocumento
         Dim Okkey As Boolean = False
         For Each drr As DataRow In CTabella1.TabellaDati.Rows
             Okkey = True
-            If drr("tabellaaggiuntiva") = "" Then Okkey = False
-            If drr("campoqtata") = "" Then Okkey = False
+            If drr("tabellaaggiuntiva").ToString = "" Then Okkey = False
+            If drr("campoqtata").ToString = "" Then Okkey = False
             If Not Okkey Then
                 MMain.FM.VisualizzaErrore(MMain.NT.TR("COMPILEALLDATAFORCON"))
                 Exit Sub
