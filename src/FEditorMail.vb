@@ -130,6 +130,7 @@ Friend Class FEditorMail
         Catch ex As Exception
             errore.CodiceErrore = "E221"
             errore.MessaggioErrore = ex.Message
+            Return False
         End Try
 
         Return True
