@@ -57,6 +57,7 @@ Class FEditorPromemoria
                 Riga.Item("titolo") = FS.Valore("TITOLOD")
                 Riga.Item("descrizionep") = FS.Valore("DESCRIZIONED")
             End If
+            FS.Dispose()
 
         End If
 
