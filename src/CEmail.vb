@@ -362,7 +362,7 @@ Friend Class CEmail
 
     Public Property Editabile As Boolean Implements IControlloCampo.Editabile
         Get
-            Return TextEdit1.Enabled
+            Return TextEdit1.Enabled AndAlso Not TextEdit1.Properties.ReadOnly
         End Get
         Set(value As Boolean)
             TextEdit1.Properties.ReadOnly = Not value
