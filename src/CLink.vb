@@ -261,11 +261,11 @@ Friend Class CLink
     End Sub
 
     ''' <summary>
-    ''' The getter reads Enabled, while the setter changes only ReadOnly.
+    ''' The getter reads ReadOnly, the flag the setter changes.
     ''' </summary>
     Public Property Editabile() As Boolean Implements IControlloCampo.Editabile
         Get
-            Return TextEdit1.Enabled
+            Return Not TextEdit1.Properties.ReadOnly
         End Get
         Set(ByVal value As Boolean)
             TextEdit1.Properties.ReadOnly = Not value
