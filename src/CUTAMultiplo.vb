@@ -145,8 +145,9 @@ Partial Class CUTAMultiplo
         End Get
         Set(value As List(Of Object()))
             _ListaUtenti = value
-            ' Items are appended to those already present, and display names are not deduplicated
+            ' Items of an earlier list are dropped first, and display names are not deduplicated
             ' here.
+            CheckedComboBoxEdit1.Properties.Items.Clear()
             For Each uteCod In _ListaUtenti
                 CheckedComboBoxEdit1.Properties.Items.Add(uteCod(0))
             Next
