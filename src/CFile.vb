@@ -318,6 +318,7 @@ Friend Class CFile
                         Dim DatiPrecedentiFile = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Replace(_ValoreCampo, "\", "\\"))
                         GuidFileDaEliminare = DatiPrecedentiFile("gguidfile").ToString
                         'GESTIONE REMOVE SOLO SE NON E STATO INSERITO NELL ARRAY STATICO GIÃ OR ORA E PRESENTE (ex'io ho inserito ora il file lo eliminom,modifica poi rimbiacciamo il file con altro lo elimino poi la mofica.... se faccio questo io prima l'array c'é r quel caso lo elimino qui non lo reinserirei)
+                        If Dettaglio.ElencoTEMPFile.ContainsKey(GuidFileDaEliminare) Then Dettaglio.ElencoTEMPFile.Remove(GuidFileDaEliminare)
                         If Not Dettaglio.ElencoTEMPFile.ContainsKey(GuidFileDaEliminare) Then
                             Dim NuovoGuudTempFile As New CDati.CTEMPFile
                             NuovoGuudTempFile.NomeFileIniziale = ""
