@@ -482,6 +482,7 @@ Friend Class CImmagine
                                     If VJS.ContainsKey("nomefile") Then Immagine.NomeFile = VJS("nomefile")
                                     Immagine.PictureEdit1.Image = TextEdit1.Image
                                     Immagine.ShowDialog()
+                                    Immagine.Dispose()
                                 End If
                             Else
                                 Dim IMG As Image = System.Drawing.Image.FromStream(New IO.MemoryStream(B))
@@ -490,12 +491,14 @@ Friend Class CImmagine
                                 Immagine.gguidfile = VJS("gguidfile").ToString
                                 Immagine.PictureEdit1.Image = IMG
                                 Immagine.ShowDialog()
+                                Immagine.Dispose()
                             End If
                         Else
                             Dim Immagine As New FImmagine
                             If VJS.ContainsKey("nomefile") Then Immagine.NomeFile = VJS("nomefile")
                             Immagine.PictureEdit1.Image = TextEdit1.Image
                             Immagine.ShowDialog()
+                            Immagine.Dispose()
                         End If
                     End If
             End Select
@@ -581,6 +584,7 @@ Friend Class CImmagine
                     Immagine.gguidfile = VJS("gguidfile").ToString
                     Immagine.PictureEdit1.Image = IMG
                     Immagine.ShowDialog()
+                    Immagine.Dispose()
                 Case "SCARICANO"
 
             End Select
