@@ -145,4 +145,33 @@ Public Class CampiTest
         Assert.Equal("una nota", S.Tabella("SELECT nota FROM " & Tab).Rows(0)(0))
         D.FORMD.Close()
     End Sub
+
+    ' A button that inserts a plain amount ("[prezzo]=2.5") keeps its decimals, with a dot as the
+    ' decimal separator and, on an Italian system, with the local comma.
+    <Fact>
+    Public Sub PulsanteInserisceUnImportoConIDecimali()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Tab = NuovaTabella(S, "listino", "prezzo", CDati.TipoCampo.Valuta)
+        For Each Azione In {({"punto", "[prezzo]=2.5"}), ({"virgola", "[prezzo]=1,5"})}
+            Dim P As New CDati.CCampo(Azione(0), Tab, CDati.TipoCampo.Pulsante)
+            P.Parametri("actions") = Newtonsoft.Json.Linq.JArray.Parse("[{""type"":" & CInt(CAzioneCampo.TipoAzione.InserisciValori) & ",""param"":""" & Azione(1) & """}]")
+            Assert.True(MMain.DB.SalvaCampo(P, S, Errore, False), Errore.MessaggioErrore)
+        Next
+        Dim Prima As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Dim D = NuovaScheda(Tab)
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Discendenti(CType(D.ElencoCampi("punto").Controllo, Control)).OfType(Of Button).First().PerformClick()
+            Assert.Equal(2.5, CDbl(D.ElencoCampi("prezzo")(False)))
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+            Discendenti(CType(D.ElencoCampi("virgola").Controllo, Control)).OfType(Of Button).First().PerformClick()
+            Assert.Equal(1.5, CDbl(D.ElencoCampi("prezzo")(False)))
+            Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+            Assert.Equal(1.5, CDbl(S.Tabella("SELECT prezzo FROM " & Tab).Rows(0)(0)))
+            D.FORMD.Close()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Prima
+        End Try
+    End Sub
 End Class
