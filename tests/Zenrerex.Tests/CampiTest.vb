@@ -174,4 +174,28 @@ Public Class CampiTest
             Threading.Thread.CurrentThread.CurrentCulture = Prima
         End Try
     End Sub
+
+    ' A state list field emptied with its Delete button saves an empty value.
+    <Fact>
+    Public Sub ElencoStatiSvuotatoColBottoneCancella()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Lista As String = MMain.DB.CreaLista(S, "stati", Errore)
+        Assert.True(S.EseguiSQL("UPDATE so_lists SET listvalue='[{""v"":""aperto"",""c"":255}]' WHERE gguid='" & Lista & "'", Errore, "T1"), Errore.MessaggioErrore)
+        Dim Tab = NuovaTabella(S, "pratiche")
+        Dim C As New CDati.CCampo("stato", Tab, CDati.TipoCampo.ElencoStati)
+        C.Parametri("glist") = Lista
+        Assert.True(MMain.DB.SalvaCampo(C, S, Errore, False), Errore.MessaggioErrore)
+        Dim D = NuovaScheda(Tab)
+        Dim Campo As CElencoStati = D.ElencoCampi("stato").Controllo
+        Campo.TextEdit1.SelectedIndex = 0
+        Assert.Equal("aperto", D.ElencoCampi("stato")(False))
+        ' The Delete button, pressed with the mouse (the drop-down arrow has no button of its own).
+        Dim Cancella = Discendenti(Campo.TextEdit1).OfType(Of Button).First()
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Cancella, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+        Assert.Equal("", Campo.TextEdit1.Text)
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Assert.Equal("", S.Tabella("SELECT stato FROM " & Tab).Rows(0)(0))
+        D.FORMD.Close()
+    End Sub
 End Class
