@@ -198,4 +198,24 @@ Public Class CampiTest
         Assert.Equal("", S.Tabella("SELECT stato FROM " & Tab).Rows(0)(0))
         D.FORMD.Close()
     End Sub
+
+    ' An image loaded and then deleted before the card is saved is not stored.
+    <Fact>
+    Public Sub ImmagineCaricataEPoiEliminataNonSalvata()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = NuovaTabella(S, "foto", "immagine", CDati.TipoCampo.Immagine)
+        Dim D = NuovaScheda(Tab)
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".png")
+        Using B As New Drawing.Bitmap(80, 60)
+            B.Save(Origine, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        PremiBottone(D.ElencoCampi("immagine").Controllo, 0, Origine)
+        PremiBottone(D.ElencoCampi("immagine").Controllo, 1)
+        Dim Errore As New CPocketSell.CErrore
+        Assert.True(D.Salva(Errore), Errore.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Tab).Rows(0)
+        Assert.Equal("", R("immagine"))
+        Assert.True(IsDBNull(R("thumb_immagine")))
+        D.FORMD.Close()
+    End Sub
 End Class
