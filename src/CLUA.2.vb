@@ -88,6 +88,8 @@ Partial Friend Class CLUA
 
                 If parse Then
                     Dim ress As String = stream.ReadToEnd
+                    stream.Close()
+                    response.Close()
                     ' The body must be a top-level JSON object. A JSON array cannot fill a
                     ' Dictionary and throws, so it ends in the 902 branch.
                     Dim Dict_json As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(ress)
@@ -100,6 +102,8 @@ Partial Friend Class CLUA
                     Return sistemadizionario(Dict_json)
                 Else
                     Dim ris As String = stream.ReadToEnd
+                    stream.Close()
+                    response.Close()
                     If IsNothing(MMain.LUA.GestoreOutput.Testo) = False Then
                         CType(MMain.LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text &= vbCrLf & ris
                     End If
@@ -225,7 +229,7 @@ Partial Friend Class CLUA
                 ' an empty body.
                 Dim parms As String = ""
                 For Each key As String In json.Keys
-                    parms = parms & key & "=" & Uri.EscapeUriString(json(key)) & "&"
+                    parms = parms & key & "=" & Uri.EscapeDataString(json(key)) & "&"
                 Next
                 ' Removes the trailing "&" that the loop always appends.
                 If Len(parms) > 0 Then
@@ -257,6 +261,8 @@ Partial Friend Class CLUA
                     Return sistemadizionario(json_response)
                 Else
                     Dim s As String = reader.ReadToEnd
+                    reader.Close()
+                    response.Close()
                     If IsNothing(MMain.LUA.GestoreOutput.Testo) = False Then
                         CType(MMain.LUA.GestoreOutput.Testo, DevExpress.XtraEditors.TextEdit).Text &= vbCrLf & s
                     End If
