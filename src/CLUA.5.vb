@@ -7,8 +7,7 @@ Partial Class CLUA
     Partial Class Document
 
         Public Sub savehtml(ByVal pathfile As String)
-            ' Every failure is swallowed by the empty Catch. The caller gets no sign that the file
-            ' was not written, and ViewMode stays in the print layout.
+            ' A failure is shown to the user and ViewMode goes back to editing.
             Try
                 ' Without a loaded document nothing is written and no error is raised.
                 If IsNothing(Stampa) Then
@@ -24,20 +23,19 @@ Partial Class CLUA
                 pagenumber = 0
                 Dim pagine = FM.TInizioReport.GetPages().GetEnumerator
                 pagine.MoveNext()
-                ' The upper bound is read once, when the loop starts. The enumerator moves on only
-                ' after a page longer than one character, so pagenumber counts just those pages. A
-                ' page of length 0 or 1 is read again on the next pass.
+                ' The upper bound is read once, when the loop starts. The enumerator moves on after
+                ' every page, and pagenumber counts only pages longer than one character.
                 For i As Integer = 0 To FM.TInizioReport.GetPages.Count - 1 Step 1
                     Dim pagina = pagine.Current
                     If pagina.Length = 1 Then
-                        FM.TestoCopia.Select(pagina.Start - 1, 1)
-                        FM.TestoCopia.Selection.Text = ""
+                        FM.TInizioReport.Select(pagina.Start - 1, 1)
+                        FM.TInizioReport.Selection.Text = ""
                     ElseIf pagina.Length = 0 Then
 
                     Else
                         pagenumber += 1
-                        pagine.MoveNext()
                     End If
+                    pagine.MoveNext()
                 Next
                 SistemaPagine(FM.TInizioReport)
                 ' npagine grows on every call, so exporting twice counts the main document's pages
@@ -52,8 +50,8 @@ Partial Class CLUA
                     Dim cont As Integer = 1
                     Dim first As Boolean = True
                     ' Stampe must be set before the first call, and Nothing entries are skipped.
-                    ' In savehtml and savepdf a Nothing list raises an exception that the empty
-                    ' Catch drops, so no file is written.
+                    ' In savehtml and savepdf a Nothing list raises an exception that the Catch
+                    ' shows, so no file is written.
                     For Each stamp In Stampe
                         If Not IsNothing(stamp) Then
                             If first Then
@@ -110,7 +108,8 @@ Partial Class CLUA
                 FM.TInizioReport.Save(pathfile, TXTextControl.StreamType.HTMLFormat)
                 FM.TInizioReport.ViewMode = TXTextControl.ViewMode.Editing
             Catch ex As Exception
-
+                FM.TInizioReport.ViewMode = TXTextControl.ViewMode.Editing
+                FM.VisualizzaErrore(ex.Message)
             End Try
         End Sub
         Public Function sendftp(ByVal addressftp As String, ByVal username As String, ByVal password As String, ByVal filename As String) As Boolean
@@ -138,14 +137,14 @@ Partial Class CLUA
                 For i As Integer = 0 To FM.TInizioReport.GetPages.Count - 1 Step 1
                     Dim pagina = pagine.Current
                     If pagina.Length = 1 Then
-                        FM.TestoCopia.Select(pagina.Start - 1, 1)
-                        FM.TestoCopia.Selection.Text = ""
+                        FM.TInizioReport.Select(pagina.Start - 1, 1)
+                        FM.TInizioReport.Selection.Text = ""
                     ElseIf pagina.Length = 0 Then
 
                     Else
                         pagenumber += 1
-                        pagine.MoveNext()
                     End If
+                    pagine.MoveNext()
                 Next
                 SistemaPagine(FM.TInizioReport)
                 npagine += pagenumber
@@ -198,7 +197,8 @@ Partial Class CLUA
                 FM.TInizioReport.Save(pathfile, TXTextControl.StreamType.AdobePDF)
                 FM.TInizioReport.ViewMode = TXTextControl.ViewMode.Editing
             Catch ex As Exception
-
+                FM.TInizioReport.ViewMode = TXTextControl.ViewMode.Editing
+                FM.VisualizzaErrore(ex.Message)
             End Try
         End Sub
         Public Sub show()
@@ -265,8 +265,8 @@ Partial Class CLUA
 
                     Else
                         pagenumber += 1
-                        pagine.MoveNext()
                     End If
+                    pagine.MoveNext()
                 Next
                 SistemaPagine(f.Testo)
                 npagine += pagenumber
@@ -466,9 +466,9 @@ Partial Class CLUA
                 If myfile.ShowDialog() = DialogResult.OK Then
                     For Each s As String In myfile.FileNames
                         Dim r As System.Data.DataRow = table.Tabella.AggiungiRiga(True)
-                        Dim cp As Image = New Bitmap(s)
+                        Dim src As New Bitmap(s)
                         ' The thumbnail fits a square of DimensioneThumb on each side.
-                        Dim ct As Image = NT.ScalaImmagine(New Bitmap(s), NT.Sistema.DimensioneThumb, NT.Sistema.DimensioneThumb, False)
+                        Dim ct As Image = NT.ScalaImmagine(src, NT.Sistema.DimensioneThumb, NT.Sistema.DimensioneThumb, False)
                         r("thumb_" & campo.NomeCampo) = NT.BufferImmagine(ct)
                         Dim mh As Integer = 0
                         Dim mw As Integer = 0
@@ -480,7 +480,8 @@ Partial Class CLUA
                         If campo.Parametri.ContainsKey("MAXH") Then
                             mh = campo.Parametri("MAXH")
                         End If
-                        cp = NT.AdattaImmagine(New Bitmap(s), mh, mw, False)
+                        Dim cp As Image = NT.AdattaImmagine(src, mh, mw, False)
+                        If Not cp Is src Then src.Dispose()
                         Dim guidfile As String = Guid.NewGuid.ToString
                         Dim oldr As String = ""
                         ' When the new row already holds a value, its pending temp file is dropped
