@@ -313,9 +313,9 @@ Partial Friend Class CLUA
                 pagenumber = 0
                 Dim pages As TXTextControl.PageCollection.PageEnumerator = MMain.FM.TInizioReport.GetPages().GetEnumerator()
                 pages.MoveNext()
-                ' The bound is read once. Only pages longer than one character are counted and
-                ' move the enumerator on. A one-character page has that character deleted and
-                ' the enumerator stays on it. An empty page neither counts nor advances.
+                ' The bound is read once. Only pages longer than one character are counted, and
+                ' the enumerator moves on after every page. A one-character page has that
+                ' character deleted.
                 For i As Integer = 0 To MMain.FM.TInizioReport.GetPages().Count - 1
                     Dim page As TXTextControl.Page = pages.Current
                     If page.Length = 1 Then
@@ -324,9 +324,9 @@ Partial Friend Class CLUA
                     ElseIf page.Length = 0 Then
                     Else
                         pagenumber += 1
-                        pages.MoveNext()
 
                     End If
+                    pages.MoveNext()
                 Next
 
                 SistemaPagine(MMain.FM.TInizioReport)
@@ -458,9 +458,9 @@ Partial Friend Class CLUA
                         ElseIf page.Length = 0 Then
                         Else
                             pagenumber += 1
-                            pages.MoveNext()
 
                         End If
+                        pages.MoveNext()
                     Next
                     SistemaPagine(MMain.FM.TestoCopia)
                     npagine += pagenumber
