@@ -347,8 +347,8 @@ Friend Class CReportAI
                         End If
                     Next
 
-                    ' Reached only if nothing above threw. After an exception the flag stays True,
-                    ' and later moves and resizes are not saved.
+                    ' Reached only if nothing above threw. After an exception the Catch block
+                    ' clears the flag.
                     BloccaRiordinoColonne = False
                     'se sono arrivato qui lo salvo a memoria
                     TextEdit1.Properties.Items.Insert(0, TextEdit1.Text)
@@ -357,6 +357,7 @@ Friend Class CReportAI
                     MMain.FM.VisualizzaErrore(chiamata("error_message").ToString)
                 End If
             Catch ex As Exception
+                BloccaRiordinoColonne = False
                 MMain.FM.VisualizzaErrore(ex.Message)
             End Try
         End Sub
