@@ -255,7 +255,7 @@ Class CEspressioni
 
                 If StringaSQL <> "" Then
                     '   formatto la stringa con i codici internazioni
-                    If InserisciValoriCampi(Dettaglio, Tabella, Riga, StringaSQL, TipoFunzione.Nessuna, errore, False, False) = False Then Return False
+                    If InserisciValoriCampi(Dettaglio, Tabella, Riga, StringaSQL, TipoFunzione.Nessuna, errore, True, False) = False Then Return False
 
                     '   aggiungo un order by automatico
                     If InStr(LCase(StringaSQL), "order") = 0 Then StringaSQL &= " order by ind"
@@ -459,7 +459,7 @@ Class CEspressioni
 
                 If StringaSQL <> "" Then
                     '   formatto la stringa con i codici internazioni
-                    If InserisciValoriCampi(Dettaglio, Nothing, Nothing, StringaSQL, TipoFunzione.Nessuna, errore, False, False) = False Then Return False
+                    If InserisciValoriCampi(Dettaglio, Nothing, Nothing, StringaSQL, TipoFunzione.Nessuna, errore, True, False) = False Then Return False
 
                     '   aggiungo un order by automatico
                     If InStr(LCase(StringaSQL), "order") = 0 Then StringaSQL &= " order by ind"
@@ -1039,7 +1039,7 @@ Class CEspressioni
                                 Stringa = Replace(Stringa, cond, Valore)
 
                             Else
-                                Stringa = Replace(Stringa, cond, DB.PreparaCampoXSQL(Tabella.TabellaDati.Columns(CampoCondizione), Riga(CampoCondizione)))
+                                Stringa = Replace(Stringa, cond, NT.CONVAP(DB.ConvertiValoreRigaInStringa(NT.Sistema, Tabella.TabellaDati.Columns(CampoCondizione), Riga(CampoCondizione), False)))
 
                             End If
 
@@ -1060,7 +1060,7 @@ Class CEspressioni
                                         Stringa = Replace(Stringa, cond, "0")
                                     End If
                                 Else
-                                    Stringa = Replace(Stringa, cond, DB.PreparaCampoXSQL(Dettaglio.ElencoCampi(CampoCondizione).TipoCampo, NT.Sistema.TipoDB, Dettaglio.ElencoCampi(CampoCondizione)(False)))
+                                    Stringa = Replace(Stringa, cond, If(Dettaglio.ElencoCampi.ContainsKey(CampoCondizione), NT.CONVAP(DB.ConvertiValoreCampoInStringa(NT.Sistema, Dettaglio.ElencoCampi(CampoCondizione), Dettaglio.ElencoCampi(CampoCondizione)(False), False)), "0"))
                                 End If
 
                             Else
@@ -1109,7 +1109,7 @@ Class CEspressioni
                                     If PerEspressione = True Then
                                         If IsNumeric(Valore) = False Then Valore = "0"
                                     End If
-                                    Stringa = Replace(Stringa, cond, Valore)
+                                    Stringa = Replace(Stringa, cond, If(PerSQL, NT.CONVAP(Valore), Valore))
                                 Else
                                     Stringa = Replace(Stringa, cond, "0")
                                 End If
