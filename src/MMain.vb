@@ -87,6 +87,7 @@ Friend Class COpenAIZenrerex
       Dim res As HttpWebResponse = CType(req.GetResponse(), HttpWebResponse)
 
       Dim resp As String = New StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8).ReadToEnd()
+      res.Close()
 
       Dim jres = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(resp)
       ' JObject.Add throws if the reply already has "startdate" or "seconds"; the Catch then
