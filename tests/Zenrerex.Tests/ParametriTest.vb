@@ -77,6 +77,20 @@ Public Class ParametriTest
         Assert.Equal("Rossi Spa", D.ElencoCampi("nome")(False))
     End Sub
 
+    ' A code with an apostrophe, as a surname has it: the read trigger still finds its row.
+    <Fact>
+    Public Sub TriggerLetturaConApostrofoNelCodice()
+        Dim S = Sistema()
+        Assert.True(S.EseguiSQL("INSERT INTO anagrafe (gguid,ind,eli,codice,nome) VALUES ('a2',2,0,'D''Amico','D''Amico Srl')", E, "T", False), E.MessaggioErrore)
+        ParametriTabella("clienti", Sub(F) F.TriggerLettura.Add(New Dictionary(Of String, Object) From {
+            {"key", "[codice]"}, {"sql", "SELECT nome FROM anagrafe WHERE codice='[codice]'"},
+            {"ABBI", New List(Of Object) From {New Dictionary(Of String, Object) From {{"FROM", "[nome]"}, {"TO", "[nome]"}}}}, {"cond", New List(Of Object)}}))
+        Dim D = NuovaScheda("clienti")
+        D.ElencoCampi("codice")(False) = "D'Amico"
+        D.CambioValoreCampo(D.ElencoCampi("codice"))
+        Assert.Equal("D'Amico Srl", D.ElencoCampi("nome")(False))
+    End Sub
+
     <Fact>
     Public Sub TriggerScritturaEsegueLaSuaSQLAlSalvataggio()
         Dim S = Sistema()
