@@ -132,4 +132,15 @@ Public Class ScriptTest
         Assert.True(New CEspressioni().CalcolaEspressioniTabella(T, R, Errore), Errore.MessaggioErrore)
         Assert.Equal(13.0, CDbl(R("c")))
     End Sub
+
+    ' A card script that sets the same mail template value twice: the notification keeps the last one.
+    <Fact>
+    Public Sub NotificaConValoreDiModelloRiscritto()
+        Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim SL As CLUA.CScriptLUA = MMain.LUA.GeneraScript("x", MMain.NT.CRIPTA("n = dataview.newnotification()" & vbLf & "n.addvaluetemplatemail(""totale"", 12)" & vbLf & "n.addvaluetemplatemail(""totale"", 15)", ""), CPocketSell.TipoScript.ApriScheda, Errore)
+        CType(SL.Script.Globals("dataview"), CLUA.DataView).Dettaglio = New CDettaglioMobile With {.NomeTabella = "clienti", .GGUID = ""}
+        Assert.True(MMain.LUA.Esegui(SL, Errore, True), Errore.MessaggioErrore)
+        Assert.Equal(15.0, CDbl(CType(SL.Script.Globals("n"), CLUA.Notification).Notifica.Parametri("VALTEMP")("totale")))
+    End Sub
 End Class
