@@ -77,7 +77,7 @@ Partial Class CPocketSell
                 ' DataRowCollection while enumerating it throws InvalidOperationException. The
                 ' detached copies keep the values of the rows that get removed.
                 For Each riga As DataRow In Tabella.TabellaDati.Rows
-                    If tagliafine = True Then
+                    If tagliafine = True AndAlso riga.RowState <> DataRowState.Deleted Then
                         Dim n As DataRow
                         n = Tabella.TabellaDati.NewRow
 
@@ -158,6 +158,7 @@ Partial Class CPocketSell
             index = 1
 
             For Each r As DataRow In Tabella.TabellaDati.Rows
+                If r.RowState = DataRowState.Deleted Then Continue For
                 If r("ind") <> index Then
                     r("ind") = index
                     r("NN") = True
@@ -202,7 +203,7 @@ Partial Class CPocketSell
                 Dim RigheTagliate As List(Of DataRow)
                 RigheTagliate = New List(Of DataRow)
                 For Each riga As DataRow In Tabella.TabellaDati.Rows
-                    If tagliafine = True Then
+                    If tagliafine = True AndAlso riga.RowState <> DataRowState.Deleted Then
                         Dim n As DataRow
                         n = Tabella.TabellaDati.NewRow
 
@@ -235,6 +236,7 @@ Partial Class CPocketSell
             index = 1
 
             For Each r As DataRow In Tabella.TabellaDati.Rows
+                If r.RowState = DataRowState.Deleted Then Continue For
                 If r("ind") <> index Then
                     r("ind") = index
                     r("NN") = True
