@@ -368,7 +368,7 @@ Partial Friend Class CPocketSell
                 Case CDati.TipoCampo.NumeroVirgola
                     Dim Mask As String = "n2"
                     If Maschera <> "" Then Mask = Maschera
-                    Dim Val As Single = Valore
+                    Dim Val As Decimal = Valore
                     ' A zero number gives empty text, while a missing number gives "0" or the
                     ' masked zero.
                     If Val = 0 Then
