@@ -107,6 +107,24 @@ Public Class ParametriTest
         Assert.Equal("Verdi Srl", S.Tabella("SELECT nome FROM anagrafe WHERE codice='A1'").Rows(0)("nome"))
     End Sub
 
+    ' 3.5: in the read-trigger list a trigger copied and pasted on the first row goes in after it, and the triggers
+    ' that followed that row stay.
+    <Fact>
+    Public Sub TriggerIncollatoTieneLeRigheSeguenti()
+        Sistema()
+        Dim F As New FTrigger With {.NomeTabellaPadre = "clienti"}
+        F.Trigger = {"a", "b", "c"}.Select(Function(K) CObj(New Dictionary(Of String, Object) From {{"key", "[codice]"}, {"sql", "SELECT " & K}, {"ABBI", New List(Of Object)}, {"cond", New List(Of Object)}})).ToList
+        F.Show()
+        Dim V = F.CTabella1.VistaGriglia
+        For Each P In {({2, "COPIARIGHETABELLA2"}), ({0, "INCOLLARIGHETABELLA2"})}
+            V.ClearSelection() : V.FocusedRowHandle = P(0) : V.SelectRow(P(0))
+            MMain.NT.ClickDestroTabellaGenerica(F.CTabella1, V.GetDataRow(P(0)), Nothing)
+            MMain.FM.BottoniMenuPop.First(Function(B) TypeOf B.Tag Is Object() AndAlso CStr(B.Tag(1)) = P(1)).PerformClick()
+        Next
+        Assert.Equal({"SELECT a", "SELECT c", "SELECT b", "SELECT c"}, F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("stringasql"))))
+        F.Close()
+    End Sub
+
     Private Function Opzioni() As COpzioni
         Dim O As New COpzioni
         Assert.True(O.CaricaOpzioni(E), E.MessaggioErrore)
