@@ -134,6 +134,27 @@ Public Class CampiSpecialiTest
         R.FORMD.Close()
     End Sub
 
+    ' 4.25: an image field limited to a width only (MAXW) shows a tall picture shrunk to that width, keeping its
+    ' proportions.
+    <Fact>
+    Public Sub ImmagineAltaRidottaAllaLarghezzaMassima()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = Tabella(S, "foto", CDati.TipoCampo.Immagine)
+        Assert.True(S.EseguiSQL("UPDATE so_fields SET param='{""MAXW"":100}' WHERE tablename='" & Tab & "' AND fieldname='foto'", E, "T1"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D = Scheda(Tab)
+        Dim Foto = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".png")
+        Using B As New Drawing.Bitmap(200, 400)
+            B.Save(Foto, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        RispondiFile(Foto)
+        Premi(D.ElencoCampi("foto").Controllo, 0)
+        Dim Immagine = CType(D.ElencoCampi("foto").Controllo, CImmagine).TextEdit1.Image
+        Assert.Equal({100, 200}, {Immagine.Width, Immagine.Height})
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        D.FORMD.Close()
+    End Sub
+
     <Fact>
     Public Sub FileCaricatoNellaRigaDellaScheda()
         Dim S = Ambiente.NuovoSistema()
