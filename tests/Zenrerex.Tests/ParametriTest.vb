@@ -175,6 +175,32 @@ Public Class ParametriTest
         Assert.DoesNotContain("<<", CStr(Testi(1)))
     End Sub
 
+    ' A list row sends the template: a date left empty (NULL in the database) gives no text, and the other fields
+    ' still fill the body.
+    <Fact>
+    Public Sub TemplateMailConDataVuotaDallaRigaDellElenco()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "nascita", .TipoCampo = CDati.TipoCampo.Data, .NomeTabella = "clienti", .EtichettaCampo = "nascita", .EtichettaCampo2 = "nascita", .Larghezza = 1, .Visualizzabile = 1, .Editabile = 1}, S, E, True, False, False), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,ind,eli,nome) VALUES ('c1',1,0,'Rossi Spa')", E, "T", False), E.MessaggioErrore)
+        Dim ED As New CEditorMail
+        Assert.True(ED.CaricaMail(E), E.MessaggioErrore)
+        Dim R = MMain.DB.AggiungiRigaVuota(S, CType(ED.CTabella1.Griglia.DataSource, DataTable), E)
+        R("mailname") = "Benvenuto" : R("tablename") = "clienti" : R("NN") = True : R("mailwindows") = "{}" : R("mailmobile") = "{}" : R("ind") = 1
+        Dim F As New FEditorMail With {.CEditor = ED, .Riga = R}
+        F.Show()
+        For Each C In {"nascita", "nome"}
+            Assert.True(F.InserisciCampo(MMain.DB.CreaCCampo(S, "clienti", C), E), E.MessaggioErrore)
+        Next
+        F.SimpleButton2.PerformClick()
+        F.Close()
+        Dim M = S.Tabella("SELECT * FROM so_mails WHERE eli=0").Rows.Cast(Of DataRow).Single()
+        Dim Riga = S.Tabella("SELECT * FROM clienti WHERE gguid='c1'").Rows(0)
+        Assert.True(IsDBNull(Riga("nascita")))
+        Dim Testi = MMain.NT.GeneraTemplateMail(Riga, {M("mailname"), M("gguid"), M("mailwindows")}, E)
+        Assert.Contains("Rossi Spa", CStr(Testi(1)))
+    End Sub
+
     ' The run button of the console (index 0), pressed as the mouse presses it.
     Private Shared Sub Esegui(C As CSQL)
         GetType(DevExpress.XtraEditors.ButtonEdit).GetMethod("PremiBottone", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(C.ButtonEdit1, {C.ButtonEdit1.Properties.Buttons(0)})
