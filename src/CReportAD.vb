@@ -112,6 +112,10 @@ Class CReportAD
                 If _Settaggi.Item("CVAL" & i.ToString).ToString <> "" Then
                     ListaValori.Add(MMain.NT.NPAR(_Settaggi.Item("CVAL" & i.ToString).ToString))
                     gc = MMain.DB.AggiungiColonnaGriglia(MMain.NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(ListaValori(ListaValori.Count - 1)), True, Errore, True)
+                    If IsNothing(gc) Then
+                        MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
+                        Exit Property
+                    End If
                     ' The "so_" prefix must match the alias built in Process ("sum(imp) AS
                     ' so_imp"), or the column will not bind to the summed value. Process also
                     ' finds the legend caption by this name.
@@ -119,10 +123,6 @@ Class CReportAD
                     gc.OptionsColumn.FixedWidth = True
                     gc.Width = 150
 
-                    If IsNothing(gc) Then
-                        MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
-                        Exit Property
-                    End If
                     gc.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum
                     gc.SummaryItem.FieldName = gc.FieldName
                     ' Two decimals by default. Currency and decimal fields with an "ND" parameter
