@@ -256,7 +256,7 @@ Class CReportAD
                 If _ReportBase.Valore("CCHECK") = 1 Then
                     flt &= " AND " & MMain.NT.NPAR(_Settaggi.Item("CCHECK").ToString) & "<>0 "
                 Else
-                    flt &= " AND " & MMain.NT.NPAR(_Settaggi.Item("CCHECK").ToString) & "=1 "
+                    flt &= " AND " & MMain.NT.NPAR(_Settaggi.Item("CCHECK").ToString) & "=0 "
                 End If
             End If
             'filtro applicazione
