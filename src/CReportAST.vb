@@ -96,6 +96,10 @@ Friend Class CReportAST
                             tesLabel = NT.TR("COUNT") & " "
                     End Select
                     CO = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(NT.NPAR(_Settaggi("CNUM" & T.ToString).ToString)), True, Errore, True)
+                    If IsNothing(CO) Then
+                        FM.VisualizzaErrore(Errore.MessaggioErrore)
+                        Exit Property
+                    End If
                     ' The column's FieldName must equal the alias built in Process, which is the
                     ' function, an underscore, then the NPAR field name. For example, with CGROUP1
                     ' "SUM" and a field f, both sides give "SUM_f". If either side changes, the
@@ -104,10 +108,6 @@ Friend Class CReportAST
                     CO.Caption = tesLabel & CO.Caption
                     CO.OptionsColumn.FixedWidth = True
                     CO.Width = 150
-                    If IsNothing(CO) Then
-                        FM.VisualizzaErrore(Errore.MessaggioErrore)
-                        Exit Property
-                    End If
                     ' The footer summary is bound to the aliased field name, and its type is left
                     ' as None here.
                     CO.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.None
