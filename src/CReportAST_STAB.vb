@@ -107,16 +107,16 @@ Friend Class CReportAST_STAB
                         Case "COUNT" : lab = NT.TR("COUNT") & " "
                     End Select
                     c = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(NT.NPAR(_Settaggi("CNUM" & i.ToString).ToString)), True, Errore, True)
+                    If IsNothing(c) Then
+                        FM.VisualizzaErrore(Errore.MessaggioErrore)
+                        Exit Property
+                    End If
                     ' Must match the alias built in Process, for example CGROUP1 "SUM" on field
                     ' qta gives SUM_qta, or the column stays empty.
                     c.FieldName = _Settaggi("CGROUP" & i.ToString).ToString & "_" & c.FieldName
                     c.Caption = lab & c.Caption
                     c.OptionsColumn.FixedWidth = True
                     c.Width = 150
-                    If IsNothing(c) Then
-                        FM.VisualizzaErrore(Errore.MessaggioErrore)
-                        Exit Property
-                    End If
                     ' The footer always sums the column, whatever grouping produced its values.
                     c.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum
                     c.SummaryItem.FieldName = c.FieldName
