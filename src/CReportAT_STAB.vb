@@ -113,6 +113,10 @@ Friend Class CReportAT_STAB
                     ' A numeric field that is not in the table gets no grid column.
                     If TabellaDB.Campi.ContainsKey(NT.NPAR(_Settaggi("CNUM" & CN.ToString).ToString)) Then
                         C = DB.AggiungiColonnaGriglia(NT.Sistema, _ReportBase.CTabella1.VistaGriglia, _ReportBase.CTabella1, TabellaDB.Campi(NT.NPAR(_Settaggi("CNUM" & CN.ToString).ToString)), True, Errore, True)
+                        If IsNothing(C) Then
+                            FM.VisualizzaErrore(Errore.MessaggioErrore)
+                            Exit Property
+                        End If
                         ' The "FUNCTION_field" name must equal the alias that Process builds for
                         ' the same slot, or the grid column finds no data. For example, CGROUP1
                         ' "SUM" on field "qty" gives "SUM_qty".
@@ -120,10 +124,6 @@ Friend Class CReportAT_STAB
                         C.Caption = TT & C.Caption
                         C.OptionsColumn.FixedWidth = True
                         C.Width = 150
-                        If IsNothing(C) Then
-                            FM.VisualizzaErrore(Errore.MessaggioErrore)
-                            Exit Property
-                        End If
                         ' The footer always shows a Sum of the column, even when the slot's
                         ' function is MIN, MAX, AVG or COUNT.
                         C.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum
