@@ -326,7 +326,7 @@ Class CReportAT
     Public Function Impostazioni(ByVal StringaImpostazioni As String, ByRef errore As CPocketSell.CErrore) As String Implements IReport.Impostazioni
         errore.Reset()
         Try
-            Dim FSel As New FSceltaSuVGriglia
+            Using FSel As New FSceltaSuVGriglia
             AddHandler FSel.ControllaValori, AddressOf ControllaValori
             FSel.Text = NT.TR("REPORTSETTING")
             FSel.AggiungiRiga(NT.TR("TABLE"), "TABELLA", FSceltaSuVGriglia.TipoRiga.ElencoTabelle, Nothing)
@@ -448,6 +448,7 @@ Class CReportAT
     })
 
             Return SInt
+            End Using
         Catch ex As Exception
             ' On failure the caller gets an empty string, with code E342 and the exception message
             ' in errore.
