@@ -348,7 +348,7 @@ Friend Class CReportAT_STAB
     Public Function Impostazioni(StringaImpostazioni As String, ByRef errore As CPocketSell.CErrore) As String Implements IReport.Impostazioni
         errore.Reset()
         Try
-            Dim F1 As New FSceltaSuVGriglia
+            Using F1 As New FSceltaSuVGriglia
             AddHandler F1.ControllaValori, AddressOf ControllaValori
 
             F1.Text = NT.TR("REPORTSETTING")
@@ -439,6 +439,7 @@ Friend Class CReportAT_STAB
                             })
             End If
 
+            End Using
         Catch ex As Exception
             errore.CodiceErrore = "E343"
             errore.MessaggioErrore = ex.Message
