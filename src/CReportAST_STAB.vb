@@ -350,7 +350,7 @@ Friend Class CReportAST_STAB
         errore.Reset()
         Try
             Dim RitornoJson As String
-            Dim F As FSceltaSuVGriglia = New FSceltaSuVGriglia
+            Using F As FSceltaSuVGriglia = New FSceltaSuVGriglia
             AddHandler F.ControllaValori, AddressOf Me.ControllaValori
             F.Text = NT.TR("REPORTSETTING")
             ' Field rows are linked to the table row they list fields from: the date field to the
@@ -497,6 +497,7 @@ Friend Class CReportAST_STAB
             End If
 
             Return RitornoJson
+            End Using
         Catch ex As Exception
             errore.CodiceErrore = "E341"
             errore.MessaggioErrore = ex.Message
