@@ -356,7 +356,7 @@ Class CReportAD
         Dim ris As String
         Try
 
-            Dim F As New FSceltaSuVGriglia
+            Using F As New FSceltaSuVGriglia
             AddHandler F.ControllaValori, AddressOf ControllaValori
             F.Text = MMain.NT.TR("REPORTSETTING")
             F.AggiungiRiga(MMain.NT.TR("TABLE"), "TABELLA", FSceltaSuVGriglia.TipoRiga.ElencoTabelle, Nothing)
@@ -427,6 +427,7 @@ Class CReportAD
 
             ris = Newtonsoft.Json.JsonConvert.SerializeObject(c)
 
+            End Using
         Catch ex As Exception
             errore.CodiceErrore = "E338"
             errore.MessaggioErrore = ex.Message
