@@ -330,7 +330,7 @@ Friend Class CReportAST
     Public Function Impostazioni(ByVal StringaImpostazioni As String, ByRef errore As CPocketSell.CErrore) As String Implements IReport.Impostazioni
         errore.Reset()
         Try
-            Dim F As New FSceltaSuVGriglia
+            Using F As New FSceltaSuVGriglia
             AddHandler F.ControllaValori, AddressOf ControllaValori
             F.Text = NT.TR("REPORTSETTING")
             F.AggiungiRiga(NT.TR("TABLEFATHER"), "TABELLA", FSceltaSuVGriglia.TipoRiga.ElencoTabelle, Nothing)
@@ -407,6 +407,7 @@ Friend Class CReportAST
                               {"CNUM5", F.Valore("CAMPONUMERO5")},
                               {"CGROUP5", F.Valore("CAMPOFUNZIONE5")}})
             Return StringaImpostazioni
+            End Using
         Catch ex As Exception
             errore.CodiceErrore = "E340"
             errore.MessaggioErrore = ex.Message
