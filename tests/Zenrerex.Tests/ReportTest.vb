@@ -96,6 +96,18 @@ Public Class ReportTest
         Assert.Equal(3, EseguiReport("Incassi").CTabella1.TabellaDati.Rows.Count)
     End Sub
 
+    ''' <summary>The confirm box left unchecked lists the unconfirmed rows.</summary>
+    <Fact>
+    Public Sub ReportSommaValoriNonConfermati()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "ordini", "data", CDati.TipoCampo.Data, "importo", CDati.TipoCampo.NumeroVirgola, "confermato", CDati.TipoCampo.Check)
+        NuovaRiga(S, "ordini", "data", #3/1/2026#, "importo", 10.5, "confermato", True)
+        NuovaRiga(S, "ordini", "data", #3/2/2026#, "importo", 4.5, "confermato", False)
+        DefinisciReport("Ordini", CDati.TipoReport.SommaValori, Corpo("TAB", "ordini", "CDATE", "data", "CVAL1", "importo", "CCHECK", "confermato"))
+        Dim T = EseguiReport("Ordini").CTabella1.TabellaDati
+        Assert.Equal({4.5}, Colonna(T, "so_importo").Select(Function(V) CDbl(V)))
+    End Sub
+
     <Fact>
     Public Sub ReportValoriTabella()
         Dim S = Ambiente.NuovoSistema()
