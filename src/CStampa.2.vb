@@ -158,7 +158,7 @@ Partial Friend Class CStampa
 
                     Dim gguidimmagine As String = Dettaglio.ElencoCampi(C)(False)
                     If gguidimmagine <> "" Then
-                        Dim kv As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(gguidimmagine)
+                        Dim kv As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Replace(gguidimmagine, "\", "\\"))
                         If Not IsNothing(kv) Then
                             Dim gg As String = kv.Item("gguidfile").ToString
                             Dim immagine As Byte() = MMain.DB.RecuperaFile(Sistema, Dettaglio.NomeTabella, gg)
