@@ -233,6 +233,16 @@ Public Class ParametriTest
         End Try
     End Sub
 
+    ' Other statements that change the database (here ALTER TABLE) are refused to the normal user too.
+    <Fact>
+    Public Sub ConsoleSQLRifiutaAlterPerUtenteNormale()
+        Dim S = Sistema()
+        Dim C As New CSQL
+        C.ButtonEdit1.Text = "ALTER TABLE anagrafe ADD nota TEXT(50)"
+        Esegui(C)
+        Assert.False(S.Tabella("SELECT * FROM anagrafe").Columns.Contains("nota"))
+    End Sub
+
     <Fact>
     Public Sub OpzioniAmministratoreNascosteAlNonAmministratore()
         Dim S = Sistema()
