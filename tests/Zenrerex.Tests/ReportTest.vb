@@ -266,6 +266,29 @@ Public Class ReportTest
         Assert.True(Img.Size.Width > 0)
     End Sub
 
+    ''' <summary>Column widths of a template's table (menu LARGHEZZACOLONNA): a width cleared in the grid keeps its column, OK applies the others.</summary>
+    <Fact>
+    Public Sub LarghezzaColonnaSvuotata()
+        Ambiente.NuovoSistema()
+        Dim Testo As New TXTextControl.TextControl
+        Testo.Tables.Add(1, 2, 10)
+        Dim T1 = Testo.Tables.GetItem(10)
+        Using FT As New FCelleStampa
+            FT.Tabella = T1
+            FT.Colonna = T1.Columns.GetItem
+            FT.Show()
+            Dim Righe = CType(FT.Griglia.DataSource, DataTable)
+            Righe.Rows(0)("C1") = DBNull.Value
+            Righe.Rows(0)("C2") = 50
+            FT.SimpleButton4.PerformClick()
+        End Using
+        Dim Larghezze As New List(Of Integer)
+        For Each C As TXTextControl.TableColumn In T1.Columns
+            Larghezze.Add(C.Width)
+        Next
+        Assert.Equal({1440, CInt(50 * 56.6925562674)}, Larghezze)
+    End Sub
+
     ''' <summary>A right click on a template's text, then the item of the given verb in the menu that opens.</summary>
     Private Sub VoceDelMenu(Testo As TXTextControl.TextControl, Verbo As String)
         Premi(Testo, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
