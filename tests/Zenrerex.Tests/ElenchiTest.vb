@@ -246,4 +246,25 @@ Public Class ElenchiTest
         Assert.True(MMain.DB.SalvaTabella(MMain.NT.Sistema, A.CTabella1, "", "", "", 0, False, E), E.MessaggioErrore)
         Assert.Equal(4, Righe("SELECT DISTINCT gguid FROM clienti").Rows.Count)
     End Sub
+
+    ' Job 5.2: a row whose deletion the table's pre-delete script refuses stays in the table once saved.
+    <Fact>
+    Public Sub EliminazioneRifiutataDalloScriptResta()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)
+        Dim S As CSistema = MMain.NT.Sistema, E As New CPocketSell.CErrore
+        ' A VB script of type 22 as the script editor makes it from its template, answering False.
+        Dim c = S.CN.CreateCommand()
+        c.CommandText = "INSERT INTO so_scripts (gguid,eli,ind,tablename,scriptname,scripttype,scriptenable,scriptbody) VALUES (?,0,0,?,?,?,1,?)"
+        For Each Valore In {Guid.NewGuid.ToString, "clienti", "no", CInt(CPocketSell.TipoScript.PreEliminazioneRigaTabella), MMain.NT.CRIPTA(Global.Zenrerex.My.Resources.Script_Row.Replace("Return True", "GERROR.MessaggioErrore = ""no"" : Return False"), "")}
+            c.Parameters.AddWithValue("?", Valore)
+        Next
+        c.ExecuteNonQuery()
+        Assert.True(S.CaricaElencoScript(True, E), E.MessaggioErrore)
+        Dim V = A.CTabella1.VistaGriglia
+        V.ClearSelection() : V.SelectRow(Enumerable.Range(0, V.RowCount).First(Function(i) V.GetDataRow(i)("nome") = "Bianchi"))
+        Verbo(A, "ELIMINARIGHEDETTAGLIO")
+        Assert.Equal(3, A.CTabella1.TabellaDati.Rows.Count)
+        Assert.True(MMain.DB.SalvaTabella(S, A.CTabella1, "", "", "", 0, False, E), E.MessaggioErrore)
+        Assert.Equal(0, Righe("SELECT * FROM clienti WHERE eli<>0").Rows.Count)
+    End Sub
 End Class
