@@ -193,4 +193,20 @@ Public Class ImpostazioniTest
         ' Issue 23: readable on the main window's black panel.
         Assert.NotEqual(MMain.FM.CNotifiche1.Elenco.ForeColor.ToArgb, MMain.FM.CNotifiche1.Elenco.BackColor.ToArgb)
     End Sub
+
+    ' Two values of a list moved down together with the Down button keep their order, in the list the field offers.
+    <Fact>
+    Public Sub DueValoriDellElencoSpostatiInGiu()
+        Dim S = Sistema()
+        Dim L As CEditorElenchi = Mostra(New CEditorElenchi With {.PrimoCaricamento = True})
+        Assert.True(L.CaricaElenchi(E), E.MessaggioErrore)
+        L.CTabella4.AggiungiRiga(True)("listname") = "colori"
+        For Each V In {"rosso", "verde", "blu"}
+            Dim R = L.CTabella5.AggiungiRiga(True) : R("valore") = V : R("colore") = -1
+        Next
+        L.CTabella5.VistaGriglia.ClearSelection() : L.CTabella5.VistaGriglia.SelectRow(0) : L.CTabella5.VistaGriglia.SelectRow(1)
+        SchemaTest.Premi(L.CTabella5, CTabella.TipoBottone.Giu)
+        Assert.True(L.Salva(E), E.MessaggioErrore)
+        Assert.Equal({"blu", "rosso", "verde"}, MMain.DB.RecuperaElenco(S.Tabella("SELECT gguid FROM so_lists").Rows(0)(0), S, E).Select(Function(O) O("v").ToString))
+    End Sub
 End Class
