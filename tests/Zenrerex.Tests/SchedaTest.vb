@@ -154,4 +154,28 @@ Public Class SchedaTest
             Threading.Thread.CurrentThread.CurrentCulture = Prima
         End Try
     End Sub
+
+    ''' <summary>An amount in the millions split by an allocator keeps its cents in every share.</summary>
+    <Fact>
+    Public Sub RipartitoreTieneICentesimi()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        For Each C In {({"fatture", "data", CDati.TipoCampo.Data}), ({"fatture", "importo", CDati.TipoCampo.Valuta}), ({"fatture", "pagato", CDati.TipoCampo.Check}), ({"fatture", "piano", CDati.TipoCampo.RipartitoreValore}),
+                       ({"rate", "scadenza", CDati.TipoCampo.Data}), ({"rate", "quota", CDati.TipoCampo.Valuta}), ({"rate", "pagata", CDati.TipoCampo.Check})}
+            If Not S.ListaTabelle.Contains(C(0)) Then Assert.True(MMain.DB.CreaTabella(C(0), S, E), E.MessaggioErrore)
+            Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeTabella = C(0), .NomeCampo = C(1), .EtichettaCampo = C(1), .TipoCampo = C(2), .VisualizzaColonna = True}, S, E, False), E.MessaggioErrore)
+        Next
+        Assert.True(S.EseguiSQL("INSERT INTO so_allocators (gguid,eli,ind,allocatorname,allocatorvalue) VALUES ('piano3070',0,1,'30-70','[{""P"":30,""G"":0,""F"":0},{""P"":70,""G"":30,""F"":0}]')", E, "T1", False), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Dim D As New CDettaglioMobile With {.TabellaDB = MMain.DB.CreaCTabellaDB(S, "fatture")}
+        D.ElencoCampi("data")(False) = New Date(2026, 3, 1)
+        D.ElencoCampi("importo")(False) = 1234567.89
+        D.ElencoCampi("pagato")(False) = False
+        D.ElencoCampi("piano")(False) = "30-70"
+        ' As the full card joins the split of its table's SPLIT parameter (CDettaglio.vb:502-508).
+        Dim LL As New CLRipartitore With {.Struttura = Newtonsoft.Json.Linq.JObject.Parse("{""DES"":""Rate"",""DAT"":{""A"":1,""TAA"":""rate"",""CDP"":""[data]"",""CVP"":""[importo]"",""PAP"":""[pagato]"",""CRIP"":""[piano]"",""CDA"":""[scadenza]"",""CVA"":""[quota]"",""PAA"":""[pagata]"",""RIB"":0,""ABBI"":[]}}")}
+        LL.Dettaglio = D
+        Assert.True(LL.ValoreCambiato(D.ElencoCampi("importo"), E), E.MessaggioErrore)
+        Assert.Equal({370370.367, 864197.523}, LL.CTabella1.TabellaDati.Rows.Cast(Of DataRow).Select(Function(R) Math.Round(CDbl(R("quota")), 3)))
+    End Sub
 End Class
