@@ -110,9 +110,12 @@ Public Class CZenrerex
             FRecord.ShowDialog()
 
             If FRecord.ChiusoConX Then
+                FRecord.Dispose()
                 Return Nothing
             Else
-                Return FRecord.CTabella1.VistaGriglia.GetDataRow(FRecord.CTabella1.VistaGriglia.FocusedRowHandle)
+                Dim riga As DataRow = FRecord.CTabella1.VistaGriglia.GetDataRow(FRecord.CTabella1.VistaGriglia.FocusedRowHandle)
+                FRecord.Dispose()
+                Return riga
             End If
         End Function
 
