@@ -154,4 +154,19 @@ Public Class PacchettoTest
         Assert.True(Importatore.Importa(E), E.MessaggioErrore)
         Assert.Equal({"Bianchi", "Rossi", "Verdi"}, S.Tabella("SELECT nome FROM clienti ORDER BY nome").Rows.Cast(Of DataRow).Select(Function(R) CStr(R("nome"))).ToArray)
     End Sub
+
+    ' A data package (import_data) keyed by "nome": the row already there is updated, not added again.
+    <Fact>
+    Public Sub PacchettoDatiAggiornaLaRigaConLaStessaChiave()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        Dim File As String = NuovoFile(MMain.EstensionePacchetto)
+        Using Z As New ZipFile
+            Z.AddEntry("estrazione.txt", "{""import_data"":1,""seed"":""" & S.Seme & """,""tablename"":""clienti"",""keys_list"":[""nome""],""values_list"":[{""nome"":""Rossi""},{""nome"":""Verdi""}]}")
+            Z.Save(File)
+        End Using
+        Assert.True(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, S, File, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal({"Rossi", "Verdi"}, S.Tabella("SELECT nome FROM clienti ORDER BY nome").Rows.Cast(Of DataRow).Select(Function(R) CStr(R("nome"))).ToArray)
+    End Sub
+
 End Class
