@@ -169,4 +169,21 @@ Public Class PacchettoTest
         Assert.Equal({"Rossi", "Verdi"}, S.Tabella("SELECT nome FROM clienti ORDER BY nome").Rows.Cast(Of DataRow).Select(Function(R) CStr(R("nome"))).ToArray)
     End Sub
 
+    ' A column mapped to the special field [arc] in the import dialog's list is imported into arc.
+    <Fact>
+    Public Sub CsvImportatoNelCampoSpecialeArc()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        If MMain.FM Is Nothing Then MMain.FM = New FMain
+        Dim File As String = NuovoFile("csv")
+        IO.File.WriteAllLines(File, {"Bianchi;1", "Verdi;0"})
+        Dim Importatore As New CImportatoreDati
+        Rispondi(File)
+        Importatore.LanciaImportaTabella("clienti", "Importa")
+        CType(Importatore.VGridControl2.DataSource, DataTable).Rows(0)("nomecampo") = "nome [nome]"
+        CType(Importatore.VGridControl2.DataSource, DataTable).Rows(1)("nomecampo") = "[arc]"
+        Rispondi()
+        Assert.True(Importatore.Importa(E), E.MessaggioErrore)
+        Assert.Equal(1, CInt(S.Tabella("SELECT arc FROM clienti WHERE nome='Bianchi'").Rows(0)("arc")))
+    End Sub
 End Class
