@@ -469,4 +469,14 @@ Public Class SincroCloudTest
             Assert.Equal(12345678901234.0, D.Rows(0)("codice"))
         End Using
     End Sub
+
+    ''' <summary>A cloud database renamed (database editor) to a label with "&amp;" keeps the whole label on the server.</summary>
+    <Fact>
+    Public Sub DbCloudRinominatoConEtichettaConEcommerciale()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim S As CSistema = SC.CreaDataBasePocketSell(Account.TokenAccount, "Negozio", E)
+        Assert.True(S IsNot Nothing, E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.True(SC.RinominaSistema(Account, S, "Rossi & Figli", E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal("Rossi & Figli", Newtonsoft.Json.Linq.JObject.Parse(File.ReadAllText(Path.Combine(Dati, "state.json")))("dbs")(S.NomeSistema)("label").ToString)
+    End Sub
 End Class
