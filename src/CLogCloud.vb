@@ -1687,7 +1687,7 @@ Friend Class CLogCloud
                                 If _Dettaglio.TabelleAggiuntive(nometabella).ElencoCampi.ContainsKey(chiave) Then
                                     ' Both sides are trimmed here, so differences in surrounding
                                     ' spaces are not counted.
-                                    If Trim(rowa(chiave)) <> Trim(rowv(chiave).ToString) Then
+                                    If Trim(rowa(chiave)) <> Trim(Convert.ToString(rowv(chiave))) Then
                                         c = NT.TRD(_Dettaglio.TabelleAggiuntive(nometabella).ElencoCampi(chiave).EtichettaCampo)
                                         dif &= "," & chiave
                                         nuovo = True
@@ -1773,7 +1773,7 @@ Friend Class CLogCloud
                         If rigaTabella("xnuovax") = 1 Then
                             For Each c In chiavi
                                 If TabellaHistory.Columns.Contains(c) Then
-                                    rigaTabella(c) = rowv(c).ToString
+                                    rigaTabella(c) = Convert.ToString(rowv(c))
                                 End If
                             Next
                         Else
@@ -1784,15 +1784,15 @@ Friend Class CLogCloud
                                         ' For rows that exist locally, only cells that differ from
                                         ' the local row are filled. Equal cells stay empty, so the
                                         ' differences stand out.
-                                        If Trim(rowa(c)) <> rowv(c).ToString Then
-                                            rigaTabella(c) = rowv(c).ToString
+                                        If Trim(rowa(c)) <> Convert.ToString(rowv(c)) Then
+                                            rigaTabella(c) = Convert.ToString(rowv(c))
                                         End If
                                     End If
                                 Next
                             Else
                                 For Each c In chiavi
                                     If TabellaHistory.Columns.Contains(c) Then
-                                        rigaTabella(c) = rowv(c).ToString
+                                        rigaTabella(c) = Convert.ToString(rowv(c))
                                     End If
                                 Next
                             End If
