@@ -174,7 +174,7 @@ Partial Class CSincro
             newStream.Close()
 
             Dim oResponse As HttpWebResponse = oRequest.GetResponse()
-            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.Default)
+            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.UTF8)
 
             Dim richiesta = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
             sr.Close()
@@ -260,7 +260,7 @@ Partial Class CSincro
             newStream.Close()
 
             Dim oResponse As HttpWebResponse = oRequest.GetResponse()
-            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.Default)
+            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.UTF8)
 
             Dim richiesta = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
             sr.Close()
@@ -371,7 +371,7 @@ Partial Class CSincro
             newStream.Close()
 
             Dim oResponse As HttpWebResponse = oRequest.GetResponse()
-            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.Default)
+            Dim sr As StreamReader = New StreamReader(oResponse.GetResponseStream(), Encoding.UTF8)
 
             Dim richiesta = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
             sr.Close()
