@@ -468,7 +468,7 @@ Partial Class CSincro
             Dim uriString As String = "https://app.cloud-service.example/_master/?action=mynios_package_list&token=" & Settaggi.TokenAccount & "&system=" & LCase(SiglaProgramma) & "&user_mail=" & System.Uri.EscapeDataString(Settaggi.NomeAccount)
             Dim request As HttpWebRequest = NT.CreaConnessioneHTTP(uriString)
             Dim response As HttpWebResponse = request.GetResponse()
-            Dim responseStream As StreamReader = New StreamReader(response.GetResponseStream, System.Text.Encoding.Default)
+            Dim responseStream As StreamReader = New StreamReader(response.GetResponseStream, System.Text.Encoding.UTF8)
             Risultato = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(responseStream.ReadToEnd)
             responseStream.Close()
             response.Close()
