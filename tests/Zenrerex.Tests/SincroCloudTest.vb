@@ -139,6 +139,40 @@ Public Class SincroCloudTest
         End Using
     End Sub
 
+    ''' <summary>The card's Log Cloud tab, its detail table chosen, after the table's only row was deleted on this computer:
+    ''' the row's synced version is listed, to be restored.</summary>
+    <Fact>
+    Public Sub LogCloudDiUnaRigaEliminataDellaTabellaCollegata()
+        Dim Account As CPocketSell.CSettaggi = NuovoAccount()
+        Dim S As CSistema = ApriCloud(Account)
+        Assert.True(MMain.DB.CreaDataBaseBase(S, Account.NomeAccount, Account.PasswordAccount, True, E, True), E.MessaggioErrore) ' completed as the login completes it
+        Assert.True(MMain.DB.CreaTabella("righe", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "descr", .NomeTabella = "righe", .EtichettaCampo = "descr", .TipoCampo = CDati.TipoCampo.Testo}, S, E, False), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""righe""]}' WHERE tablename='clienti'", E, "T1"), E.MessaggioErrore)
+        MMain.DB.ElencoTabelleDB.Clear() ' as the table editor does once it has saved
+        NuovoCliente(S, "Rossi")
+        Dim G As String = S.Tabella("SELECT gguid FROM clienti").Rows(0)(0).ToString, R As String = Guid.NewGuid.ToString
+        Assert.True(S.EseguiSQL("INSERT INTO righe (gguid,tid,eli,arc,ut,uta,ind,gguidp,descr) VALUES ('" & R & "'," & MMain.NT.NTID & ",0,0,'','',1,'" & G & "','prima')", E, "T"), E.MessaggioErrore)
+        MMain.DB.SalvainSyncBOX(S, "righe", R, 0)
+        Threading.Thread.Sleep(1100)
+        Assert.True(SC.Sincronizza(Account, S, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        MMain.FM = New FMain
+        Assert.True(MMain.DB.EliminaDefinitivamente(S, "righe", R, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("clienti", G, E)
+        Assert.True(D IsNot Nothing, E.MessaggioErrore)
+        Using F As New Windows.Forms.Form, L As New CLogCloud
+            F.Controls.Add(L) : F.Show() : L.Inizializza()
+            L.Dettaglio = D
+            L.TextEdit1.SelectedIndex = L.TextEdit1.Properties.Items.IndexOf("righe")
+            ' Its search button (the Redo button, tag 1).
+            GetType(CLogCloud).GetMethod("TextEdit1_ButtonPressed", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(L,
+                {L.TextEdit1, New DevExpress.XtraEditors.Controls.ButtonPressedEventArgs(L.TextEdit1.Properties.Buttons(1))})
+            Assert.True(L.CTabella1.TabellaDati IsNot Nothing, MMain.FM.NavButton2.Caption)
+            Assert.Contains(L.CTabella1.TabellaDati.Rows.Cast(Of DataRow), Function(x) x("xvalorix").ToString.Contains(R) AndAlso x("xvalorix").ToString.Contains("prima"))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UnRecordViaggiaTraDueCopieDelCloud()
         Dim Account As CPocketSell.CSettaggi = NuovoAccount()
