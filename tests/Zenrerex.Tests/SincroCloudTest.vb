@@ -148,7 +148,7 @@ Public Class SincroCloudTest
         Assert.True(MMain.DB.CreaDataBaseBase(S, Account.NomeAccount, Account.PasswordAccount, True, E, True), E.MessaggioErrore) ' completed as the login completes it
         Assert.True(MMain.DB.CreaTabella("righe", S, E), E.MessaggioErrore)
         Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo With {.NomeCampo = "descr", .NomeTabella = "righe", .EtichettaCampo = "descr", .TipoCampo = CDati.TipoCampo.Testo}, S, E, False), E.MessaggioErrore)
-        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""righe""]}' WHERE tablename='clienti'", E, "T1"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET tid=" & MMain.NT.NTID & ",param='{""additionals_tables"":[""righe""]}' WHERE tablename='clienti'", E, "T1"), E.MessaggioErrore) ' a new tid, as the table editor gives it
         MMain.DB.ElencoTabelleDB.Clear() ' as the table editor does once it has saved
         NuovoCliente(S, "Rossi")
         Dim G As String = S.Tabella("SELECT gguid FROM clienti").Rows(0)(0).ToString, R As String = Guid.NewGuid.ToString
