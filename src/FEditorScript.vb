@@ -178,7 +178,7 @@ Friend Class FEditorScript
             Case "ESPORTARTF"
                 Dim ris As DialogResult
 
-                Dim Salva As New SaveFileDialog With {
+                Using Salva As New SaveFileDialog With {
                  .Filter = MMain.NT.TR("FILETYPERTF"),
                  .Title = MMain.NT.TR("NAMEFILEEXPORT"),
                  .CheckPathExists = True,
@@ -192,13 +192,14 @@ Friend Class FEditorScript
                     Exit Sub
                 End If
 
-                RC.SaveToFile(Salva.FileName, System.Text.Encoding.UTF8)
+                System.IO.File.WriteAllText(Salva.FileName, RC.Rtf)
+                End Using
 
             Case "ESPORTATXT"
 
                 Dim ris As DialogResult
 
-                Dim Salva As New SaveFileDialog() With {
+                Using Salva As New SaveFileDialog() With {
                     .Filter = MMain.NT.TR("FILETYPETXT"),
                     .Title = MMain.NT.TR("NAMEFILEEXPORT"),
                     .CheckPathExists = True,
@@ -212,6 +213,7 @@ Friend Class FEditorScript
                 End If
 
                 RC.SaveToFile(Salva.FileName, System.Text.Encoding.UTF8)
+                End Using
 
             Case "STAMPA"
                 Dim printing As New DevExpress.XtraPrinting.PrintableComponentLink(New DevExpress.XtraPrinting.PrintingSystem)
@@ -226,6 +228,9 @@ Friend Class FEditorScript
 
 
                 printing.CreateDocument(True)
+                printing.ShowPreviewDialog()
+                printing.PrintingSystem.Dispose()
+                printing.Dispose()
 
 
         End Select
