@@ -69,6 +69,7 @@ Friend Class FEditorScriptLUA
                 Dim sc As CLUA.CScriptLUA = LUA.GeneraScript(_Riga("gguid"), _Riga("scriptbody"), _Riga("scripttype"), Errore)
                 If IsNothing(sc) Then
                     FM.VisualizzaErrore(Errore.MessaggioErrore)
+                    sc = ScriptLocale
                 End If
                 CaricaOggetti(sc)
             Else
@@ -90,6 +91,7 @@ Friend Class FEditorScriptLUA
         ' returns to "ready" and the default colour.
         Timer1.Stop()
         Timer1.Interval = 5000
+        Timer1.SynchronizingObject = Me
         AddHandler Timer1.Elapsed, AddressOf Timer1_Tick
 
         ' Script output is routed to this form's memo. Activated repeats the assignment so the
@@ -210,7 +212,7 @@ Friend Class FEditorScriptLUA
             CEditor.CTabella1.VistaGriglia.CloseEditor()
             CEditor.CTabella1.VistaGriglia.PostEditor()
             Dim dd As New Dictionary(Of String, String)
-            If NavButton3.Caption = "Script [SU]" Then
+            If NavButton3.Caption = "Script [SU]" OrElse NavButton3.Caption = "Script D-ONE" Then
                 dd.Add("D-ONE", 1)
             Else
                 dd.Add("D-ONE", 0)
@@ -246,7 +248,7 @@ Friend Class FEditorScriptLUA
     End Sub
 
     Private Sub NavButton3_ElementClick(sender As Object, e As NavElementEventArgs) Handles NavButton3.ElementClick
-        If NavButton3.Caption = "NO Script D-ONE" Then
+        If NavButton3.Caption = "NO Script D-ONE" OrElse NavButton3.Caption = "NO Script [SU]" Then
             NavButton3.Caption = "Script D-ONE"
         Else
             NavButton3.Caption = "NO Script D-ONE"
@@ -453,17 +455,25 @@ Friend Class FEditorScriptLUA
                 ' characters.
                 r_s.ContentLength = byteArray_s.Length
                 Dim dataStream_s As IO.Stream = r_s.GetRequestStream()
-                dataStream_s.Write(byteArray_s, 0, byteArray_s.Length)
-                dataStream_s.Close()
+                Try
+                    dataStream_s.Write(byteArray_s, 0, byteArray_s.Length)
+                Finally
+                    dataStream_s.Close()
+                End Try
                 Dim response_s As Net.HttpWebResponse = r_s.GetResponse
-                Dim sr_s As New IO.StreamReader(response_s.GetResponseStream, System.Text.Encoding.Default)
-
-                Dim f_s As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr_s.ReadToEnd)
-
-                sr_s.Close()
-                response_s.Close()
-                sr_s.Dispose()
-                response_s.Dispose()
+                Dim f_s As Dictionary(Of String, Object) = Nothing
+                Try
+                    Dim sr_s As New IO.StreamReader(response_s.GetResponseStream, System.Text.Encoding.Default)
+                    Try
+                        f_s = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr_s.ReadToEnd)
+                    Finally
+                        sr_s.Close()
+                        sr_s.Dispose()
+                    End Try
+                Finally
+                    response_s.Close()
+                    response_s.Dispose()
+                End Try
                 response_s = Nothing
                 r_s = Nothing
 
@@ -568,7 +578,7 @@ Friend Class FEditorScriptLUA
                 End If
             ElseIf Verbo = "APRI" Then
                 Dim ofd As New OpenFileDialog
-                ofd.Filter = "Script LUA (*.nios4lua)|*.nios4lua"
+                ofd.Filter = "Script LUA (*.nios4lua;*.lua)|*.nios4lua;*.lua"
                 ofd.Title = "Open LUA Script"
                 ofd.CheckPathExists = True
                 ofd.FileName = NT.RimpiazzaCaratteriVietati(Label1.Text) & ".nios4lua"
