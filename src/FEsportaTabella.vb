@@ -217,7 +217,7 @@ Friend Class FEsportaTabella
             ' Documents also offer their rows table, named as the table plus SuffissoRighe, as a
             ' top-level linked table, but only when it exists.
             If _tabelladb.TipoTabella = CDati.TipoModulo.Documento Then
-                If DB.EsisteTabella(_nometabella & NT.SuffissoRighe, NT.Sistema) Then
+                If DB.EsisteTabella(_nometabella & NT.SuffissoRighe, NT.Sistema) AndAlso Not etabella.ContainsKey(_nometabella & NT.SuffissoRighe) Then
                     etabella.Add(_nometabella & NT.SuffissoRighe, "")
                 End If
             End If
@@ -648,7 +648,7 @@ Friend Class FEsportaTabella
             'recupero delle altre tabelle
             'CONTROLLO LE SOTTOTABELLE
             For Each dr2 As Data.DataRow In dt.Rows
-                If dr2("tcampo") = CDati.TipoCampo.Elenco Or dr2("tcampo") = CDati.TipoCampo.ElencoCheck Or (dr2("tcampo") = CDati.TipoCampo.ElencoStati And dr2("seleziona") = 1) Then
+                If (dr2("tcampo") = CDati.TipoCampo.Elenco Or dr2("tcampo") = CDati.TipoCampo.ElencoCheck Or dr2("tcampo") = CDati.TipoCampo.ElencoStati) And dr2("seleziona") = 1 Then
                     Dim otabella As Dictionary(Of String, Object) = EstraiCampo(dr2("gguid"), Errore)
                     If Not IsNothing(otabella) Then
                         finale("fields").add(otabella)
@@ -679,11 +679,11 @@ Friend Class FEsportaTabella
                     Dim alt As Boolean = False
                     Dim mob As Boolean = False
                     Dim stam As Boolean = False
-                    ' The flags come from which child row kinds exist under this header: 1 sets
+                    ' The flags come from which ticked child row kinds exist under this header: 1 sets
                     ' alt, 2 sets stam, 3 sets mob. They are passed to EstraiTabella in the order
                     ' mob, stam, alt.
                     For Each drx As Data.DataRow In dt2.Rows
-                        If drx("gguidp") = dr2("gguid") Then
+                        If drx("gguidp") = dr2("gguid") And drx("seleziona") = 1 Then
                             If drx("tipo") = 1 Then
                                 alt = True
                             End If
@@ -829,7 +829,7 @@ Friend Class FEsportaTabella
                         Next
                     End If
 
-                    Dim dls2 As List(Of Object) = sb.Estrai_RigheXSynBOX(NT.Sistema, "SELECT * FROM so_scriptslua WHERE tablename='" & Replace(_nometabella, "'", "''") & "'", "so_scripts", Errore, Nothing, Nothing)
+                    Dim dls2 As List(Of Object) = sb.Estrai_RigheXSynBOX(NT.Sistema, "SELECT * FROM so_scriptslua WHERE tablename='" & Replace(_nometabella, "'", "''") & "'", "so_scriptslua", Errore, Nothing, Nothing)
                     If IsNothing(dls2) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Return
@@ -872,6 +872,7 @@ Friend Class FEsportaTabella
                         Dim dls As List(Of Object) = sb.Estrai_RigheXSynBOX(NT.Sistema, "SELECT * FROM " & s, s, Errore, Nothing, Nothing)
                         If IsNothing(dls) Then
                             FM.VisualizzaErrore(Errore.MessaggioErrore)
+                            Return
                         End If
                         For Each ro As Object In dls
                             finale("sync_box").Add(ro)
