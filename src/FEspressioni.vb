@@ -78,7 +78,7 @@ Friend Class FEspressioni
             End With
             CTabella1.VistaGriglia.EndDataUpdate()
         Catch ex As Exception
-            MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
+            MMain.FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
