@@ -80,8 +80,9 @@ Friend Class FFirma
     Try
       Me.myUserColor = Color.Black
       Me.myAlpha = 255
-      Dim p As New Pen(Color.FromArgb(Me.myAlpha, Me.myUserColor), Me.myPenWidth)
-      e.Graphics.DrawPath(p, Me.mousePath)
+      Using p As New Pen(Color.FromArgb(Me.myAlpha, Me.myUserColor), Me.myPenWidth)
+        e.Graphics.DrawPath(p, Me.mousePath)
+      End Using
     Catch
     End Try
   End Sub
