@@ -198,15 +198,17 @@ Public Class FGuidaAI
             response = request.GetResponse()
 
 
-            ' The reply is decoded with the system default code page, while the request body was
-            ' sent as UTF-8.
-            Dim reader As New System.IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.Default)
+            ' The reply is decoded as UTF-8, the same encoding the request body was sent in.
+            Dim reader As New System.IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
 
-            Dim dict = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Dim dict As Dictionary(Of String, Object)
+            Try
+                dict = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Finally
+                reader.Close()
 
-            reader.Close()
-
-            response.Close()
+                response.Close()
+            End Try
             ' The values are Objects compared late-bound. A reply without "result",
             ' "error_message" or "response" throws KeyNotFoundException, and the general Catch
             ' shows it in the status bar.
@@ -220,6 +222,7 @@ Public Class FGuidaAI
 
         Catch myerror As WebException
             If Not IsNothing(myerror.Response) Then
+                myerror.Response.Close()
                 VisualizzaErrore(myerror.Message)
             Else
                 VisualizzaErrore(myerror.Message)
@@ -450,13 +453,16 @@ Public Class FGuidaAI
             response = request.GetResponse()
 
 
-            Dim reader As New System.IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.Default)
+            Dim reader As New System.IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
 
-            Dim dict = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Dim dict As Dictionary(Of String, Object)
+            Try
+                dict = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd())
+            Finally
+                reader.Close()
 
-            reader.Close()
-
-            response.Close()
+                response.Close()
+            End Try
 
             If dict("result") = "KO" Then
                 VisualizzaErrore(dict("error_message"))
@@ -465,6 +471,7 @@ Public Class FGuidaAI
             End If
         Catch myerror As WebException
             If Not IsNothing(myerror.Response) Then
+                myerror.Response.Close()
                 VisualizzaErrore(myerror.Message)
             Else
                 VisualizzaErrore(myerror.Message)
