@@ -59,7 +59,10 @@ Partial Friend Class FHtml
         RN.Height = 100
         VH.Height = 300
         VH.ShowDialog()
-        If VH.ChiusoConX Then Exit Sub
+        If VH.ChiusoConX Then
+            VH.Dispose()
+            Exit Sub
+        End If
         Dim etichetta As String = VH.Valore("ETICHETTA")
         Dim link As String = VH.Valore("NOTA")
         ' Display closes the JSON object. With categories chosen, the bitwise displayable value is
@@ -68,6 +71,7 @@ Partial Friend Class FHtml
         If VH.Valore("PERMESSI") <> "" Then
             Display = ", &quot;displayable&quot;:" & DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, VH.Valore("PERMESSI")) & "}"
         End If
+        VH.Dispose()
         ' Checked only after the dialog closes. An empty label or link inserts nothing, with no
         ' message.
         If etichetta = "" Or link = "" Then Exit Sub
@@ -123,7 +127,10 @@ Partial Friend Class FHtml
         VH.AggiungiRiga(MMain.NT.TR("DISPLAYABLE"), "PERMESSI", FSceltaSuVGriglia.TipoRiga.CategorieUtenti)
         VH.Height = 300
         VH.ShowDialog()
-        If VH.ChiusoConX Then Exit Sub
+        If VH.ChiusoConX Then
+            VH.Dispose()
+            Exit Sub
+        End If
         Dim etichetta As String = VH.Valore("ETICHETTA")
         Dim tabella As String = VH.Valore("TABELLA")
         Dim gguid As String = VH.Valore("GGUID")
@@ -131,6 +138,7 @@ Partial Friend Class FHtml
         If VH.Valore("PERMESSI") <> "" Then
             Display = ", &quot;displayable&quot;:" & DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, VH.Valore("PERMESSI")) & "}"
         End If
+        VH.Dispose()
         ' All three values are required. Any empty one discards the dialog's input silently.
         If etichetta = "" Or tabella = "" Or gguid = "" Then Exit Sub
         Dim documento = TextEdit1.Document
@@ -216,25 +224,32 @@ Partial Friend Class FHtml
         End If
         fv.Height = 300
         fv.ShowDialog()
-        If fv.ChiusoConX Then Exit Sub
+        If fv.ChiusoConX Then
+            fv.Dispose()
+            fv = Nothing
+            Exit Sub
+        End If
         Dim etichetta As String = fv.Valore("ETICHETTA")
         Dim gguid As String = fv.Valore("GGUID")
         Dim parametri As String = fv.Valore("PARAM")
         If parametri <> "" Then
-            parametri = "{"
+            Dim sorgenteParametri As String = Trim(System.Net.WebUtility.HtmlDecode(Mid(parametri, InStr(parametri, "{"))))
+            parametri = ", &quot;setparams&quot;:{"
             Dim kk As String
-            Dim dictionaryPerJson = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(parametri)
+            Dim dictionaryPerJson = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sorgenteParametri)
 
             For Each kk In dictionaryPerJson.Keys
                 parametri &= "&quot;" & kk & "&quot;:&quot;" & CStr(dictionaryPerJson(kk)) & "&quot;,"
             Next
             parametri = Mid(parametri, 1, Len(parametri) - 1)
-            parametri = "}"
+            parametri &= "}"
         End If
         Dim Display As String = parametri & "}"
         If fv.Valore("PERMESSI") <> "" Then
-            Display = (", &quot;displayable&quot;:" & DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, fv.Valore("PERMESSI"))) & "}"
+            Display = (parametri & ", &quot;displayable&quot;:" & DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, fv.Valore("PERMESSI"))) & "}"
         End If
+        fv.Dispose()
+        fv = Nothing
         If etichetta = "" Or gguid = "" Then Exit Sub
         Dim documento = TextEdit1.Document
         Dim ps = documento.Range.Start
@@ -272,10 +287,10 @@ Partial Friend Class FHtml
         If fv.Valore("PARAM") <> "" Then
 
             ' PARAM normally has the form written below, e.g. ",
-            ' &quot;param&quot;:{&quot;a&quot;:&quot;1&quot;}". Dropping the first character and
-            ' keeping text from the first "{" leaves the object part, which is then decoded to
+            ' &quot;param&quot;:{&quot;a&quot;:&quot;1&quot;}". Keeping text from the first "{"
+            ' leaves the object part, which is then decoded to
             ' {"a":"1"}.
-            Dim parametri = Mid(fv.Valore("PARAM"), 2)
+            Dim parametri As String = fv.Valore("PARAM")
             parametri = Trim(System.Net.WebUtility.HtmlDecode(Replace(Mid(parametri, InStr(parametri, "{")), "&amp;quot;", "&quot;")))
             Dim Road As JObject = Nothing
             ' If PARAM cannot be parsed, the editor opens with an empty key/value table instead of
@@ -305,7 +320,7 @@ Partial Friend Class FHtml
             If r.RowState <> DataRowState.Deleted And r.RowState <> DataRowState.Detached Then
                 ' Rows with an empty key are dropped. For a repeated key the first row wins. The
                 ' default Dictionary comparer is case-sensitive, so "Key" and "key" are both kept.
-                If Not parametris.ContainsKey(r("key")) And r("key") <> "" Then
+                If Not IsDBNull(r("key")) AndAlso r("key") <> "" AndAlso Not parametris.ContainsKey(r("key")) Then
                     parametris.Add(r("key"), r("value"))
                 End If
             End If
@@ -386,7 +401,7 @@ Partial Friend Class FHtml
         RX.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.HideTextEditor
         AddHandler RX.Click, AddressOf PremoImpostaMenu
         riga.Properties.RowEdit = RX
-        fv.AggiungiRiga(MMain.NT.TR("DISPLAYABLE"), " PERMESSI", FSceltaSuVGriglia.TipoRiga.CategorieUtenti)
+        fv.AggiungiRiga(MMain.NT.TR("DISPLAYABLE"), "PERMESSI", FSceltaSuVGriglia.TipoRiga.CategorieUtenti)
         Dim riga1 As EditorRow = fv.AggiungiRiga(MMain.NT.TR("VALUES"), "VALORI", FSceltaSuVGriglia.TipoRiga.Note)
         riga1.Height = 100
 
@@ -416,9 +431,9 @@ Partial Friend Class FHtml
         Dim etichetta As String = fv.Valore("ETICHETTA")
         Dim Risultati As String = fv.Valore("VALORI")
 
-        If etichetta = "" Or Risultati = "" Then Exit Sub
         fv.Dispose()
         fv = Nothing
+        If etichetta = "" Or Risultati = "" Then Exit Sub
         Dim documento = TextEdit1.Document
         Dim ps = documento.Range.Start
         Dim h1 As Hyperlink = documento.Hyperlinks.Create(documento.InsertText(documento.CaretPosition, etichetta))
