@@ -58,7 +58,7 @@ Partial Class FHtml
         ' "{...}"/> here and then {...}. This only works when the code ends exactly in "/>, the
         ' shape InserisciLinkCampoImmagine writes.
         Dim String1 As String = Mid(Trim(TestoInput), 12)
-        String1 = Mid(String1, 2, Len(String1) - 4)
+        String1 = Mid(String1, 2, Math.Max(Len(String1) - 4, 0))
         String1 = Replace(String1, "&amp;quot;", "&quot;")
         Dim jsonString As String = Trim(WebUtility.HtmlDecode(String1))
         Dim jsonObject As JObject = Nothing
@@ -112,7 +112,14 @@ Partial Class FHtml
           Else
             ' The "type" value picks the editor. It matches the number each builder writes; a
             ' section link, for example, is written with type 6.
-            If CInt(jsonObject("type")) = 1 Then
+            Dim TipoLink As Integer = 0
+            Try
+              TipoLink = CInt(jsonObject("type"))
+            Catch ex As Exception
+            End Try
+            If TipoLink = 0 Then
+              FM.VisualizzaErrore("Link incorrect")
+            ElseIf CInt(jsonObject("type")) = 1 Then
               InserisciLinkNota(jsonObject)
             ElseIf CInt(jsonObject("type")) = 2 Then
               InseriscilinkMenu(jsonObject)
@@ -184,17 +191,22 @@ Partial Class FHtml
         ' text.
         Dim Hyp As Hyperlink = Doc.Hyperlinks.Create(Doc.InsertText(Doc.CaretPosition, EtichettaCampo))
 
-        ' The description is HTML-encoded so quotes or ampersands in the label cannot break the
-        ' &quot;-delimited JSON.
-        Dim EtichettaCampoGrezzo As String = WebUtility.HtmlEncode(EtichettaCampo)
+        ' The description is JSON-escaped and then HTML-encoded so quotes or ampersands in the label
+        ' cannot break the &quot;-delimited JSON.
+        Dim EtichettaCampoGrezzo As String = TestoJson(EtichettaCampo)
 
-        Hyp.NavigateUri = "nios://{&quot;type&quot;:6,&quot;section&quot;:&quot;" & NomeSezione & "&quot;," &
+        Hyp.NavigateUri = "nios://{&quot;type&quot;:6,&quot;section&quot;:&quot;" & TestoJson(NomeSezione) & "&quot;," &
                           "&quot;description&quot;:&quot;" & EtichettaCampoGrezzo & "&quot;" & Permessi
 
       End If
 
     End If
   End Sub
+
+  Private Function TestoJson(Testo As String) As String
+    Dim Quotato As String = Newtonsoft.Json.JsonConvert.ToString(Testo)
+    Return WebUtility.HtmlEncode(Mid(Quotato, 2, Len(Quotato) - 2))
+  End Function
 
   Private Sub BarButtonItem10_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem10.ItemClick
     InserisciLinkCampo()
