@@ -286,11 +286,11 @@ Partial Class FHtml
                 ' hyperlink.
                 Dim sr As DocumentRange = Doc.InsertText(Doc.CaretPosition, Etichetta)
                 Dim l As Hyperlink = Doc.Hyperlinks.Create(sr)
-                Dim notal As String = System.Net.WebUtility.HtmlEncode(Nota)
+                Dim notal As String = System.Net.WebUtility.HtmlEncode(Newtonsoft.Json.JsonConvert.ToString(Nota))
                 ' The link target is JSON written with &quot; entities so it survives inside the
-                ' HTML href. The note is HTML-encoded first, so a note "a&b" becomes "a&amp;b".
+                ' HTML href. The note is written as a quoted JSON string and then HTML-encoded, so a note "a&b" becomes "a&amp;b".
                 ' The closing brace comes from cims.
-                l.NavigateUri = "nios://{&quot;type&quot;:1,&quot;note&quot;:&quot;" & notal & "&quot;,&quot;icon&quot;:0" & cims
+                l.NavigateUri = "nios://{&quot;type&quot;:1,&quot;note&quot;:" & notal & ",&quot;icon&quot;:0" & cims
             End If
         End If
     End Sub
