@@ -301,6 +301,7 @@ Friend Class FLoginServer
             FM("", "") = False
             Errore.CodiceErrore = "E315B"
             Errore.MessaggioErrore = ex.Message
+            FM.VisualizzaErrore(Errore.MessaggioErrore)
         End Try
     End Sub
 
@@ -456,10 +457,14 @@ Friend Class FLoginServer
             NwStrm.Close()
 
             Dim resp As HttpWebResponse = request.GetResponse()
-            Dim sr As New StreamReader(resp.GetResponseStream, System.Text.Encoding.Default)
-            Dim risposta As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
-            sr.Close()
-            resp.Close()
+            Dim sr As New StreamReader(resp.GetResponseStream, System.Text.Encoding.UTF8)
+            Dim risposta As Dictionary(Of String, Object) = Nothing
+            Try
+                risposta = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
+            Finally
+                sr.Close()
+                resp.Close()
+            End Try
             sr.Dispose()
             resp.Dispose()
             resp = Nothing
