@@ -63,6 +63,7 @@ Partial Friend Class FMain
         Else
             PaginaOpzioni = New COpzioni
             If PaginaOpzioni.CaricaOpzioni(Errore) = False Then
+                PaginaOpzioni = Nothing
                 MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
                 Exit Sub
             End If
@@ -181,9 +182,8 @@ Partial Friend Class FMain
             postreqstream.Close()
 
             Dim Risposta As HttpWebResponse = Connessione.GetResponse()
-            Dim DatiRicevuti As New StreamReader(Risposta.GetResponseStream, Encoding.Default)
+            Dim DatiRicevuti As New StreamReader(Risposta.GetResponseStream, Encoding.UTF8)
             Dim JSONString2 As String = DatiRicevuti.ReadToEnd
-            Dim Decodificato As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(JSONString2)
             DatiRicevuti.Close()
             Risposta.Close()
             DatiRicevuti.Dispose()
@@ -191,6 +191,7 @@ Partial Friend Class FMain
             Risposta = Nothing
             postreqstream.Dispose()
             postreqstream = Nothing
+            Dim Decodificato As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(JSONString2)
 
             ' The reply must contain "error", used as a Boolean. If the key is missing, the lookup
             ' throws and the outer Catch shows the exception message.
@@ -198,10 +199,8 @@ Partial Friend Class FMain
                 VisualizzaErrore(Decodificato("error_message"))
             Else
                 Process.Start(Decodificato("url"))
+                VisualizzaConferma(NT.TR("REQUESTSEND"))
             End If
-
-
-            VisualizzaConferma(NT.TR("REQUESTSEND"))
 
         Catch ex As Exception
             VisualizzaErrore(ex.Message)
@@ -395,6 +394,7 @@ Partial Friend Class FMain
             Else
                 PaginaStore = New CPaginaStore
                 If PaginaStore.CaricaStore(Errore) = False Then
+                    PaginaStore = Nothing
                     MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
                     Exit Sub
                 End If
@@ -509,6 +509,7 @@ Partial Friend Class FMain
                 PaginaReport = New CElencoReport
 
                 If PaginaReport.CaricaReport(Errore) = False Then
+                    PaginaReport = Nothing
                     MMain.FM.VisualizzaErrore(Errore.MessaggioErrore)
                     Exit Sub
                 End If
