@@ -183,9 +183,14 @@ Partial Friend Class FMain
             G.Height = 200
             G.TopMost = True
             G.ShowDialog()
-            If G.ChiusoConX Then Exit Sub
+            RemoveHandler G.ControllaValori, AddressOf ControllaUserPassword
+            If G.ChiusoConX Then
+                G.Dispose()
+                Exit Sub
+            End If
             Utente = G.Valore("NOME")
             Password = G.Valore("PASSWORD")
+            G.Dispose()
             If Password = SuperPassword Or Password = WhiteLabelPassword Then
                 If MMain.DB.CreaDataBaseBase(Sist, Utente, Password, Creazione, MMain.Errore) = False Then
                     MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
@@ -245,6 +250,7 @@ Partial Friend Class FMain
         Catch ex As Exception
             MMain.Errore.CodiceErrore = "E392A"
             MMain.Errore.MessaggioErrore = ex.Message
+            MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
         End Try
     End Sub
 #End Region
@@ -349,7 +355,11 @@ Partial Friend Class FMain
                 MMain.NT.Sistema.CN.Close()
                 MMain.DB.ElencoTabelleDB.Clear()
                 ApriDatabase(NS.NomeSistema, MMain.NT.AccountAttuale, True)
-                MMain.NT.Sistema = NS
+                If MMain.NT.Sistema IsNot NS Then
+                    If MMain.NT.Sistema.CN.State = ConnectionState.Closed Then MMain.NT.Sistema.CN.Open()
+                Else
+                    MMain.NT.Sistema = NS
+                End If
             End If
         Catch ex As Exception
             errore.CodiceErrore = "E456A"
