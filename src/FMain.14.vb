@@ -42,11 +42,12 @@ Partial Friend Class FMain
         ' HttpWebRequest the application makes.
         Net.ServicePointManager.Expect100Continue = False
 
-        ' A single Try covers the whole loop, so the first failed post silently skips every report
-        ' after it.
+        ' Each report has its own Try, so a failed post is skipped silently and the loop moves on
+        ' to the next report.
         Try
 
             For Each ErroreDaInviare As Dictionary(Of String, String) In NT.ElencoMessaggiErrori
+                Try
 
                 Dim myHttpWebRequest As Net.HttpWebRequest
 
@@ -54,11 +55,11 @@ Partial Friend Class FMain
                 ' With account id 0 the user_mail parameter is left out entirely.
                 If NT.AccountMCP(NT.AccountAttuale).IdAccount = 0 Then
 
-                    myHttpWebRequest = NT.CreaConnessioneHTTP("https://app.errorlog.example/_master/?action=stat_error&system=" & LCase(SiglaProgramma) & "&ida=" & ErroreDaInviare("ida") & "&lang=" & ErroreDaInviare("lingua") & "&error_code=" & ErroreDaInviare("codice") & "&seed=" & ErroreDaInviare("seme"))
+                    myHttpWebRequest = NT.CreaConnessioneHTTP("https://app.errorlog.example/_master/?action=stat_error&system=" & Uri.EscapeDataString(LCase(SiglaProgramma)) & "&ida=" & Uri.EscapeDataString(If(ErroreDaInviare("ida"), "")) & "&lang=" & Uri.EscapeDataString(If(ErroreDaInviare("lingua"), "")) & "&error_code=" & Uri.EscapeDataString(If(ErroreDaInviare("codice"), "")) & "&seed=" & Uri.EscapeDataString(If(ErroreDaInviare("seme"), "")))
 
                 Else
 
-                    myHttpWebRequest = NT.CreaConnessioneHTTP("https://app.errorlog.example/_master/?action=stat_error&system=" & LCase(SiglaProgramma) & "&ida=" & ErroreDaInviare("ida") & "&user_mail=" & ErroreDaInviare("user") & "&lang=" & ErroreDaInviare("lingua") & "&error_code=" & ErroreDaInviare("codice") & "&seed=" & ErroreDaInviare("seme"))
+                    myHttpWebRequest = NT.CreaConnessioneHTTP("https://app.errorlog.example/_master/?action=stat_error&system=" & Uri.EscapeDataString(LCase(SiglaProgramma)) & "&ida=" & Uri.EscapeDataString(If(ErroreDaInviare("ida"), "")) & "&user_mail=" & Uri.EscapeDataString(If(ErroreDaInviare("user"), "")) & "&lang=" & Uri.EscapeDataString(If(ErroreDaInviare("lingua"), "")) & "&error_code=" & Uri.EscapeDataString(If(ErroreDaInviare("codice"), "")) & "&seed=" & Uri.EscapeDataString(If(ErroreDaInviare("seme"), "")))
 
                 End If
 
@@ -82,8 +83,11 @@ Partial Friend Class FMain
                 ' ContentType, Method and ContentLength must all be set before the request stream
                 ' is opened. Setting them after the write has started throws.
                 newStream = myHttpWebRequest.GetRequestStream()
-                newStream.Write(buf, 0, buf.Length)
-                newStream.Close()
+                Try
+                    newStream.Write(buf, 0, buf.Length)
+                Finally
+                    newStream.Close()
+                End Try
                 Dim myHttpWebResponse As Net.HttpWebResponse
                 myHttpWebResponse = myHttpWebRequest.GetResponse
                 ' The reply body is never read. Only the status matters, because GetResponse
@@ -95,6 +99,9 @@ Partial Friend Class FMain
                 myHttpWebResponse.Dispose()
                 myHttpWebResponse = Nothing
                 myHttpWebRequest = Nothing
+
+                Catch exInvio As Exception
+                End Try
 
             Next
 
