@@ -12,10 +12,11 @@ Partial Friend Class FMain
 
    Public Function GeneraMenu(ChiudiTutto As Boolean, ByRef errore As CPocketSell.CErrore) As Boolean
       errore.Reset()
+      Dim AggiornamentoAperto As Boolean = False
       Try
          If AccordionControl1.InvokeRequired Then
             Dim Call_Back As New CallBackGeneraMenu(AddressOf GeneraMenu)
-            MMain.FM.Invoke(Call_Back, New Object() {ChiudiTutto, errore})
+            Return CBool(MMain.FM.Invoke(Call_Back, New Object() {ChiudiTutto, errore}))
          Else
             CercoMessaggio = True
             NavButton4.Visible = MMain.NT.Sistema.VersionePRO Or MMain.NT.SuperU
@@ -27,6 +28,7 @@ Partial Friend Class FMain
 
             TileNavPane4.Buttons.Clear()
             AccordionControl1.BeginUpdate()
+            AggiornamentoAperto = True
             AccordionControl1.Elements.Clear()
             ' Clearing Controls also removes content containers such as the cloud panel from a
             ' previous build.
@@ -45,6 +47,7 @@ Partial Friend Class FMain
                         NP.Controls.Clear()
                      End If
                      ContenitoreTAB.TabPages.Remove(NP)
+                     NP.Dispose()
                      Ricompila = True
                      Exit For
                   Else
@@ -55,6 +58,7 @@ Partial Friend Class FMain
                         NP.Controls(0).Dispose()
                         NP.Controls.Clear()
                         ContenitoreTAB.TabPages.Remove(NP)
+                        NP.Dispose()
                         Ricompila = True
                         Exit For
                      Else
@@ -253,6 +257,7 @@ Partial Friend Class FMain
                         DettagliModulo.TabellaDB = MMain.DB.CreaCTabellaDB(MMain.NT.Sistema, DettagliModulo.NomeTabella)
                         If IsNothing(DettagliModulo.TabellaDB) Then
                            errore.MessaggioErrore = MMain.NT.TR("PROBLEMREADDATATABLE") & " " & DettagliModulo.NomeTabella
+                           AccordionControl1.EndUpdate()
                            Return False
                         End If
                         ' A module whose table is not viewable stays in Moduli but is flagged
@@ -682,6 +687,7 @@ Partial Friend Class FMain
                End If
             Next
             AccordionControl1.EndUpdate()
+            AggiornamentoAperto = False
 
             ' A surviving options page takes priority. Otherwise the first entry is selected and
             ' opened directly, with no event arguments.
@@ -717,6 +723,7 @@ Partial Friend Class FMain
          End If
          NavButton19.Visible = False
       Catch ex As Exception
+         If AggiornamentoAperto Then AccordionControl1.EndUpdate()
          ' Any exception ends the build with code E100 and the exception message.
          errore.CodiceErrore = "E100"
          errore.MessaggioErrore = ex.Message
