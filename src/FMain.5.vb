@@ -53,6 +53,7 @@ Partial Friend Class FMain
                                 Dim img As Image = Image.FromStream(New MemoryStream(filedati))
                                 If Not DB.InserisciFile(NT.Sistema, "info", logo("gguidfile").ToString, logo("nomefile").ToString, img, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID(), Errore) Then
                                     FM.VisualizzaErrore(Errore.MessaggioErrore)
+                                    Cursor = Cursors.Default
                                     Exit Sub
                                 End If
                             End If
@@ -79,11 +80,12 @@ Partial Friend Class FMain
     End Sub
 
     Public Function ImmagineLogo(array As Byte()) As Image
-        Dim img As Image = Image.FromStream(New MemoryStream(array))
-        ' The second size is 28 times width over height, rounded. For example, a 300x150 logo
-        ' gives 56, keeping the proportions at a height of 28.
-        Dim NewImg As Image = NT.ScalaImmagine(array, 28, CInt(28 * img.Width / img.Height), False)
-        Return NewImg
+        Using ms As New MemoryStream(array), img As Image = Image.FromStream(ms)
+            ' The second size is 28 times width over height, rounded. For example, a 300x150 logo
+            ' gives 56, keeping the proportions at a height of 28.
+            Dim NewImg As Image = NT.ScalaImmagine(array, 28, CInt(28 * img.Width / img.Height), False)
+            Return NewImg
+        End Using
     End Function
     ''' <summary>
     ''' Procedura per il salvataggio delle pagine con pulsante salva incorporato
@@ -193,6 +195,7 @@ Partial Friend Class FMain
     End Sub
     Public Sub SelezioneVoceMenu(Voce As CVoceMenu)
         Errore.Reset()
+        Dim AggiornamentoAperto As Boolean = False
         Try
             Cursor = Cursors.WaitCursor
             'Controllo modifiche e salvo gestito dalle singole pagine
@@ -206,6 +209,7 @@ Partial Friend Class FMain
 
             'Disabilito la lista finchè non ho visualizzato la pagina
             AccordionControl1.BeginUpdate()
+            AggiornamentoAperto = True
             For Each v As CVoceMenu In VociMenu
                 If v.Equals(Voce) Then
                     ' The accordion selection is moved only for items with an archive number
@@ -340,11 +344,17 @@ Partial Friend Class FMain
                     End If
                 End If
             Next
+            AggiornamentoAperto = False
             AccordionControl1.EndUpdate()
             Cursor = Cursors.Default
         Catch ex As Exception
             Errore.CodiceErrore = "E101B"
             Errore.MessaggioErrore = ex.Message
+            If AggiornamentoAperto Then
+                AccordionControl1.EndUpdate()
+            End If
+            Cursor = Cursors.Default
+            FM.VisualizzaErrore(Errore.MessaggioErrore)
         End Try
     End Sub
 
@@ -542,10 +552,10 @@ Partial Friend Class FMain
         errore.Reset()
         Try
             Dim Dettaglio As CDettaglio = CaricaDettaglioSchema(NomeTabella, GGUID, GGUIDSchema, errore)
-            Dettaglio.IconaBianca = TrovaIconaBianca(NomeTabella)
             If IsNothing(Dettaglio) Then
                 Return Nothing
             Else
+                Dettaglio.IconaBianca = TrovaIconaBianca(NomeTabella)
                 Return Dettaglio
             End If
         Catch ex As Exception
