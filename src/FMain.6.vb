@@ -66,10 +66,10 @@ Partial Class FMain
         errore.Reset()
         Try
             Dim Dettaglio As CDettaglioMobile = CaricaDettaglioMobile(NomeTabella, GGUID, errore)
-            Dettaglio.IconaBianca = TrovaIconaBianca(NomeTabella)
             If (IsNothing(Dettaglio)) Then
                 Return Nothing
             End If
+            Dettaglio.IconaBianca = TrovaIconaBianca(NomeTabella)
             Return Dettaglio
         Catch ex As Exception
             errore.CodiceErrore = "E264"
@@ -328,10 +328,10 @@ Partial Class FMain
 
     Private Sub AnimazioneIconaSinc()
         ' Reached from the System.Timers.Timer tricona, so it may run off the UI thread. It
-        ' re-enters through FM.Invoke only while GiraIcona is True, so a stopped animation makes
-        ' no cross-thread call.
+        ' re-enters through FM.Invoke while GiraIcona is True or tricona is still running, so a
+        ' stopped animation makes no cross-thread call.
         If FM.InvokeRequired Then
-            If GiraIcona = True Then
+            If GiraIcona = True Or (IsNothing(tricona) = False AndAlso tricona.Enabled) Then
                 Dim d As New CallBackIconaSinc(AddressOf AnimazioneIconaSinc)
                 FM.Invoke(d)
             End If
@@ -408,11 +408,15 @@ Partial Class FMain
         Try
             '   Non ho fatto la sincronizzazione con il cloud
             If NT.Sistema.Cloud = False Then
+                TRDSYNC = Nothing
                 Exit Sub
             End If
 
             '   Se sto giaà sincronizzando, esco
-            If NT.SINCRONIZZO = True Then Exit Sub
+            If NT.SINCRONIZZO = True Then
+                TRDSYNC = Nothing
+                Exit Sub
+            End If
 
             '   Da qui in poi forzo la sincronizzazione in primo piano
             GiraIcona = True
@@ -423,8 +427,8 @@ Partial Class FMain
             If NT.Sistema.IndiceScript.ContainsKey("**" & NomeProgramma & "-" & 36) Then
                 If CObj(NT.Sistema.IndiceScript("**" & NomeProgramma & "-" & 36)).Execute(FM, NT, DB, Errore) = False Then
                     Call FM.VisualizzaErrore(Errore.MessaggioErrore)
-                    Me.TableLayoutPanel2.Visible = True
-                    Me.PictureBox1.Visible = False
+                    Me.Invoke(New MethodInvoker(Sub() Me.TableLayoutPanel2.Visible = True))
+                    Me.Invoke(New MethodInvoker(Sub() Me.PictureBox1.Visible = False))
                 End If
             End If
 
@@ -433,8 +437,8 @@ Partial Class FMain
                 For Each c As CLUA.CScriptLUA In NT.Sistema.IndiceScriptLUA("**" & NomeProgramma & "-" & 36)
                     If LUA.Esegui(c, Errore, True) = False Then
                         Call FM.VisualizzaErrore(Errore.MessaggioErrore)
-                        Me.TableLayoutPanel2.Visible = True
-                        Me.PictureBox1.Visible = False
+                        Me.Invoke(New MethodInvoker(Sub() Me.TableLayoutPanel2.Visible = True))
+                        Me.Invoke(New MethodInvoker(Sub() Me.PictureBox1.Visible = False))
                     End If
                 Next c
             End If
@@ -479,11 +483,11 @@ Partial Class FMain
                         Dim pag As IPagina
                         pag = CType(P.Controls(0), IPagina)
                         If TypeOf (pag) Is CDashBoard Then
-                            CType(pag, CDashBoard).AggiornaDati(NomeTabella)
+                            Me.Invoke(New MethodInvoker(Sub() CType(pag, CDashBoard).AggiornaDati(NomeTabella)))
                             GoTo PROS1
                         End If
                         If TypeOf (pag) Is CWebView Then
-                            CType(pag, CWebView).Aggiorna(NomeTabella)
+                            Me.Invoke(New MethodInvoker(Sub() CType(pag, CWebView).Aggiorna(NomeTabella)))
                             GoTo PROS1
                         End If
 
@@ -493,7 +497,7 @@ Partial Class FMain
 
                         If pag.VoceMenu.Modulo.NomeTabella <> NomeTabella Then GoTo PROS1
                         If TypeOf pag Is CAnagrafica Then
-                            CType(pag, CAnagrafica).CaricaDati(CType(pag, CAnagrafica).VoceMenu.StringaSQL, Errore)
+                            Me.Invoke(New MethodInvoker(Sub() CType(pag, CAnagrafica).CaricaDati(CType(pag, CAnagrafica).VoceMenu.StringaSQL, Errore)))
                         End If
 
                     End If
@@ -510,8 +514,8 @@ PROS1:
             If NT.Sistema.IndiceScript.ContainsKey("**" & NomeProgramma & "-" & 37) Then
                 If CObj(NT.Sistema.IndiceScript("**" & NomeProgramma & "-" & 37)).Execute(FM, NT, DB, Errore) = False Then
                     Call FM.VisualizzaErrore(Errore.MessaggioErrore)
-                    Me.TableLayoutPanel2.Visible = True
-                    Me.PictureBox1.Visible = False
+                    Me.Invoke(New MethodInvoker(Sub() Me.TableLayoutPanel2.Visible = True))
+                    Me.Invoke(New MethodInvoker(Sub() Me.PictureBox1.Visible = False))
                 End If
             End If
 
@@ -520,8 +524,8 @@ PROS1:
                 For Each c As CLUA.CScriptLUA In NT.Sistema.IndiceScriptLUA("**" & NomeProgramma & "-" & 37)
                     If LUA.Esegui(c, Errore, True) = False Then
                         Call FM.VisualizzaErrore(Errore.MessaggioErrore)
-                        Me.TableLayoutPanel2.Visible = True
-                        Me.PictureBox1.Visible = False
+                        Me.Invoke(New MethodInvoker(Sub() Me.TableLayoutPanel2.Visible = True))
+                        Me.Invoke(New MethodInvoker(Sub() Me.PictureBox1.Visible = False))
                     End If
                 Next c
             End If
