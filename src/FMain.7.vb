@@ -62,7 +62,9 @@ Partial Friend Class FMain
             ' Catturo la form e la trasformo in Bitmap
             Dim myBitmap As New Bitmap(TableLayoutPanel2.Width, TableLayoutPanel2.Height)
             TableLayoutPanel2.DrawToBitmap(myBitmap, New Rectangle(0, 0, TableLayoutPanel2.Width, TableLayoutPanel2.Height))
+            Dim VecchiaImmagine As Image = PictureBox1.Image
             PictureBox1.Image = myBitmap
+            If VecchiaImmagine IsNot Nothing Then VecchiaImmagine.Dispose()
             PictureBox1.Visible = True
             TableLayoutPanel2.Visible = False
 
@@ -375,6 +377,10 @@ Partial Friend Class FMain
 
             errore.CodiceErrore = "E102"
             errore.MessaggioErrore = ex.Message
+
+            Me("", "") = False
+            TableLayoutPanel2.Visible = True
+            PictureBox1.Visible = False
         End Try
 
 
@@ -406,7 +412,7 @@ Partial Friend Class FMain
 
                 For Each p As DevExpress.XtraTab.XtraTabPage In ContenitoreTAB.TabPages
 
-                    If TypeOf p.Controls(0) Is IPagina Then
+                    If p.Controls.Count > 0 AndAlso TypeOf p.Controls(0) Is IPagina Then
                         Dim I As IPagina = p.Controls(0)
 
 
