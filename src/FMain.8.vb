@@ -109,37 +109,37 @@ Partial Class FMain
                             Dim pag1 As CAnagrafica = Pag
                             Dim nuovacolonna As GridColumn
                             If Elimina Then
-                                ' The method returns right after one removal, so enumeration never
-                                ' continues over the changed Columns collection. Tabs later in the
-                                ' loop are not visited.
+                                ' The loop exits right after one removal, so enumeration never
+                                ' continues over the changed Columns collection.
                                 For Each col As GridColumn In pag1.Tabella.VistaGriglia.Columns
                                     If TypeOf col.Tag Is CDati.CCampo Then
                                         If CType(col.Tag, CDati.CCampo).NomeCampo = NomeCampo Then
                                             pag1.Tabella.VistaGriglia.Columns.Remove(col)
-                                            Return True
+                                            Exit For
                                         End If
                                     End If
 
                                     If TypeOf col.Tag Is CDati.CCampoControllo Then
                                         If CType(col.Tag, CDati.CCampoControllo).NomeCampo = NomeCampo Then
                                             pag1.Tabella.VistaGriglia.Columns.Remove(col)
-                                            Return True
+                                            Exit For
                                         End If
                                     End If
                                 Next
                             Else
                                 Dim pres As Boolean = False
-                                ' An existing column returns True at once, ending the whole method
-                                ' for the remaining tabs.
+                                ' An existing column sets pres and ends the search for this tab.
                                 For Each col As GridColumn In pag1.Tabella.VistaGriglia.Columns
                                     If TypeOf col.Tag Is CDati.CCampo Then
                                         If CType(col.Tag, CDati.CCampo).NomeCampo = NomeCampo Then
-                                            Return True
+                                            pres = True
+                                            Exit For
                                         End If
                                     End If
                                     If TypeOf col.Tag Is CDati.CCampoControllo Then
                                         If CType(col.Tag, CDati.CCampoControllo).NomeCampo = NomeCampo Then
-                                            Return True
+                                            pres = True
+                                            Exit For
                                         End If
                                     End If
                                 Next
