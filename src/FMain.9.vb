@@ -287,9 +287,10 @@ Partial Friend Class FMain
                                             Dim f As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Dettaglio.ElencoCampi.Item(c).ValoreCampo())
                                             If Not IsNothing(f) Then
                                                 If Not IsNothing(Dettaglio.ElencoCampi.Item(c).Controllo) Then
-                                                    If Not IsNothing(DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CImmagine).TextEdit1.Image) Then
+                                                    Dim immagineControllo As System.Drawing.Image = If(TypeOf Dettaglio.ElencoCampi.Item(c).Controllo Is CRigaVerticale, DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CRigaVerticale).Immagine, DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CImmagine).TextEdit1.Image)
+                                                    If Not IsNothing(immagineControllo) Then
                                                         Using stream As New MemoryStream()
-                                                            Dim img As System.Drawing.Image = DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CImmagine).TextEdit1.Image
+                                                            Dim img As System.Drawing.Image = immagineControllo
                                                             img = NT.ScalaImmagine(img, NT.Sistema.DimensioneThumb, NT.Sistema.DimensioneThumb, False)
                                                             img.Save(stream, NT.TipoImmagine(img))
                                                             r("thumb_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = stream.ToArray()
@@ -311,9 +312,10 @@ Partial Friend Class FMain
                                             ' byte-array columns as DBNull.
                                             If Not IsNothing(f) Then
                                                 If Not IsNothing(Dettaglio.ElencoCampi.Item(c).Controllo) Then
-                                                    If Not IsNothing(DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CFirma).TextEdit1.Image) Then
+                                                    Dim immagineControllo As System.Drawing.Image = If(TypeOf Dettaglio.ElencoCampi.Item(c).Controllo Is CRigaVerticale, DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CRigaVerticale).Immagine, DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CFirma).TextEdit1.Image)
+                                                    If Not IsNothing(immagineControllo) Then
                                                         Using stream As New MemoryStream()
-                                                            Dim img As System.Drawing.Image = DirectCast(Dettaglio.ElencoCampi.Item(c).Controllo, CFirma).TextEdit1.Image
+                                                            Dim img As System.Drawing.Image = immagineControllo
                                                             img = NT.ScalaImmagine(img, NT.Sistema.DimensioneThumb, NT.Sistema.DimensioneThumb, False)
                                                             img.Save(stream, NT.TipoImmagine(img))
                                                             r("thumb_" + Dettaglio.ElencoCampi.Item(c).NomeCampo) = stream.ToArray()
