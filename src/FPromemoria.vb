@@ -274,7 +274,7 @@ Partial Friend Class FPromemoria
         Next
 
         For Each U As Object() In ListaUtenti
-            If U(0) = NT.Sistema.NomeUtente Then row5.Properties.Value = U(0)
+            If U(2) = NT.Sistema.NomeUtente Then row5.Properties.Value = U(0)
             RepositoryItemCheckedComboBoxEdit1.Items.Add(U(0))
         Next
 
@@ -606,9 +606,9 @@ Partial Friend Class FPromemoria
             VGridControl2.BeginDataUpdate()
             RigaFocus.Properties.Value = FEA.Testo.Text
             VGridControl2.EndDataUpdate()
-            FEA.Dispose()
-            FEA = Nothing
         End If
+        FEA.Dispose()
+        FEA = Nothing
     End Sub
 
     Private Sub SimpleButton2_Click(sender As Object, e As EventArgs) Handles SimpleButton2.Click
