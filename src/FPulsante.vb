@@ -166,6 +166,7 @@ Friend Class FPulsante
                     CTabella1.VistaGriglia.EndDataUpdate()
                 End If
             End If
+            form.Dispose()
 
         ElseIf azione = NT.TR("NEWCARD") Then
 
@@ -217,6 +218,7 @@ Friend Class FPulsante
                     CTabella1.VistaGriglia.EndDataUpdate()
                 End If
             End If
+            form.Dispose()
 
         ElseIf azione = NT.TR("EXPRESSION2") Then
             Dim Form As New FEditorAbbinamento
@@ -232,7 +234,7 @@ Friend Class FPulsante
             ' the match branch.
             If riga("valore") <> "" And InStr(CStr(riga("valore")), "=") > 0 Then
                 quale = riga("valore")
-                Dim vett = Split(quale, "=")
+                Dim vett = Split(quale, "=", 2)
                 Form.TextEdit1.Text = Trim(vett(0))
                 Form.Testo.Text = vett(1)
             End If
@@ -246,6 +248,7 @@ Friend Class FPulsante
                 riga("valore") = Form.TextEdit1.Text & " = " & Form.Testo.Text
                 CTabella1.VistaGriglia.EndDataUpdate()
             End If
+            Form.Dispose()
 
         ElseIf azione = NT.TR("MATCH2") Then
 
@@ -275,6 +278,7 @@ Friend Class FPulsante
                 CTabella1.VistaGriglia.EndDataUpdate()
 
             End If
+            Form.Dispose()
 
 
         ElseIf azione = NT.TR("SCRIPT") Then
@@ -320,13 +324,14 @@ Friend Class FPulsante
 
             form.CTabella1.TabellaDati = Tab
             form.ShowDialog()
-            If form.ChiusoConX = False Then
+            If form.ChiusoConX = False AndAlso Not IsNothing(form.RigaSelezionata) Then
                 CTabella1.VistaGriglia.BeginDataUpdate()
                 ' tvalore gets the script's GGUID while valore keeps its name for display.
                 riga("tvalore") = form.RigaSelezionata("gguid")
                 riga("valore") = form.RigaSelezionata("valore")
                 CTabella1.VistaGriglia.EndDataUpdate()
             End If
+            form.Dispose()
 
         ElseIf azione = NT.TR("LINK") Then
 
@@ -350,6 +355,7 @@ Friend Class FPulsante
                     riga("valore") = Form.Testo.Text
                     CTabella1.VistaGriglia.EndDataUpdate()
                 End If
+                Form.Dispose()
 
             Else
                 Dim rit = NT.CINPUT(NT.TR("LINK"), riga("tvalore"), False)
