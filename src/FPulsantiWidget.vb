@@ -40,6 +40,8 @@ Friend Class FPulsantiWidget
                         ' Such a row keeps empty text and type.
                         For Each m As JObject In JsonObject("menu")
                             Dim riga = TabellaDati.NewRow()
+                            riga("text") = ""
+                            riga("type") = ""
                             If CInt(m("type")) = 3 Then
                                 riga("text") = CStr(m("title"))
                                 riga("type") = "Link Web"
@@ -353,12 +355,12 @@ Friend Class FPulsantiWidget
         If Not IsNothing(GridColumn) Then
 
             GridColumn = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Colore, "forecolor", NT.TR("FORECOLORTEXTLABEL"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, Errore, False)
-            GridColumn.OptionsColumn.FixedWidth = True
             If Not IsNothing(GridColumn) Then
+                GridColumn.OptionsColumn.FixedWidth = True
 
                 GridColumn = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.Colore, "backcolor", NT.TR("BACKCOLORFIELD"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, Errore, False)
-                GridColumn.OptionsColumn.FixedWidth = True
                 If Not IsNothing(GridColumn) Then
+                    GridColumn.OptionsColumn.FixedWidth = True
 
                     GridColumn = DB.AggiungiColonnaGriglia(NT.Sistema, CTabella1.VistaGriglia, CTabella1, New CDati.CCampo(CDati.TipoCampo.ElencoTipiIconeMenu, "ticona", NT.TR("ICON"), 100, NT.ColoreTestoColonna, NT.ColoreSfondoColonna), True, Errore, False)
                     If Not IsNothing(GridColumn) Then
