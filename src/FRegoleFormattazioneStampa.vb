@@ -57,7 +57,7 @@ Friend Class FRegoleFormattazioneStampa
                         dr("regola") = NT.TR("CONTAIN")
                 End Select
                 dr("valore1") = CStr(JO("val1"))
-                dr("valore2") = CStr(JO("val1"))
+                dr("valore2") = CStr(JO("val2"))
                 ' This default stays in place when the style code is not 0, 1 or 2.
                 dr("stile") = NT.TR("FONTNORMAL")
                 Select Case JO("style").ToString
@@ -165,7 +165,7 @@ Friend Class FRegoleFormattazioneStampa
             ' the view.
             c2.VisibleIndex = CTabella1.VistaGriglia.Columns.Count
 
-            ' The item order follows rule codes 0 to 8. Only the label text is stored in the row,
+            ' The item order follows rule codes 0 to 9. Only the label text is stored in the row,
             ' never the index.
             Dim sos As New RepositoryItemComboBox
             ' Hiding the text editor limits input to the listed labels, so a typed value cannot
@@ -180,6 +180,7 @@ Friend Class FRegoleFormattazioneStampa
             sos.Items.Add(NT.TR("MAXEQUAL"))
             sos.Items.Add(NT.TR("BETWEEN"))
             sos.Items.Add(NT.TR("NOTBETWEEN"))
+            sos.Items.Add(NT.TR("CONTAIN"))
 
             ' The repository item is registered with the grid before it is used as this column's
             ' editor.
