@@ -310,6 +310,7 @@ Partial Friend Class FReportScript
         Timer1.Stop()
         ' The status bar returns to READY 5000 ms (5 s) after the last message is shown.
         Timer1.Interval = 5000
+        Timer1.SynchronizingObject = Me
         AddHandler Timer1.Elapsed, AddressOf Timer1_Tick
 
         CReportScript1.EditorReport = Me
