@@ -347,6 +347,7 @@ Partial Friend Class FReportScript
         BottoniInterni.Add(btn)
 
         AggiungiMenuPopMenu(NT.TR("SETTINGS"), My.Resources.Resources.technical_wrench32, BottoniInterni)
+        BottoniInterniPop.AddRange(BottoniInterni)
 
         If BottoniMenuPop.Count > 0 Then
             PM.AddItems(BottoniMenuPop.ToArray())
@@ -357,6 +358,8 @@ Partial Friend Class FReportScript
     End Sub
 
 
+    Private BottoniInterniPop As New List(Of DevExpress.XtraBars.BarItem)
+
     Public Sub ResettaPopMenu()
         ' Items are removed from BM as well as from the list, because BM keeps every item it
         ' created.
@@ -364,6 +367,10 @@ Partial Friend Class FReportScript
             BM.Items.Remove(b1)
         Next
         BottoniMenuPop.Clear()
+        For Each b2 As DevExpress.XtraBars.BarItem In BottoniInterniPop
+            BM.Items.Remove(b2)
+        Next
+        BottoniInterniPop.Clear()
     End Sub
 
 
