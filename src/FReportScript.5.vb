@@ -112,11 +112,16 @@ Partial Friend Class FReportScript
                 ' A non-success HTTP status throws WebException here. It lands in the Catch and
                 ' the confirmation below is not shown.
                 Dim respo As HttpWebResponse = WR.GetResponse
-                Dim sr As StreamReader = New StreamReader(respo.GetResponseStream(), System.Text.Encoding.Default)
-                ' A response that is not a JSON object throws, and that also goes to the Catch.
-                Dim TH As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
-                sr.Close()
-                respo.Close()
+                Dim sr As StreamReader = Nothing
+                Dim TH As Dictionary(Of String, Object)
+                Try
+                    sr = New StreamReader(respo.GetResponseStream(), System.Text.Encoding.Default)
+                    ' A response that is not a JSON object throws, and that also goes to the Catch.
+                    TH = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(sr.ReadToEnd())
+                Finally
+                    If sr IsNot Nothing Then sr.Close()
+                    respo.Close()
+                End Try
 
                 sr.Dispose()
                 respo.Dispose()
