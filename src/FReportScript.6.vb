@@ -30,7 +30,7 @@ Partial Class FReportScript
                 ' Blank or whitespace-only lines are skipped so they neither open nor close a
                 ' block.
                 If numspazi = Linea.Count Then Continue For
-                If UltimoSpazio < numspazi Then
+                If UltimaLinea IsNot Nothing AndAlso UltimoSpazio < numspazi Then
                     tb.Item(UltimaLinea).FoldingStartMarker = "m" & UltimoSpazio.ToString
                 ElseIf UltimoSpazio > numspazi Then
                     tb.Item(UltimaLinea).FoldingEndMarker = "m" & numspazi.ToString
