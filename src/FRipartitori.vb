@@ -133,7 +133,7 @@ Friend Class FRipartitori
         ' The stored text must parse as a JSON object. New rows get "{}" when added, and loaded
         ' rows get the DAT value.
         Dim O As JObject = JsonConvert.DeserializeObject(Of JObject)(R("imposta"))
-        Dim sv As New FSceltaSuVGriglia
+        Using sv As New FSceltaSuVGriglia
         sv.Text = MMain.NT.TR("PARAMVALUEDISTRIBUTOR")
         sv.AggiungiRiga(MMain.NT.TR("ACTIVE"), "ATTIVA", FSceltaSuVGriglia.TipoRiga.Check, Nothing)
         sv.AggiungiRigaCategoria(MMain.NT.TR("FIELDTOUSEDISTRIBUTOR"), "TT")
@@ -260,6 +260,7 @@ Friend Class FRipartitori
         O.Add("ABBI", JsonConvert.DeserializeObject(Of JArray)(sv("ABBINAMENTO")))
         O.Add("ABBIV", JsonConvert.DeserializeObject(Of JArray)(sv("ABBINAMENTOV")))
         R("imposta") = O.ToString
+        End Using
 
 
     End Sub
