@@ -28,6 +28,7 @@ Friend Class FSceltaCommenti
                 RigaDestinazione("NN") = True
                 For Each Obj As JObject In _Commento("ABBI")
                     Dim FromCampo As String = NT.NPAR(Obj("FROM").ToString)
+                    If Not Riga.Table.Columns.Contains(FromCampo) Then Continue For
                     Dim ToCampo As String = NT.NPAR(Obj("TO").ToString)
                     RigaDestinazione(ToCampo) = Riga(FromCampo)
                     ' Each TO field must be a column of the target grid, or Columns(ToCampo) is
