@@ -38,9 +38,14 @@ Friend Class FSpazio
           Exit Property ' Non proseguo
         End If
 
+        Dim Tabella As DataTable = DB.EstraiLimitiGratis(NT.Sistema, Errore)
+        If IsNothing(Tabella) Then
+          FM.VisualizzaErrore(Errore.MessaggioErrore)
+          Exit Property ' Non proseguo
+        End If
+
         ' The begin and end data updates pair up, and no early exit sits between them.
         CTabella1.VistaGriglia.BeginDataUpdate()
-        Dim Tabella As DataTable = DB.EstraiLimitiGratis(NT.Sistema, Errore)
         ' The free-plan table is used here only for its columns. Its rows are cleared and rebuilt
         ' from the cloud quotas.
         Tabella.Rows.Clear()
