@@ -356,6 +356,7 @@ Friend Class FSplash
 
             End If
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             VisualizzaErrore(ex.Message)
             Return False
         End Try
@@ -693,7 +694,12 @@ Friend Class FSplash
                     If TextEdit2.Properties.Items.Count > 0 Then
 
                         TextEdit2.SelectedIndex = 0
-                        TextEdit3.Text = MMain.NT.AccountMCP(TextEdit1.Text).Sistemi(0).UtenteDefault
+                        For Each s As CSistema In MMain.NT.AccountMCP(TextEdit1.Text).Sistemi
+                            If s.Eliminato = False And s.NomeSistema = CStr(dt.Rows(0)("matricola")) Then
+                                TextEdit3.Text = s.UtenteDefault
+                                Exit For
+                            End If
+                        Next
                         LookUpEdit1.EditValue = dt.Rows(0)("matricola")
                     End If
                 End If
@@ -750,6 +756,8 @@ Friend Class FSplash
             g.Dispose()
             Dim d As New Rectangle(46, 68, 300, 308)
             e.Graphics.DrawImage(bmptmp, d)
+            bmptmp.Dispose()
+            imAtt.Dispose()
 
             If alpha <= 0 Then
 
@@ -767,6 +775,7 @@ Friend Class FSplash
                 Label8.Visible = True
             End If
         End If
+        f.Dispose()
 
     End Sub
 
