@@ -299,10 +299,12 @@ Partial Friend Class FStart
             End If
             If vvalori.ContainsKey("file") Then
                 If Not MMain.NT.CaricaFileDaPacchetto(SAccount, S, vvalori("file"), errore) Then
+                    VisualizzaAttesa("", "") = False
                     Return False
                 End If
             End If
             If Not S.SalvaSettaggiSO(errore) Then
+                VisualizzaAttesa("", "") = False
                 Return False
             End If
             ' Dictionary.Add throws on a duplicate key, so any earlier entry for this account is
@@ -375,6 +377,7 @@ Partial Friend Class FStart
             VisualizzaAttesa("", "") = False
             MMain.Errore.CodiceErrore = "E315B"
             MMain.Errore.MessaggioErrore = ex.Message
+            VisualizzaErrore(MMain.Errore.MessaggioErrore)
         End Try
     End Sub
 
