@@ -216,6 +216,7 @@ Friend Class FStatoDocumento
                 r("controlli") = JsonConvert.SerializeObject(listacontrolli)
 
             End If
+            ff.Dispose()
 
         End If
 
@@ -277,6 +278,7 @@ Friend Class FStatoDocumento
                 r("movimentazioni") = JsonConvert.SerializeObject(listamov)
 
             End If
+            ff.Dispose()
 
         End If
 
@@ -326,7 +328,7 @@ Friend Class FStatoDocumento
                     If rr.RowState <> DataRowState.Deleted AndAlso Not r.Equals(rr) Then
                         ' The name comparison ignores case, so "Open" and "open" count as
                         ' duplicates. Deleted rows and the row itself are skipped.
-                        If LCase(r("nomestato")) = LCase(rr("nomestato")) Then
+                        If LCase(r("nomestato").ToString()) = LCase(rr("nomestato").ToString()) Then
                             MMain.FM.VisualizzaErrore(MMain.NT.TR("NODUOBLESTATENAME"))
                             ' On the first duplicate the form stays open and
                             ' StatiDocumentiCorretti stays False.
