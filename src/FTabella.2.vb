@@ -230,6 +230,7 @@ Partial Friend Class FTabella
         F.Text = NT.TR("EXTRACTIONSFORTABLE") & " " & Riga("tablename")
         F.RigaTabella = Riga
         Dim NN As DataTable
+        Dim aggiunta As JValue = Nothing
         ' Only for type number 4 is the table's own rows table offered to the extraction dialog as
         ' an extra table.
         If DB.TipiTabelleTONumero(Me.row1.Properties.Value) = 4 Then
@@ -246,12 +247,13 @@ Partial Friend Class FTabella
                 End If
             Next
             If acc = False Then
-                TabelleAggiuntive.Add(ntn)
+                aggiunta = New JValue(ntn)
+                TabelleAggiuntive.Add(aggiunta)
             End If
         End If
         F.TabelleAggiuntive = TabelleAggiuntive
         If DB.TipiTabelleTONumero(Me.row1.Properties.Value) = 4 Then
-            TabelleAggiuntive.Remove(CStr(Riga("tablename") & NT.SuffissoRighe))
+            If Not IsNothing(aggiunta) Then TabelleAggiuntive.Remove(aggiunta)
         End If
         F.Estrazioni = Estrazioni
         F.ShowDialog()
