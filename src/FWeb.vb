@@ -423,7 +423,7 @@ Friend Class FWeb
 				' Rows deleted in the grid are skipped. For a repeated key the first row wins, and
 				' rows with an empty key are ignored.
 				If dr.RowState <> DataRowState.Deleted And dr.RowState <> DataRowState.Detached Then
-					If Not d.ContainsKey(dr("key")) And dr("key") <> "" Then d.Add(dr("key"), dr("value"))
+					If Not IsDBNull(dr("key")) AndAlso dr("key") <> "" AndAlso Not d.ContainsKey(dr("key")) Then d.Add(dr("key"), dr("value"))
 				End If
 			Next
 			' An empty table clears PARAM, so no setparams is saved.
