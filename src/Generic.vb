@@ -249,8 +249,10 @@ Class CScript_Row : Inherits CScriptBase : Implements IScript
         ' returned with this result.
         GERROR.Reset()
 
+        Dim Aggiornamento As Boolean = False
         Try
             Tabella.InizioAggiornamentoTabella()
+            Aggiornamento = True
             ' An empty TabellaDati changes nothing and still returns True.
             For Each R As DataRow In Tabella.TabellaDati.Rows
                 R.Item("descrizione") = "ciao ciao"
@@ -258,12 +260,14 @@ Class CScript_Row : Inherits CScriptBase : Implements IScript
                 ' has to exist both as a DataTable column and as a key of ElencoCampi.
                 Tabella.CambioValoriRiga(Tabella.ElencoCampi("descrizione"), R, True)
             Next R
+            Aggiornamento = False
             Tabella.FineAggiornamentoTabella()
         Catch ex As Exception
             ' Any exception in the update is reported as E363 with the exception text, and False
             ' tells the caller the script failed.
             GERROR.CodiceErrore = "E363"
             GERROR.MessaggioErrore = ex.Message()
+            If Aggiornamento Then Tabella.FineAggiornamentoTabella()
             Return False
         End Try
 
