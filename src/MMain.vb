@@ -84,10 +84,12 @@ Friend Class COpenAIZenrerex
       stream.Close()
 
       ' Gestisce la risposta
-      Dim res As HttpWebResponse = CType(req.GetResponse(), HttpWebResponse)
-
-      Dim resp As String = New StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8).ReadToEnd()
-      res.Close()
+      Dim resp As String
+      Using res As HttpWebResponse = CType(req.GetResponse(), HttpWebResponse)
+        Using reader As New StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8)
+          resp = reader.ReadToEnd()
+        End Using
+      End Using
 
       Dim jres = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(resp)
       ' JObject.Add throws if the reply already has "startdate" or "seconds"; the Catch then
