@@ -11,6 +11,12 @@ Class SStampaBase
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing Then
+            For Each cached As Image In DizionarioImmagini.Values
+                cached.Dispose()
+            Next
+            DizionarioImmagini.Clear()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
@@ -85,6 +91,7 @@ Class SStampaBase
             If CampiImmagini.Count > 0 Then
                 For Each c As DevExpress.XtraReports.UI.XRPictureBox In CampiImmagini
                     If Not IsNothing(c.Tag) Then
+                        Try
                         ' Tag is an Object array. Index 0 is the source kind, "file" or "field",
                         ' and index 1 is the file path or the column name.
                         Dim tagList As Object() = c.Tag
@@ -111,13 +118,15 @@ Class SStampaBase
                                 Dim img As Image = MMain.DB.RecuperaEScaricaImmagine(MMain.NT.Sistema, t.TableName, nomeCampo, CStr(row.Item("gguid")), json, "")
 
 
-                                ' When no image comes back, the box keeps whatever it showed
-                                ' before.
-                                If Not IsNothing(img) Then
-                                    c.Image = img
-                                End If
+                                ' When no image comes back, the box is cleared.
+                                c.Image = img
+                            Else
+                                c.Image = Nothing
                             End If
                         End If
+                        Catch exImg As Exception
+                            c.Image = Nothing
+                        End Try
                     End If
                 Next
             End If
