@@ -85,7 +85,7 @@ Partial Class CDati
 
                     If (DocdsqChanged1 <> DocdsqChanged1new) Or (DocdsqChanged2 <> DocdsqChanged2new) Then
 
-                        If Not Sistema.EseguiSQL("UPDATE " & TAP & " SET tid=" & NT.NTID & ",ut='" & NT.CONVAP(Sistema.NomeUtente) & "',dsq1=" & DocdsqChanged1new.ToString & ",dsq2=" & DocdsqChanged2new.ToString & " WHERE gguid='" & NT.CONVAP(GGUIDPDocumento) & "'", errore, "56", False) Then
+                        If Not Sistema.EseguiSQL("UPDATE " & TAP & " SET tid=" & NT.NTID & ",ut='" & NT.CONVAP(Sistema.NomeUtente) & "',dsq1=" & NT.CONVI(DocdsqChanged1new) & ",dsq2=" & NT.CONVI(DocdsqChanged2new) & " WHERE gguid='" & NT.CONVAP(GGUIDPDocumento) & "'", errore, "56", False) Then
                             Return False
                         End If
 
