@@ -294,7 +294,7 @@ Partial Friend Class FMain
                 ' bracketed, the table name is not.
                 Dim TAB As DataTable = MMain.NT.Sistema.Tabella("SELECT gguid,tid,[" & Stringhe(1) & "] FROM " & Stringhe(0) & " WHERE eli=0 ORDER BY IND")
                 For Each DR As DataRow In TAB.Rows
-                    If DR.Item(Stringhe(1)) <> "" Then
+                    If Not IsDBNull(DR.Item(Stringhe(1))) AndAlso DR.Item(Stringhe(1)) <> "" Then
                         Try
                             ' The field holds JSON with at least "gguidfile". A row whose JSON
                             ' does not parse, or lacks that key, is skipped silently.
@@ -370,16 +370,15 @@ Partial Friend Class FMain
 
                         ' Creo il thumb 
                         If (RigaFile(3) = 2 Or RigaFile(3) = 30) AndAlso MMain.NT.Sistema.CreaThumb Then
-                            Dim Memoria As New MemoryStream(B)
+                            Using Memoria As New MemoryStream(B)
                             ' The result is discarded, but bytes that are not an image throw here.
-                            ' That jumps to the Catch below and skips InserisciFile, so the file
-                            ' itself is not stored either.
-                            Image.FromStream(Memoria)
-                            Dim Immagine1 As Image
-                            Immagine1 = New Bitmap(Memoria)
+                            ' That jumps to the Catch below, which skips InserisciFile and ends the
+                            ' whole download with DFILE.
+                            Image.FromStream(Memoria).Dispose()
+                            Using Immagine1 As Image = New Bitmap(Memoria)
 
                             ' The thumbnail is scaled to fit a DimensioneThumb square.
-                            Dim Immagine2 As Image = MMain.NT.ScalaImmagine(Immagine1, MMain.NT.Sistema.DimensioneThumb, MMain.NT.Sistema.DimensioneThumb, False)
+                            Using Immagine2 As Image = MMain.NT.ScalaImmagine(Immagine1, MMain.NT.Sistema.DimensioneThumb, MMain.NT.Sistema.DimensioneThumb, False)
                             ' The thumbnail goes into the column thumb_<field> of the same row.
                             ' Quotes in the row gguid are doubled.
                             Dim SQLThumb As String = "UPDATE " & RigaFile(0) & " SET thumb_" & RigaFile(4) & "=@immagine WHERE gguid='" & Replace(RigaFile(5).ToString, "'", "''") & "'"
@@ -394,6 +393,9 @@ Partial Friend Class FMain
                             PB.Value = BufImage
                             CMD.Parameters.Add(PB)
                             CMD.ExecuteNonQuery()
+                            End Using
+                            End Using
+                            End Using
                         End If
 
                         ' A failure while storing stops the whole download at once. Later files in
@@ -403,6 +405,10 @@ Partial Friend Class FMain
                             Return False
                         End If
                     Catch ex As Exception
+                        Errore.CodiceErrore = "DFILE"
+                        Errore.MessaggioErrore = ex.Message
+                        Me.Cursor = Cursors.Default
+                        Return False
                     End Try
                 End If
 
