@@ -476,10 +476,9 @@ Partial Class FMain
             For Each NomeTabella In TabelleInteressate
                 ' Dashboards and web views refresh for every changed table and the welcome page
                 ' never does. Other pages refresh only when their module table matches, and of
-                ' those only CAnagrafica reloads. Every tab needs at least one control, or
-                ' Controls(0) throws and the outer Catch ends the sync.
+                ' those only CAnagrafica reloads. Tabs with no controls are skipped.
                 For Each P As XtraTabPage In Me.ContenitoreTAB.TabPages
-                    If TypeOf P.Controls(0) Is IPagina Then
+                    If P.Controls.Count > 0 AndAlso TypeOf P.Controls(0) Is IPagina Then
                         Dim pag As IPagina
                         pag = CType(P.Controls(0), IPagina)
                         If TypeOf (pag) Is CDashBoard Then
