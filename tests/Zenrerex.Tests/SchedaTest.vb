@@ -141,6 +141,17 @@ Public Class SchedaTest
         Assert.Equal(2, Righe.Count)
     End Sub
 
+    ''' <summary>A row changed elsewhere (as a document's save sends it) reaches the open list although an empty tab comes before it.</summary>
+    <Fact>
+    Public Sub RigaAggiornataRaggiungeLaListaDopoUnaPaginaVuota()
+        Sezione()
+        Dim A As CAnagrafica = Pagina()
+        MMain.FM.ContenitoreTAB.TabPages.Insert(0, New DevExpress.XtraTab.XtraTabPage)
+        Assert.True(MMain.NT.Sistema.EseguiSQL("INSERT INTO clienti (gguid,tid,eli,arc,ut,uta,ind,nome) VALUES ('g1',1,0,0,'','',1,'Rossi')", E, "T1", False), E.MessaggioErrore)
+        Assert.True(MMain.FM.AggiornaAnagrafiche("clienti", Righe(0), E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal(1, A.CTabella1.VistaGriglia.RowCount)
+    End Sub
+
     ''' <summary>An amount given as text with the local decimal comma keeps its cents in the card's field.</summary>
     <Fact>
     Public Sub ImportoConVirgolaLocaleTieneIDecimali()
