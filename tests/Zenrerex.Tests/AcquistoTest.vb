@@ -108,6 +108,21 @@ Public Class AcquistoTest
         End Try
     End Sub
 
+    ''' <summary>An error report of an account whose mail has a plus sign reaches the server with that mail as it is.</summary>
+    <Fact>
+    Public Sub ErroreConMailConPiuArrivaIntatto()
+        Dim S = Principale()
+        Dim P = Server()
+        Try
+            MMain.NT.ElencoMessaggiErrori.Clear()
+            MMain.NT.ElencoMessaggiErrori.Add(New Dictionary(Of String, String) From {{"codice", "E999T"}, {"descrizione", "prova"}, {"ida", "D1"}, {"user", "a+b@example.com"}, {"seme", S.Seme}, {"lingua", "IT"}})
+            MMain.FM.InviaErrori()
+            Assert.Equal("a+b@example.com", Registro("stat_error").Single()("user_mail").ToString)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub VenditaLeggeIPrezziENonDaLicenza()
         Dim S = Principale()
