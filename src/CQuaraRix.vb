@@ -41,7 +41,7 @@ Partial Class CPocketSell
                 If NT.AccountMCP.Item(NT.AccountAttuale).IdAccount = 0 Then
                     Path = "https://app.quararix.com/_master/?action=stat&system=" & LCase(SiglaProgramma) & "&ida=" & NT.IDAnonimo & "&event=open&lang=" & Lingua & "&seed=" & NT.Sistema.Seme & "&locale=" & NT.Lingua & "_" & UCase(NT.Localita) & "&dos=Windows" & AddDB
                 Else
-                    Path = "https://app.quararix.com/_master/?action=stat&system=" & LCase(SiglaProgramma) & "&ida=" & NT.IDAnonimo & "&user_mail=" & NT.Sistema.NomeUtente & "&event=open&lang=" & Lingua & "&seed=" & NT.Sistema.Seme & "&locale=" & NT.Lingua & "_" & UCase(NT.Localita) & "&dos=Windows" & AddDB
+                    Path = "https://app.quararix.com/_master/?action=stat&system=" & LCase(SiglaProgramma) & "&ida=" & NT.IDAnonimo & "&user_mail=" & Uri.EscapeDataString(If(NT.Sistema.NomeUtente, "")) & "&event=open&lang=" & Lingua & "&seed=" & NT.Sistema.Seme & "&locale=" & NT.Lingua & "_" & UCase(NT.Localita) & "&dos=Windows" & AddDB
                 End If
 
                 ' The task is not awaited, so this returns at once without waiting for the
