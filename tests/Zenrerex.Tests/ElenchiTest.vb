@@ -205,6 +205,26 @@ Public Class ElenchiTest
         Assert.False(A.CTabella1.VistaGriglia.OptionsView.ColumnAutoWidth)
     End Sub
 
+    ' A field deleted while two sections on the same table are open leaves neither list with its column.
+    <Fact>
+    Public Sub CampoEliminatoSparisceDaOgniElenco()
+        Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
+        ' A second section on the table, as the menu makes one for each section (FMain.4.vb:225).
+        Dim V As FMain.CVoceMenu = A.VoceMenu, M As CDati.CModulo = V.Modulo
+        Dim V2 As New FMain.CVoceMenu With {.Voce = V.Voce, .Etichetta = "Sezione 2", .StringaSQL = V.StringaSQL,
+            .Modulo = New CDati.CModulo With {.GGUIDModulo = Guid.NewGuid.ToString, .NomeTabella = M.NomeTabella, .TipoModulo = M.TipoModulo, .Parametri = M.Parametri, .Visualizzabile = M.Visualizzabile, .TipoClient = M.TipoClient}}
+        MMain.FM.VociMenu.Add(V2)
+        MMain.FM.SelezioneVoceMenu(V2)
+        Dim B As CAnagrafica = MMain.FM.ContenitoreTAB.SelectedTabPage.Controls(0)
+        Assert.NotSame(A, B)
+        Assert.NotNull(B.CTabella1.VistaGriglia.Columns("nome"))
+        ' The table editor removes a deleted field's column from the open lists (CEditorTabelle.vb:1534).
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.FM.AggiornaColonne("clienti", "nome", True, E), E.MessaggioErrore)
+        Assert.Null(A.CTabella1.VistaGriglia.Columns("nome"))
+        Assert.Null(B.CTabella1.VistaGriglia.Columns("nome"))
+    End Sub
+
     ' Job 5.14: emptying the trash deletes the rows put in it, and only those.
     <Fact>
     Public Sub SvuotaCestino()
