@@ -1200,7 +1200,7 @@ Friend Class FEditorScriptLUA
                 Dim CC As Object = RC(iLine)
                 Dim cq As Object = CC.StartSpacesCount
                 If cq <> CC.Count Then
-                    If prev_s < cq Then
+                    If start_s IsNot Nothing AndAlso prev_s < cq Then
                         RC.Item(start_s).FoldingStartMarker = "m" & prev_s.ToString
                     ElseIf prev_s > cq Then
                         RC.Item(start_s).FoldingEndMarker = "m" & cq.ToString
