@@ -143,4 +143,43 @@ Public Class ScriptTest
         Assert.True(MMain.LUA.Esegui(SL, Errore, True), Errore.MessaggioErrore)
         Assert.Equal(15.0, CDbl(CType(SL.Script.Globals("n"), CLUA.Notification).Notifica.Parametri("VALTEMP")("totale")))
     End Sub
+
+    ' Issue 34: a superuser turns on the D-ONE flag of a LUA script in its editor and saves the row: the flag is stored.
+    <Fact>
+    Public Sub ScriptLUAconDONEattivatoSalvato()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        SalvaScript(S, "so_scriptslua", JsonConvert.SerializeObject(New Dictionary(Of String, String) From {{"D-ONE", "0"}, {"BODY", ""}}), CPocketSell.TipoScript.AzioneProgramma)
+        MMain.FM = New FMain
+        Using F As New Windows.Forms.Form, L As New CEditorScriptLUA, Ed As New FEditorScriptLUA
+            F.Controls.Add(L) : F.Show()
+            Assert.True(L.CaricaScript(Errore), Errore.MessaggioErrore)
+            Ed.CEditor = L : Ed.Riga = L.CTabella1.TabellaDati.Rows(0) : Ed.aggiorna()
+            GetType(FEditorScriptLUA).GetMethod("NavButton3_ElementClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ed, {Nothing, Nothing})
+            Ed.SalvaScript()
+        End Using
+        Dim Corpo = JsonConvert.DeserializeObject(Of Dictionary(Of String, String))(MMain.NT.DECRIPTA(S.Tabella("SELECT scriptbody FROM so_scriptslua").Rows(0)(0), ""))
+        Assert.Equal("1", Corpo("D-ONE"))
+    End Sub
+
+    ' Issue 34: a VB script renamed in its editor and saved replaces the compiled script that runs.
+    <Fact>
+    Public Sub ScriptVBrinominatoSostituisceQuelloInUso()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        SalvaScript(S, "so_scripts", Global.Zenrerex.My.Resources.Script_Program, CPocketSell.TipoScript.AzioneProgramma)
+        Assert.True(S.CaricaElencoScript(True, Errore), Errore.MessaggioErrore)
+        Dim Vecchio As Object = S.ElencoScript.Single()(3)
+        MMain.FM = New FMain
+        Using F As New Windows.Forms.Form, V As New CEditorScript, Ed As New FEditorScript
+            F.Controls.Add(V) : F.Show()
+            Assert.True(V.CaricaScript(Errore), Errore.MessaggioErrore)
+            Ed.CEditor = V : Ed.Riga = V.CTabella1.TabellaDati.Rows(0)
+            ' As the script name item does: the row and the editor take the new name.
+            Ed.Riga("scriptname") = "nuovo" : Ed.NomeScript = "nuovo"
+            GetType(FEditorScript).GetMethod("SimpleButton2_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ed, {Nothing, EventArgs.Empty})
+        End Using
+        Assert.Equal("nuovo", S.ElencoScript.Single()(2))
+        Assert.NotSame(Vecchio, S.ElencoScript.Single()(3))
+    End Sub
 End Class
