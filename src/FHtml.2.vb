@@ -144,7 +144,7 @@ Partial Friend Class FHtml
         Dim documento = TextEdit1.Document
         Dim ps = documento.Range.Start
         Dim h1 As Hyperlink = documento.Hyperlinks.Create(documento.InsertText(documento.CaretPosition, etichetta))
-        Dim tx As String = System.Net.WebUtility.HtmlEncode(etichetta)
+        Dim tx As String = TestoJson(etichetta)
         ' Type 4 is a record link. The label is stored as descrecord next to the record's gguid
         ' and table name.
         h1.NavigateUri = "nios://{&quot;type&quot;:4,&quot;gguidrecord&quot;:&quot;" & gguid & "&quot;,&quot;descrecord&quot;:&quot;" & tx & "&quot;,&quot;tablename&quot;:&quot;" & tabella & "&quot;" & Display
@@ -254,7 +254,7 @@ Partial Friend Class FHtml
         Dim documento = TextEdit1.Document
         Dim ps = documento.Range.Start
         Dim h1 As Hyperlink = documento.Hyperlinks.Create(documento.InsertText(documento.CaretPosition, etichetta))
-        Dim tx As String = System.Net.WebUtility.HtmlEncode(etichetta)
+        Dim tx As String = TestoJson(etichetta)
         ' Type 5 is a script link. The script is identified by gguidscript, and the label goes in
         ' as description.
         h1.NavigateUri = "nios://{&quot;type&quot;:5,&quot;gguidscript&quot;:&quot;" & gguid & "&quot;, &quot;description&quot;: &quot;" & tx & "&quot;" & Display
