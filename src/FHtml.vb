@@ -293,6 +293,7 @@ Partial Class FHtml
                 l.NavigateUri = "nios://{&quot;type&quot;:1,&quot;note&quot;:" & notal & ",&quot;icon&quot;:0" & cims
             End If
         End If
+        VS.Dispose()
     End Sub
 
     Private Sub BarButtonItem4_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem4.ItemClick
