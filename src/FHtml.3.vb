@@ -201,6 +201,7 @@ Partial Class FHtml
       End If
 
     End If
+    Sc.Dispose()
   End Sub
 
   Private Function TestoJson(Testo As String) As String
@@ -271,6 +272,7 @@ Partial Class FHtml
       End If
 
     End If
+    Sc.Dispose()
 
   End Sub
 
@@ -335,6 +337,7 @@ Partial Class FHtml
       End If
 
     End If
+    Sc.Dispose()
 
   End Sub
 
