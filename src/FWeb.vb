@@ -118,7 +118,7 @@ Friend Class FWeb
 							cj &= CType(Dizionario(k), String) & ","
 						End If
 						If Dizionario(k).GetType().ToString = "System.String" Then
-							cj &= "&quot;" & CType(Dizionario(k), String) & "&quot;,"
+							cj &= "&quot;" & Replace(CType(Dizionario(k), String), "&quot;", "\&quot;") & "&quot;,"
 						End If
 						If TypeOf Dizionario(k) Is JObject Then
 							Dim oj = DirectCast(Dizionario(k), JObject)
