@@ -184,4 +184,32 @@ Public Class CampiSpecialiTest
         Assert.Equal("riga", System.Text.Encoding.UTF8.GetString(MMain.DB.RecuperaFile(S, Righe, Newtonsoft.Json.Linq.JObject.Parse(R("allegato"))("gguidfile").ToString)))
         D.FORMD.Close()
     End Sub
+
+    ''' <summary>The link the HTML editor's link button L writes from a link dialog filled with Valori (key, value...), read back as its click reads it.</summary>
+    Private Function LinkInserito(L As Func(Of FHtml, DevExpress.XtraBars.BarButtonItem), ParamArray Valori() As String) As Newtonsoft.Json.Linq.JObject
+        Ambiente.NuovoSistema()
+        Using H As New FHtml
+            Rispondi(Function(F) TypeOf F Is FSceltaSuVGriglia, Sub(F)
+                                                                    Dim V As FSceltaSuVGriglia = F
+                                                                    For i = 0 To Valori.Length - 1 Step 2 : V.Valore(Valori(i)) = Valori(i + 1) : Next
+                                                                    V.PremutoInvio()
+                                                                End Sub)
+            L(H).PerformClick()
+            Dim Uri = H.TextEdit1.Document.Hyperlinks.Single().NavigateUri
+            Return Newtonsoft.Json.Linq.JObject.Parse(Net.WebUtility.HtmlDecode(Mid(Uri, 8)))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub NotaConVirgoletteLeggibileDalLink()
+        Dim J = LinkInserito(Function(H) H.BarButtonItem3, "ETICHETTA", "nota", "NOTA", "Vedi ""Rossi""")
+        Assert.Equal("Vedi ""Rossi""", J("note").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub LinkScriptTieneIParametri()
+        Dim J = LinkInserito(Function(H) H.BarButtonItem6, "ETICHETTA", "Esegui", "GGUID", "g1", "PARAM", "{""a"":""1""}")
+        Assert.Equal("1", J("setparams")("a").ToString)
+        Assert.Equal("Esegui", J("description").ToString)
+    End Sub
 End Class
