@@ -292,7 +292,7 @@ Partial Friend Class CPocketSell
                         Dim Formula = Azione("param").ToString
                         If InStr(Formula, "=") = 0 Then Exit Sub
 
-                        Dim Formule = Split(Formula, "=")
+                        Dim Formule = Split(Formula, "=", 2)
                         Dim NomeCampo As String = Trim(NT.NPAR(Formule(0)))
                         Dim FinalExpression As String = Formule(1)
 
