@@ -99,6 +99,20 @@ Public Class CampiTest
     End Sub
 
     <Fact>
+    Public Sub PulsanteConFormulaConUgualeUsaTuttaLaFormula()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Tab = NuovaTabella(S, "pulsanti", "qta", CDati.TipoCampo.NumeroVirgola)
+        Dim P As New CDati.CCampo("calcola", Tab, CDati.TipoCampo.Pulsante)
+        P.Parametri("actions") = Newtonsoft.Json.Linq.JArray.Parse("[{""type"":" & CInt(CAzioneCampo.TipoAzione.Formula) & ",""param"":""[qta]=if(1+1=2, 3*2.5, 0)""}]")
+        Assert.True(MMain.DB.SalvaCampo(P, S, Errore, False), Errore.MessaggioErrore)
+        Dim D = NuovaScheda(Tab)
+        Discendenti(CType(D.ElencoCampi("calcola").Controllo, Control)).OfType(Of Button).First().PerformClick()
+        Assert.Equal(7.5, CDbl(D.ElencoCampi("qta")(False)))
+        D.FORMD.Close()
+    End Sub
+
+    <Fact>
     Public Sub CampoSottoTabellaMemorizzaIlRecordScelto()
         Dim S = Ambiente.NuovoSistema()
         Dim Errore As New CPocketSell.CErrore
