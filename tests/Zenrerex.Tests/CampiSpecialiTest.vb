@@ -99,6 +99,20 @@ Public Class CampiSpecialiTest
     End Sub
 
     <Fact>
+    Public Sub MenuLinkHtmlConVoceDiAltroTipoSiSalva()
+        Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        ' The link menu editor the HTML editor opens, loaded with a submenu item (type 2) beside a web link, then OK.
+        Using F As New FPulsantiWidget With {.PerPulsanti = False}
+            F.ParametriLink = "nios://" & Replace("{""type"":2,""menu"":[{""type"":2,""menu"":[]},{""type"":3,""title"":""Sito"",""linkweb"":""http://sito.it""}]}", """", "&quot;")
+            F.Show()
+            F.SimpleButton4.PerformClick()
+            Assert.True(F.ParametriPulsantiCorretti)
+            Assert.Contains("http://sito.it", F.ParametriLink)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FileEImmagineTornanoAllaRiapertura()
         Dim S = Ambiente.NuovoSistema()
         Dim Tab = Tabella(S, "documento", CDati.TipoCampo.File, "foto", CDati.TipoCampo.Immagine)
