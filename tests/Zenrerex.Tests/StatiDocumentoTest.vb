@@ -164,4 +164,25 @@ Public Class StatiDocumentoTest
         Assert.Equal("Roma", D.ElencoCampi("citta")(False))
         D.FORMD.Close()
     End Sub
+
+    ' A suspended document whose rows sum to a fractional quantity keeps it under a decimal-comma locale
+    ' (ControllaDocumentiInSospeso, cDati.10.vb:88).
+    <Fact>
+    Public Sub QuantitaSospesaFrazionariaConVirgolaLocale()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "righe", "qta", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "ordini", "numero", CDati.TipoCampo.Testo)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO ordini (gguid,dsq1,dsq2) VALUES ('o1',1,1)", E, "T1"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO righe (gguid,gguidp,qta,dsp) VALUES ('r1','o1',0,'{""C"":""qta"",""GU"":[{""Q1"":0.5,""Q2"":0.5}]}')", E, "T2"), E.MessaggioErrore)
+        MMain.DB.DocumentiInSospesoDaControllare("o1") = New Object() {"ordini", "o1", "righe", -1, 1}
+        Dim Prima As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+        Try
+            Assert.True(MMain.DB.ControllaDocumentiInSospeso(S, E), E.MessaggioErrore)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Prima
+        End Try
+        Assert.Equal(0.5, CDbl(S.Tabella("SELECT dsq1 FROM ordini WHERE gguid='o1'").Rows(0)(0)))
+    End Sub
 End Class
