@@ -155,4 +155,22 @@ Public Class SchedaAzioniTest
         Assert.Equal({"Fragile", ""}, {CStr(Righe(0)("descrizione")), CStr(Righe(1)("descrizione"))})
         Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
     End Sub
+
+    ' A comment whose matching names a FROM field its table lacks (the picker shows no column for it) still copies
+    ' the fields it has into the selected row.
+    <Fact>
+    Public Sub CommentoConCampoAssenteCopiaGliAltri()
+        Dim D = Ordine("{""NOTE"":[{""DESC"":""Frasi"",""TAB"":""frasi"",""ABBI"":[{""FROM"":""[assente]"",""TO"":""[sconto]""},{""FROM"":""[testo]"",""TO"":""[descrizione]""}]}]}")
+        Rispondi(Of FSceltaCommenti)(Sub(F)
+                                         Dim G As DataGridView = F.CTabella1.Griglia.Controls.OfType(Of DataGridView).First
+                                         Dim R As Drawing.Rectangle = G.GetCellDisplayRectangle(0, G.Rows.Cast(Of DataGridViewRow).First(Function(x) CType(x.DataBoundItem, DataRowView)("testo") = "Fragile").Index, False)
+                                         Try
+                                             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(G, {New MouseEventArgs(MouseButtons.Left, 1, R.X + 2, R.Y + 2, 0)})
+                                         Catch ex As Reflection.TargetInvocationException
+                                         End Try
+                                     End Sub)
+        MMain.NT.PulsanteCommentiTabella(D.TabelleAggiuntive("righe"))
+        Assert.Equal("Fragile", CStr(D.TabelleAggiuntive("righe").TabellaDati.Rows(0)("descrizione")))
+        Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
+    End Sub
 End Class
