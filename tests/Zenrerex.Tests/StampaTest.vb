@@ -81,6 +81,18 @@ Public Class StampaTest
         Assert.Equal("Impossibile trovare la stampa richiesta!", Errore.MessaggioErrore)
     End Sub
 
+    ' A print's between rule opened in its rule editor (FSQLStampa.PremutoImpostazione) shows its own second value.
+    <Fact>
+    Public Sub RegolaDiStampaTieneIlSecondoValore()
+        Dim S = Ambiente.NuovoSistema()
+        NuoviRecord(S)
+        Using F As New FRegoleFormattazioneStampa
+            F.NomeTabella = "clienti"
+            F.Valori = Newtonsoft.Json.Linq.JArray.Parse("[{""col1"":""[ragione]"",""col2"":""[ragione]"",""reg"":7,""val1"":""1"",""val2"":""5"",""style"":0,""color"":0,""dim"":10}]")
+            Assert.Equal("5", CStr(F.CTabella1.TabellaDati.Rows(0)("valore2")))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub PaginaReport()
         Ambiente.NuovoSistema()
