@@ -126,6 +126,35 @@ Public Class PacchettoTest
         End Using
     End Sub
 
+    ' A list field unticked in the advanced table export is left out of the package too.
+    <Fact>
+    Public Sub CampoElencoToltoDallEsportazioneAvanzata()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        Assert.True(S.EseguiSQL("INSERT INTO so_lists (gguid,listname) VALUES ('l1','colori')", E, "T", False), E.MessaggioErrore)
+        Dim Campo As New CDati.CCampo With {.NomeTabella = "clienti", .NomeCampo = "colore", .TipoCampo = CDati.TipoCampo.Elenco}
+        Campo.Parametri.Add("glist", "l1")
+        Assert.True(MMain.DB.SalvaCampo(Campo, S, E), E.MessaggioErrore)
+        If MMain.FM Is Nothing Then MMain.FM = New FMain
+        Using F As New FEsportaTabella With {.NomeTabella = "clienti"}
+            F.Show() : Application.DoEvents()
+            Dim V = F.CTabella1.VistaGriglia
+            Dim T = F.CTabella1.Griglia.Controls.OfType(Of DataGridView).Single
+            Dim Riga = Enumerable.Range(0, V.RowCount).Single(Function(H) V.GetDataRow(H)("ncampo") = "colore")
+            T.CurrentCell = T("seleziona", Riga)
+            GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(T, {New DataGridViewCellEventArgs(T.Columns("seleziona").Index, Riga)})
+            Dim File As String = NuovoFile(MMain.EstensionePacchetto)
+            Rispondi(File)
+            F.SimpleButton4.PerformClick()
+            Using Z = ZipFile.Read(File), M As New MemoryStream
+                Z("estrazione.txt").Extract(M)
+                Dim Campi = Newtonsoft.Json.Linq.JObject.Parse(Text.Encoding.UTF8.GetString(M.ToArray).TrimStart(ChrW(&HFEFF)))("fields").Select(Function(C) CStr(C("fieldname"))).ToList
+                Assert.Contains("nome", Campi)
+                Assert.DoesNotContain("colore", Campi)
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub GrigliaEsportataInCsv()
         Dim E As New CPocketSell.CErrore
