@@ -190,7 +190,7 @@ Public Class ImpostazioniTest
         Assert.True(MMain.DB.SalvaNotifica(MMain.NT.Sistema, F.Notifica, E), E.MessaggioErrore)
         Assert.True(MMain.FM.CNotifiche1.Aggiorna(E), E.MessaggioErrore)
         Assert.Contains(MMain.FM.CNotifiche1.Elenco.Items.Cast(Of String), Function(I) I.Contains("Chiamare"))
-        ' Issue 23: readable on the main window's black panel.
+        ' Readable on the main window's black panel.
         Assert.NotEqual(MMain.FM.CNotifiche1.Elenco.ForeColor.ToArgb, MMain.FM.CNotifiche1.Elenco.BackColor.ToArgb)
     End Sub
 

@@ -310,7 +310,7 @@ Public Class ReportTest
         Return CType(EL.ContenitoreTAB.SelectedTabPage.Controls(0), CEditorStampa)
     End Function
 
-    ''' <summary>Issue 23: a field double-clicked in the list goes into the band last entered, whose right-click menu inserts
+    ''' <summary>A field double-clicked in the list goes into the band last entered, whose right-click menu inserts
     ''' the page number and the date; the record printed shows its own value, the date and the page.</summary>
     <Fact>
     Public Sub CampoEMenuNellaFascia()
@@ -335,7 +335,7 @@ Public Class ReportTest
         Assert.DoesNotContain("ROSSI", TX.Text)
     End Sub
 
-    ''' <summary>Issue 23: File › Print preview of a new template, its SQL the default one of a record, shows the first record.</summary>
+    ''' <summary>File › Print preview of a new template, its SQL the default one of a record, shows the first record.</summary>
     <Fact>
     Public Sub AnteprimaDiProvaColPrimoRecord()
         Dim EL As CElencoStampe = Nothing, G As String() = Nothing
@@ -347,7 +347,7 @@ Public Class ReportTest
         End Using
     End Sub
 
-    ''' <summary>Issue 23: a label's current-date field, inserted from its right-click menu, prints as today's date.</summary>
+    ''' <summary>A label's current-date field, inserted from its right-click menu, prints as today's date.</summary>
     <Fact>
     Public Sub EtichettaConLaData()
         Dim T = StampaEtichette({"ROSSI"}, Sub(ED) VoceDelMenu(ED.Testo, "INSDATA"))

@@ -8,7 +8,7 @@ Public Class SchemaTest
         Return S.Tabella("SELECT * FROM so_fields WHERE tablename='" & Tabella & "' AND fieldname='" & Nome & "'").Rows(0)
     End Function
 
-    ' Issue 6: a table and its fields created, altered and dropped, rows inserted, read, updated and deleted, on a new file.
+    ' A table and its fields created, altered and dropped, rows inserted, read, updated and deleted, on a new file.
     <Fact>
     Public Sub TabellaCampiERighe()
         Dim S As CSistema = Ambiente.NuovoSistema()
@@ -130,7 +130,7 @@ Public Class SchemaTest
         Return Chiuse
     End Function
 
-    ' Issue 23: "+" and "-" of Options > Tables and Fields reach the editors: a forbidden name asked again, the table made
+    ' "+" and "-" of Options > Tables and Fields reach the editors: a forbidden name asked again, the table made
     ' and its first field's window opened, the new-field window opened, field and table dropped once confirmed.
     <Fact>
     Public Sub PiuEMenoSuTabelleECampi()

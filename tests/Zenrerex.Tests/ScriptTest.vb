@@ -40,7 +40,7 @@ Public Class ScriptTest
         Assert.Equal("dallo script", S.Etichetta)
     End Sub
 
-    ' Issue 23: "+" on the LUA and on the VB script tab opens the Card / Table / Program menu, whose Program item makes the script.
+    ' "+" on the LUA and on the VB script tab opens the Card / Table / Program menu, whose Program item makes the script.
     <Fact>
     Public Sub PiuApreIlMenuEFaLoScript()
         Ambiente.NuovoSistema()
@@ -86,7 +86,7 @@ Public Class ScriptTest
         End Using
     End Sub
 
-    ' Issue 23: the actions button of the top bar lists the VB program action with the LUA one.
+    ' The actions button of the top bar lists the VB program action with the LUA one.
     <Fact>
     Public Sub AzioniVBeLUAnelMenuAzioni()
         Dim S As CSistema = Ambiente.NuovoSistema()
@@ -144,7 +144,7 @@ Public Class ScriptTest
         Assert.Equal(15.0, CDbl(CType(SL.Script.Globals("n"), CLUA.Notification).Notifica.Parametri("VALTEMP")("totale")))
     End Sub
 
-    ' Issue 34: a superuser turns on the D-ONE flag of a LUA script in its editor and saves the row: the flag is stored.
+    ' A superuser turns on the D-ONE flag of a LUA script in its editor and saves the row: the flag is stored.
     <Fact>
     Public Sub ScriptLUAconDONEattivatoSalvato()
         Dim S As CSistema = Ambiente.NuovoSistema()
@@ -162,7 +162,7 @@ Public Class ScriptTest
         Assert.Equal("1", Corpo("D-ONE"))
     End Sub
 
-    ' Issue 34: a VB script renamed in its editor and saved replaces the compiled script that runs.
+    ' A VB script renamed in its editor and saved replaces the compiled script that runs.
     <Fact>
     Public Sub ScriptVBrinominatoSostituisceQuelloInUso()
         Dim S As CSistema = Ambiente.NuovoSistema()
