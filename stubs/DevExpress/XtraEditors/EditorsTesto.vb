@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P2: the text editors (TextEdit, ButtonEdit, MemoEdit,
+' Stand-in for DevExpress (can't be had here): the text editors (TextEdit, ButtonEdit, MemoEdit,
 ' ComboBoxEdit, ImageComboBoxEdit, CheckedComboBoxEdit, LookUpEdit, SpinEdit, CalcEdit). Covers only what
 ' Zenrerex calls; written from its callers. Each is a Control hosting a TextBox, ComboBox or NumericUpDown.
 Imports DevExpress.XtraEditors.Controls

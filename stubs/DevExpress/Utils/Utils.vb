@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P1: small Utils/Data/Images types (tooltips, image
+' Stand-in for DevExpress (can't be had here): small Utils/Data/Images types (tooltips, image
 ' collections, context buttons, shared enums). Covers only what Zenrerex calls; built on Windows Forms.
 Imports System.ComponentModel
 

@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P1: buttons, labels, panels, group box, scrollable
+' Stand-in for DevExpress (can't be had here): buttons, labels, panels, group box, scrollable
 ' container, barcode and zoom bar. Covers only what Zenrerex calls; built on Windows Forms controls,
 ' with the Appearance colours, fonts and text alignment shown on the control (skins are not drawn).
 Imports System.ComponentModel

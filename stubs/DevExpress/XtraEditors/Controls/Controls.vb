@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P2: the editors' small types (enums, editor buttons,
+' Stand-in for DevExpress (can't be had here): the editors' small types (enums, editor buttons,
 ' list items, event arguments, masks, format rules). Covers only what Zenrerex calls; written from its callers.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel

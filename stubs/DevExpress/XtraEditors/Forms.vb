@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P1: forms, ribbon form, wait form manager and flyout
+' Stand-in for DevExpress (can't be had here): forms, ribbon form, wait form manager and flyout
 ' panel. Covers only what Zenrerex calls; built on Windows Forms (skins are kept and not drawn).
 Imports System.ComponentModel
 

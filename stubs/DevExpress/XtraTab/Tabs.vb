@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P1: the tab control and its pages (XtraTab). Covers
+' Stand-in for DevExpress (can't be had here): the tab control and its pages (XtraTab). Covers
 ' only what Zenrerex calls; a Windows Forms TabControl whose headers can be hidden and pages shown/hidden.
 Imports System.ComponentModel
 Imports DevExpress.Utils

@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P1: simple editors (check, picture, radio group,
+' Stand-in for DevExpress (can't be had here): simple editors (check, picture, radio group,
 ' colour, date, calendar, hyperlink) and their repository items. Covers only what Zenrerex calls; built
 ' on Windows Forms controls. Each editor's Properties is its RepositoryItem and raises EditValueChanged.
 Imports System.ComponentModel

@@ -1,4 +1,4 @@
-' Stand-in for DevExpress (can't be had here), part P2: the settings of the text editors (an editor's
+' Stand-in for DevExpress (can't be had here): the settings of the text editors (an editor's
 ' Properties, a grid cell's editor). Covers only what Zenrerex calls; written from its callers.
 Imports DevExpress.XtraEditors.Controls
 
