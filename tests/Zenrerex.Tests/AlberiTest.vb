@@ -45,7 +45,7 @@ Public Class AlberiTest
         Return Nodi.Select(Function(n) n.GetValue(0).ToString()).ToArray()
     End Function
 
-    ' 10.7: the Users page builds a node per user table, with a "Campi" group holding its fields, and
+    ' The Users page builds a node per user table, with a "Campi" group holding its fields, and
     ' shows the focused user's (the admin's) permission in each node.
     <Fact>
     Public Sub PermessiPerTabellaECampo()
@@ -79,7 +79,7 @@ Public Class AlberiTest
         Assert.Equal({"Libri", "Dischi"}, Testi(Radice.Nodes))
     End Sub
 
-    ' 4.33: a tree field's button on a new card opens its picker (CBoxAlbero) with the tree's nodes under the
+    ' A tree field's button on a new card opens its picker (CBoxAlbero) with the tree's nodes under the
     ' root; the node clicked and OK fill the field and its gguid, which the card saves.
     <Fact>
     Public Sub SceltaDalCampoAlbero()
@@ -114,7 +114,7 @@ Public Class AlberiTest
         Return Discendenti(MMain.FM.ContenitoreTAB.SelectedTabPage).OfType(Of CEditorVista).Single()
     End Function
 
-    ' 3.36/5.15: in a new view page (section of type Vista) the table chosen with the tree's "+" becomes a
+    ' In a new view page (section of type Vista) the table chosen with the tree's "+" becomes a
     ' node and its fields are listed; the field ticked and the page saved, the section opened again shows
     ' the same tree and the table's records.
     <Fact>

@@ -37,7 +37,7 @@ Public Class BenvenutoTest
         Return MMain.FM
     End Function
 
-    ' Job 9.9 + 9.8: the title and box set in Options are saved, read back at the next login, and shown by the welcome entry.
+    ' The title and box set in Options are saved, read back at the next login, and shown by the welcome entry.
     <Fact>
     Public Sub BenvenutoConfiguratoMostraTitoloEBox()
         Dim F = Configura()
@@ -61,7 +61,7 @@ Public Class BenvenutoTest
         End Try
     End Sub
 
-    ' Job 9.8: clicking a "new card" box opens a new card of its table.
+    ' Clicking a "new card" box opens a new card of its table.
     <Fact>
     Public Sub BoxNuovaSchedaApreScheda()
         Dim F = Configura()

@@ -148,7 +148,7 @@ Public Class CampiSpecialiTest
         R.FORMD.Close()
     End Sub
 
-    ' 4.25: an image field limited to a width only (MAXW) shows a tall picture shrunk to that width, keeping its
+    ' An image field limited to a width only (MAXW) shows a tall picture shrunk to that width, keeping its
     ' proportions.
     <Fact>
     Public Sub ImmagineAltaRidottaAllaLarghezzaMassima()

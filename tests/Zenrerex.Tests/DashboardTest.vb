@@ -67,7 +67,7 @@ Public Class DashboardTest
         Return Trova(Of DevExpress.XtraCharts.ChartControl)(W).Series(0).Points.Select(Function(p) CStr(p.Argument) & "=" & CDbl(p.Values(0))).ToArray()
     End Function
 
-    ' Job 9.1: the pie chart of the opened dashboard holds one slice per series, the sum of this year's rows.
+    ' The pie chart of the opened dashboard holds one slice per series, the sum of this year's rows.
     <Fact>
     Public Sub TortaSommaPerSerie()
         Dim D As CDashBoard = Apri(Cruscotto)
@@ -75,7 +75,7 @@ Public Class DashboardTest
         Assert.Equal({"Tutte=42.5", "Grandi=30"}, Punti(D.Pannelli(0).Controls(0)))
     End Sub
 
-    ' Job 9.1: the goal gauge shows this year's sum as a share of its goal, and the two values.
+    ' The goal gauge shows this year's sum as a share of its goal, and the two values.
     <Fact>
     Public Sub ObiettivoMostraPercentuale()
         Dim D As CDashBoard = Apri(Cruscotto)
@@ -84,7 +84,7 @@ Public Class DashboardTest
         Assert.Equal({"42.50", "85.00"}, G.Labels.Select(Function(l) l.Text.Replace(",", ".")))
     End Sub
 
-    ' Job 9.1: the line chart is bound to this year's rows, ordered by date, drawn as a line.
+    ' The line chart is bound to this year's rows, ordered by date, drawn as a line.
     <Fact>
     Public Sub LineaMostraRighe()
         Dim D As CDashBoard = Apri(Cruscotto)
@@ -94,7 +94,7 @@ Public Class DashboardTest
         Assert.Equal({12.5, 30.0}, CType(S.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CDbl(r(S.ValueDataMembers(0)))).OrderBy(Function(v) v))
     End Sub
 
-    ' Job 9.1: a line series left without a date field is skipped, and the series after it is still drawn.
+    ' A line series left without a date field is skipped, and the series after it is still drawn.
     <Fact>
     Public Sub LineaSaltaSerieIncompleta()
         Dim D As CDashBoard = Apri("{""USERS"":{""admin"":{""GRIDTYPE"":1,""WIDGET"":[{""TYPE"":5,""PARAM"":{""TITLE"":""Andamento"",""PERIOD"":3,""SERIES"":[" &
@@ -104,7 +104,7 @@ Public Class DashboardTest
         Assert.Equal("quando", S.ArgumentDataMember)
     End Sub
 
-    ' Job 9.5: a grid chosen from the menu is saved for the user and comes back, widgets and titles included, on reopening.
+    ' A grid chosen from the menu is saved for the user and comes back, widgets and titles included, on reopening.
     <Fact>
     Public Sub LayoutSalvatoTornaAllaRiapertura()
         Dim D As CDashBoard = Apri(Cruscotto)

@@ -38,7 +38,7 @@ Partial Public Class DisegnoSchedaTest
         Return If(TypeOf C Is CECella, {CType(C, CECella)}, Enumerable.Empty(Of CECella)).Concat(C.Controls.Cast(Of Control).SelectMany(Function(x) Celle(x)))
     End Function
 
-    ' 3.24: a field inserted in a new column of the first row (CEDettaglio, NUOVOSCHEMA) and saved in so_schemes;
+    ' A field inserted in a new column of the first row (CEDettaglio, NUOVOSCHEMA) and saved in so_schemes;
     ' the card opened for a record (FMain.AggiungiDettaglio) is a CDettaglio with the field in that column.
     <Fact>
     Public Sub SchemaDesktopNellaScheda()
@@ -83,7 +83,7 @@ Partial Public Class DisegnoSchedaTest
         T.Start()
     End Sub
 
-    ' 3.26: a field moved by CEDettaglioMobile (EDITASCHEDEMOBILE, Windows) to a new panel at half width and saved
+    ' A field moved by CEDettaglioMobile (EDITASCHEDEMOBILE, Windows) to a new panel at half width and saved
     ' in so_schemesmo; the card opened for a record with no desktop schema is a CDettaglioMobile with that field
     ' on the panel's tab page, the others on the main page.
     <Fact>
@@ -113,7 +113,7 @@ Partial Public Class DisegnoSchedaTest
     End Sub
 End Class
 Partial Public Class DisegnoSchedaTest
-    ' 3.11: on the table diagram (Options > Tables > DIAGRAMMATABELLA) a calendar section is made from the table:
+    ' On the table diagram (Options > Tables > DIAGRAMMATABELLA) a calendar section is made from the table:
     ' a row in so_forms of that table and type, its preset fields in the table, the section in the menu.
     <Fact>
     Public Sub SezioneDalDiagramma()
@@ -142,7 +142,7 @@ Partial Public Class DisegnoSchedaTest
     End Sub
 End Class
 Partial Public Class DisegnoSchedaTest
-    ' 3.25: a saved schema reopened (APRISCHEMA), renamed and made visible to no category is not used by the
+    ' A saved schema reopened (APRISCHEMA), renamed and made visible to no category is not used by the
     ' card (the mobile card opens); deleted, its row leaves so_schemes.
     <Fact>
     Public Sub NomePermessiEliminaSchema()
@@ -172,7 +172,7 @@ Partial Public Class DisegnoSchedaTest
     End Sub
 End Class
 Partial Public Class DisegnoSchedaTest
-    ' 3.14/3.27: a mobile schema of one table copied to another (DUPCARDMOBILE of the Tables tab, the same call the
+    ' A mobile schema of one table copied to another (DUPCARDMOBILE of the Tables tab, the same call the
     ' diagram makes), then reopened (EDITASCHEDAMOBILE) and deleted: the copy stays, the card goes back to so_fields.
     <Fact>
     Public Sub SchedaMobileDuplicataEliminata()

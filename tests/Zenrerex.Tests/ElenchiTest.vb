@@ -62,7 +62,7 @@ Public Class ElenchiTest
         Return MMain.NT.Sistema.Tabella(Sql)
     End Function
 
-    ' Job 5.1: typing in the list's filter row keeps the rows that begin with the text.
+    ' Typing in the list's filter row keeps the rows that begin with the text.
     <Fact>
     Public Sub CercaFiltraElenco()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
@@ -74,7 +74,7 @@ Public Class ElenchiTest
         Assert.Equal(1, V.RowCount)
     End Sub
 
-    ' Jobs 5.1, 4.1: the list of a table with an image field shows its rows, which have no picture yet, and a double-click
+    ' The list of a table with an image field shows its rows, which have no picture yet, and a double-click
     ' with the left button on a row opens its record.
     <Fact>
     Public Sub ElencoConImmagineApreRecordConDoppioClick()
@@ -108,7 +108,7 @@ Public Class ElenchiTest
         MMain.FM.Hide()
     End Sub
 
-    ' Job 5.11: the list's print preview shows its rows on a landscape page, with no printer installed.
+    ' The list's print preview shows its rows on a landscape page, with no printer installed.
     <Fact>
     Public Sub StampaElencoInOrizzontale()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
@@ -132,7 +132,7 @@ Public Class ElenchiTest
         Assert.Contains(Enumerable.Range(0, Pagina.Width \ 2).SelectMany(Function(X) Enumerable.Range(0, Pagina.Height \ 8).Select(Function(Y) Pagina.GetPixel(2 * X, 2 * Y).R)), Function(R) R < 128)
     End Sub
 
-    ' Job 5.2: a row added and typed in an editable (Tabella) section is saved to the table.
+    ' A row added and typed in an editable (Tabella) section is saved to the table.
     <Fact>
     Public Sub SezioneEditabileSalvaRiga()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)
@@ -146,7 +146,7 @@ Public Class ElenchiTest
         Assert.Equal(1, Righe("SELECT * FROM clienti WHERE nome='Neri' AND eli=0").Rows.Count)
     End Sub
 
-    ' Job 5.3: rows with a date are the calendar's appointments; the view chosen is kept in the section.
+    ' Rows with a date are the calendar's appointments; the view chosen is kept in the section.
     <Fact>
     Public Sub AgendaMostraAppuntamenti()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Agenda, "{""DSTART"":""[quando]"",""DEND"":""[quando]"",""DOB"":""[nome]"",""DGROUP"":""""}")
@@ -156,7 +156,7 @@ Public Class ElenchiTest
         Assert.Contains("""VIEW"":", CStr(Righe("SELECT param FROM so_forms WHERE formlabel='Sezione'").Rows(0)(0)))
     End Sub
 
-    ' Jobs 5.4, 5.5: the map shows a point per row with a position, the gallery shows the rows.
+    ' The map shows a point per row with a position, the gallery shows the rows.
     <Fact>
     Public Sub MappaEGalleria()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Mappa, "{""CPGPS"":""[sede]"",""CPTXT"":""[nome]"",""LMAP"":""""}")
@@ -165,7 +165,7 @@ Public Class ElenchiTest
         Assert.Equal(3, CType(Trova(Of DevExpress.XtraGrid.GridControl)(A, Function(g) TypeOf g.MainView Is DevExpress.XtraGrid.Views.Layout.LayoutView).DataSource, DataTable).Rows.Count)
     End Sub
 
-    ' Job 5.1: a partial total whose filter matches no row shows 0, not the sum of the rows the list shows.
+    ' A partial total whose filter matches no row shows 0, not the sum of the rows the list shows.
     <Fact>
     Public Sub TotaleParzialeSenzaRigheZero()
         Apri(CDati.TipoModulo.Anagrafica, "{""TOTDATA"":""[quando]"",""FIELDP"":""[importo]"",""FSQLP"":""nome='Nessuno'""}")
@@ -182,7 +182,7 @@ Public Class ElenchiTest
         Assert.Equal(0.0, CDbl(Trova(Of CBoxInfo)(A).TextEdit1.EditValue))
     End Sub
 
-    ' Job 5.12: columns hidden and the width mode chosen are saved and come back when the section is opened again.
+    ' Columns hidden and the width mode chosen are saved and come back when the section is opened again.
     <Fact>
     Public Sub ColonneSceltePersistono()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
@@ -225,7 +225,7 @@ Public Class ElenchiTest
         Assert.Null(B.CTabella1.VistaGriglia.Columns("nome"))
     End Sub
 
-    ' Job 5.14: emptying the trash deletes the rows put in it, and only those.
+    ' Emptying the trash deletes the rows put in it, and only those.
     <Fact>
     Public Sub SvuotaCestino()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
@@ -241,7 +241,7 @@ Public Class ElenchiTest
         Assert.Equal(2, Righe("SELECT * FROM clienti").Rows.Count)
     End Sub
 
-    ' Job 5.16: a web page section shows a record's HTML field; a link on it runs the program's own link handling.
+    ' A web page section shows a record's HTML field; a link on it runs the program's own link handling.
     <Fact>
     Public Sub PaginaWebDelCampoHtml()
         Dim W As CWebView = Apri(CDati.TipoModulo.WebView, "{""webview_htmlfield"":""[nome]"",""webview_recordgguid"":""Rossi""}")
@@ -254,7 +254,7 @@ Public Class ElenchiTest
         Assert.Equal(MMain.NT.TR("NOTE"), MMain.FM.BottoniMenuPop.Single.Caption)
     End Sub
 
-    ' Job 5.9: rows copied in one editable list and pasted are new rows once saved.
+    ' Rows copied in one editable list and pasted are new rows once saved.
     <Fact>
     Public Sub CopiaIncollaRighe()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)
@@ -267,7 +267,7 @@ Public Class ElenchiTest
         Assert.Equal(4, Righe("SELECT DISTINCT gguid FROM clienti").Rows.Count)
     End Sub
 
-    ' Job 5.2: a row whose deletion the table's pre-delete script refuses stays in the table once saved.
+    ' A row whose deletion the table's pre-delete script refuses stays in the table once saved.
     <Fact>
     Public Sub EliminazioneRifiutataDalloScriptResta()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Tabella)

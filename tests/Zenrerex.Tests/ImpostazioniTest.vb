@@ -80,7 +80,7 @@ Public Class ImpostazioniTest
         Ambiente.Discendenti(Dove).OfType(Of TextBoxBase).Single(Function(B) B.Focused).SelectedText = Testo
     End Sub
 
-    ' 3.31: a number typed in a counter's cell, after one click on it, is the counter saved.
+    ' A number typed in a counter's cell, after one click on it, is the counter saved.
     <Fact>
     Public Sub ContatoreDigitatoSalvato()
         Dim S = Sistema()
@@ -95,7 +95,7 @@ Public Class ImpostazioniTest
         Assert.Equal(5, CInt(S.Tabella("SELECT countervalue FROM so_counters").Rows(0)(0)))
     End Sub
 
-    ' 10.2: the password typed in the new-user dialog (one click on its cell) is the user's, and stays masked once typed.
+    ' The password typed in the new-user dialog (one click on its cell) is the user's, and stays masked once typed.
     <Fact>
     Public Sub PasswordDigitataNelNuovoUtente()
         Dim S = Sistema()
@@ -133,7 +133,7 @@ Public Class ImpostazioniTest
         S2.CN.Close()
     End Sub
 
-    ' 3.33: two archives of a table that swap their indices keep their own records.
+    ' Two archives of a table that swap their indices keep their own records.
     <Fact>
     Public Sub ArchiviScambiatiTengonoIRecord()
         Dim S = Sistema()

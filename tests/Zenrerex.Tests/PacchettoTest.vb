@@ -100,7 +100,7 @@ Public Class PacchettoTest
         Assert.Equal("E365DA", E.CodiceErrore)
     End Sub
 
-    ' 8.5: a field unticked in the advanced table export, with one click on its tick box, is left out of the package.
+    ' A field unticked in the advanced table export, with one click on its tick box, is left out of the package.
     <Fact>
     Public Sub CampoToltoDallEsportazioneAvanzata()
         Dim E As New CPocketSell.CErrore

@@ -107,7 +107,7 @@ Public Class ParametriTest
         Assert.Equal("Verdi Srl", S.Tabella("SELECT nome FROM anagrafe WHERE codice='A1'").Rows(0)("nome"))
     End Sub
 
-    ' 3.5: in the read-trigger list a trigger copied and pasted on the first row goes in after it, and the triggers
+    ' In the read-trigger list a trigger copied and pasted on the first row goes in after it, and the triggers
     ' that followed that row stay.
     <Fact>
     Public Sub TriggerIncollatoTieneLeRigheSeguenti()

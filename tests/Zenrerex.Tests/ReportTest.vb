@@ -217,7 +217,7 @@ Public Class ReportTest
         T.Start()
     End Sub
 
-    ' 6.12: the super user's report designer opens on the report it is given, drawn as the preview draws it, and closes.
+    ' The super user's report designer opens on the report it is given, drawn as the preview draws it, and closes.
     <Fact>
     Public Sub ProgettistaReportMostraIlReport()
         Ambiente.NuovoSistema()
@@ -355,7 +355,7 @@ Public Class ReportTest
         Assert.DoesNotContain("<D>", T.Text)
     End Sub
 
-    ''' <summary>6.5: a label template made with its button over a table, its SQL given every row (6.9), saved, printed from a record
+    ''' <summary>A label template made with its button over a table, its SQL given every row, saved, printed from a record
     ''' as the list's print verb does (CAnagrafica.10.vb) and shown in the preview; returns the preview's text.</summary>
     Private Function StampaEtichette(Valori As String(), Optional Imposta As Action(Of CEditorEtichetta) = Nothing) As TXTextControl.TextControl
         Dim S = Ambiente.NuovoSistema()

@@ -33,7 +33,7 @@ Public Class SchedaAzioniTest
         Return Cerca(MMain.FM.BottoniMenuPop)
     End Function
 
-    ' 4.36: the card's history tab (CStorico, CERCA) lists the records of other tables that link to the record;
+    ' The card's history tab (CStorico, CERCA) lists the records of other tables that link to the record;
     ' one double-clicked opens in its own card window.
     <Fact>
     Public Sub StoricoElencaEApreIRecordCollegati()
@@ -62,7 +62,7 @@ Public Class SchedaAzioniTest
         Assert.True(Scheda.ChiudiDettaglio(E), E.MessaggioErrore)
     End Sub
 
-    ' 4.9: archives are refused at FREE (the card's Actions offer only the upgrade); as super user a new archive
+    ' Archives are refused at FREE (the card's Actions offer only the upgrade); as super user a new archive
     ' takes the saved record out of the section's list and into the archive's; removed from it, it has no archive again.
     <Fact>
     Public Sub NuovoArchivioTogliELaSchedaDallElenco()
@@ -124,7 +124,7 @@ Public Class SchedaAzioniTest
         Return D
     End Function
 
-    ' 4.19: the modifiers of a detail table (+%, -%, zero, reset from its Modificatori button) change the selected
+    ' The modifiers of a detail table (+%, -%, zero, reset from its Modificatori button) change the selected
     ' row's modifier cell and its price is recalculated from it; the other row stays.
     <Fact>
     Public Sub ModificatoriSulleRigheSelezionate()
@@ -140,7 +140,7 @@ Public Class SchedaAzioniTest
         Assert.True(D.ChiudiDettaglio(E), E.MessaggioErrore)
     End Sub
 
-    ' 4.20: the table's standard comment (its Commenti button, one comment so no menu) lists the rows of the comment's
+    ' The table's standard comment (its Commenti button, one comment so no menu) lists the rows of the comment's
     ' table; the one clicked is copied into the selected detail row.
     <Fact>
     Public Sub CommentoStandardNellaRigaSelezionata()

@@ -60,7 +60,7 @@ Public Class ScriptTest
         End Using
     End Sub
 
-    ' Job 7.2: the "Edit" link of a script row opens its editor; the click closes the cell's link, and the program goes on.
+    ' The "Edit" link of a script row opens its editor; the click closes the cell's link, and the program goes on.
     <Fact>
     Public Sub LinkModificaApreLoScript()
         Dim S As CSistema = Ambiente.NuovoSistema()

@@ -337,7 +337,7 @@ Public Class SincroCloudTest
         Assert.NotEqual(Threading.Thread.CurrentThread.ManagedThreadId, Filo)
     End Sub
 
-    ''' <summary>A cloud database turned local (11.6) from the main window stays open as a local one (keys, account and menu updated).</summary>
+    ''' <summary>A cloud database turned local from the main window stays open as a local one (keys, account and menu updated).</summary>
     <Fact>
     Public Sub DataBaseCloudTrasformatoInLocale()
         Dim Account As CPocketSell.CSettaggi = NuovoAccount()

@@ -88,7 +88,7 @@ Public Class StatiDocumentoTest
         Return CDbl(S.Tabella("SELECT giacenza FROM articoli").Rows(0)(0))
     End Function
 
-    ' 13.6: states and a move defined in the field editor; the card offers the states and saving the
+    ' States and a move defined in the field editor; the card offers the states and saving the
     ' document in the state with the move takes its rows' quantities off the stock.
     <Fact>
     Public Sub StatiDefinitiNelCampoMuovonoLaGiacenza()
@@ -123,7 +123,7 @@ Public Class StatiDocumentoTest
         D1.FORMD.Close()
     End Sub
 
-    ' 13.7: a matching set in the lookup field's editor (FAbbinamenti, the value picked in FEditorAbbinamento);
+    ' A matching set in the lookup field's editor (FAbbinamenti, the value picked in FEditorAbbinamento);
     ' picking the linked record on the card fills the matched field.
     <Fact>
     Public Sub AbbinamentoRiempieIlCampoDalRecordScelto()
