@@ -3,7 +3,7 @@ Imports DevExpress.XtraBars
 Partial Class CAnagrafica
 
     ''' <summary>
-    ''' Popup verbs of a list page (CAnagrafica.5 to .8). Tag(0) is the verb; the list verbs work
+    ''' Popup verbs of a list page (CAnagrafica.Albero, .Calendario, .MenuDestro and .UtentiAgenda). Tag(0) is the verb; the list verbs work
     ''' on the selected rows of CTabella1 through the same CDati, CPocketSell and FMain calls the
     ''' card uses (CPocketSell.PremoBottonePOPDettaglio).
     ''' </summary>
@@ -27,7 +27,7 @@ Partial Class CAnagrafica
                 Case "AGGIORNAGRIGLIA"
                     FM.ForzaAggiornaAnagrafica(CTabella1.NomeTabella, Errore)
                 Case "AUTOMATICA", "FISSA"
-                    ' As the grid's own menu: the width mode is saved in the table's parameters (CTabella.5.vb:128).
+                    ' As the grid's own menu: the width mode is saved in the table's parameters (CTabella.Azioni.vb:128).
                     CTabella1.PremoBottonePOP(sender, e)
                 Case "SCELTACOLONNE"
                     CTabella1.VistaGriglia.ColumnsCustomization()

@@ -350,7 +350,7 @@ Partial Class CDati
     Vista = 9
     CatalogoPDF = 10
     WebView = 11
-    ' moduli dell'altra versione (FMain.4, FMain.10, FTabella.5, FPromemoria): mai creati da questa
+    ' moduli dell'altra versione (FMain.GeneraMenu, FMain.PagineSpeciali, FTabella.Duplicazione, FPromemoria): mai creati da questa
     Report = 12
     Charts = 13
     Link = 14

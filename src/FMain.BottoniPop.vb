@@ -4,7 +4,7 @@ Partial Friend Class FMain
 
     ''' <summary>
     ''' Popup verbs of the main window. Tag(0) is the verb; the other items are what the menu
-    ''' builder put there (FMain.5, .6, .10, .11, .14). Each verb runs the code that already does it.
+    ''' builder put there (FMain.AggiungiDettaglio, .SincroSilenzioso, .PagineSpeciali, .MenuBarra, .LinkNios). Each verb runs the code that already does it.
     ''' </summary>
     Public Sub PremoBottonePOP(sender As Object, e As ItemClickEventArgs)
         Dim Tag() As Object = e.Item.Tag
@@ -21,7 +21,7 @@ Partial Friend Class FMain
                 Case "APRIDATABASE"
                     ApriDatabase(Tag(1), NT.AccountAttuale)
                 Case "APRISCHEMA"
-                    ' Tag: verb, schema row, module, starting tab, GGUID, object (FMain.5.vb).
+                    ' Tag: verb, schema row, module, starting tab, GGUID, object (FMain.AggiungiDettaglio.vb).
                     Dim Schema As CDettaglio = AggiungiDettaglioSchema(CType(Tag(2), CDati.CModulo).NomeTabella, Tag(4), Tag(1)(0), Errore)
                     If Not IsNothing(Schema) Then AggiungiDettaglioSchema(Schema, Tag(3), Errore)
                 Case "AZIONEWEB"

@@ -90,7 +90,7 @@ Public Class AcquistoTest
         Dim S = Principale()
         Dim P = Server()
         Try
-            ' Start-up (FMain.3.vb), the first clock tick after the menu was built, and the errors collected for the close.
+            ' Start-up (FMain.Caricamento.vb), the first clock tick after the menu was built, and the errors collected for the close.
             MMain.NT.InformaAvvio()
             Assert.Equal("open", Registro("stat").Single()("event").ToString)
             Dim E As New CPocketSell.CErrore

@@ -141,7 +141,7 @@ Public Class ElenchiTest
         Dim R As DataRow = A.CTabella1.AggiungiRiga(True)
         R("nome") = "Neri"
         Dim E As New CPocketSell.CErrore
-        ' As the SAVE button (CAnagrafica.4.vb:418).
+        ' As the SAVE button (CAnagrafica.Agenda.vb:418).
         Assert.True(MMain.DB.SalvaTabella(MMain.NT.Sistema, A.CTabella1, "", "", "", 0, False, E), E.MessaggioErrore)
         Assert.Equal(1, Righe("SELECT * FROM clienti WHERE nome='Neri' AND eli=0").Rows.Count)
     End Sub
@@ -209,7 +209,7 @@ Public Class ElenchiTest
     <Fact>
     Public Sub CampoEliminatoSparisceDaOgniElenco()
         Dim A As CAnagrafica = Apri(CDati.TipoModulo.Anagrafica)
-        ' A second section on the table, as the menu makes one for each section (FMain.4.vb:225).
+        ' A second section on the table, as the menu makes one for each section (FMain.GeneraMenu.vb:225).
         Dim V As FMain.CVoceMenu = A.VoceMenu, M As CDati.CModulo = V.Modulo
         Dim V2 As New FMain.CVoceMenu With {.Voce = V.Voce, .Etichetta = "Sezione 2", .StringaSQL = V.StringaSQL,
             .Modulo = New CDati.CModulo With {.GGUIDModulo = Guid.NewGuid.ToString, .NomeTabella = M.NomeTabella, .TipoModulo = M.TipoModulo, .Parametri = M.Parametri, .Visualizzabile = M.Visualizzabile, .TipoClient = M.TipoClient}}
@@ -232,7 +232,7 @@ Public Class ElenchiTest
         A.CTabella1.VistaGriglia.SelectRow(0)
         Verbo(A, "METTIINCESTINO")
         Assert.Equal(1, Righe("SELECT * FROM clienti WHERE eli<>0").Rows.Count)
-        ' The trash entry as the menu makes it for editions that have one (FMain.4.vb:644).
+        ' The trash entry as the menu makes it for editions that have one (FMain.GeneraMenu.vb:644).
         Dim V As FMain.CVoceMenu = A.VoceMenu
         A.VoceMenu = New FMain.CVoceMenu With {.Voce = V.Voce, .Modulo = V.Modulo, .Cestino = 1, .Etichetta = MMain.NT.TR("GARBAGE"), .StringaSQL = "SELECT * FROM clienti WHERE ELI<>0"}
         Assert.Equal(1, A.CTabella1.TabellaDati.Rows.Count)

@@ -356,7 +356,7 @@ Public Class ReportTest
     End Sub
 
     ''' <summary>A label template made with its button over a table, its SQL given every row, saved, printed from a record
-    ''' as the list's print verb does (CAnagrafica.10.vb) and shown in the preview; returns the preview's text.</summary>
+    ''' as the list's print verb does (CAnagrafica.Azioni.vb) and shown in the preview; returns the preview's text.</summary>
     Private Function StampaEtichette(Valori As String(), Optional Imposta As Action(Of CEditorEtichetta) = Nothing) As TXTextControl.TextControl
         Dim S = Ambiente.NuovoSistema()
         NuovaTabella(S, "clienti", "ragione", CDati.TipoCampo.Testo)

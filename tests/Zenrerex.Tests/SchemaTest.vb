@@ -70,7 +70,7 @@ Public Class SchemaTest
     Public Sub SezioneNelMenu()
         Dim S As CSistema = Ambiente.NuovoSistema()
         Dim E As New CPocketSell.CErrore
-        ' The user categories made as the first-run wizard makes them (FStart.3.vb:153).
+        ' The user categories made as the first-run wizard makes them (FStart.CreaSistema.vb:153).
         Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
         Assert.True(MMain.DB.CreaTabella("fornitori", S, E), E.MessaggioErrore)
         MMain.FM = New FMain
@@ -211,7 +211,7 @@ Public Class SchemaTest
         For i As Integer = 1 To 3
             Assert.True(S.EseguiSQL("INSERT INTO prove (gguid,ind,uta,quando) VALUES ('p" & i & "'," & i & ",'u" & i & "'," & MMain.NT.NDATASQL(New Date(2024, i, 10), S.TipoDB) & ")", E, "T5"), E.MessaggioErrore)
         Next
-        ' CDati.14.vb:285
+        ' CDati.CampiBase.vb:285
         Dim T As DataTable = S.Tabella("Select top 1 gguid,ind FROM prove order by ind desc")
         Assert.Equal("p3", T.Rows.Cast(Of DataRow).Single()("gguid"))
         Assert.Equal(2, S.Tabella("SELECT * FROM prove WHERE [quando] BETWEEN " & MMain.NT.NDATA(New Date(2024, 2, 1)) & " AND " & MMain.NT.NDATA(New Date(2024, 3, 31))).Rows.Count)

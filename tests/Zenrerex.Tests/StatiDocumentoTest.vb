@@ -166,7 +166,7 @@ Public Class StatiDocumentoTest
     End Sub
 
     ' A suspended document whose rows sum to a fractional quantity keeps it under a decimal-comma locale
-    ' (ControllaDocumentiInSospeso, cDati.10.vb:88).
+    ' (ControllaDocumentiInSospeso, CDati.DocumentiInSospeso.vb:88).
     <Fact>
     Public Sub QuantitaSospesaFrazionariaConVirgolaLocale()
         Dim S = Ambiente.NuovoSistema()
