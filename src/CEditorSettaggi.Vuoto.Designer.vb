@@ -1,4 +1,0 @@
-Partial Class CEditorSettaggi
-    Inherits System.Windows.Forms.UserControl
-
-End Class
