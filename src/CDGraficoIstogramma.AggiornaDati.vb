@@ -48,6 +48,7 @@ Partial Class CDGraficoIstogramma
                 Else
                     SQL &= " AND eli=-1000"
                 End If
+                If Not NT.FiltroRacchiuso(FILTRO) Then FM.VisualizzaErrore(NT.TR("SQLNOCORRET") & " (" & FILTRO & ")") : Continue For
                 If FILTRO <> "" Then SQL &= " AND (" & FILTRO & ")"
                 SQL &= " ORDER BY " & [CDATE]
 

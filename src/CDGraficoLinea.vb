@@ -104,6 +104,7 @@ Partial Friend Class CDGraficoLinea
                                 SQL = "SELECT " & CNUMBER & "," & nCAMPO & " FROM " & NL & " WHERE [" & [CDATE] & "] BETWEEN " & ListaS(0) & " AND " & ListaS(1) & " AND eli=-1000 AND arc<9000"
                             End If
                             If FILTRO <> "" Then
+                                If Not NT.FiltroRacchiuso(FILTRO) Then FM.VisualizzaErrore(NT.TR("SQLNOCORRET") & " (" & FILTRO & ")") : Continue For
                                 SQL &= " AND (" & FILTRO & ") ORDER BY " & [CDATE]
                             Else
                                 SQL &= " ORDER BY " & [CDATE]

@@ -215,6 +215,7 @@ Friend Class CDGraficoTorta
         Else
           sql = "SELECT SUM(" & CampoControllo & ") as ttt FROM " & Tabella & " WHERE [" & Campodata & "] BETWEEN " & Range(0) & " AND " & Range(1) & " AND eli=-1000 AND arc<9000"
         End If
+        If Not NT.FiltroRacchiuso(FiltroSQL) Then FM.VisualizzaErrore(NT.TR("SQLNOCORRET") & " (" & FiltroSQL & ")") : Continue For
         If FiltroSQL <> "" Then sql &= " AND (" & FiltroSQL & ")"
         Dim tbn = NT.Sistema.Tabella(sql)
         Dim ett As String = Coppia("LABEL")

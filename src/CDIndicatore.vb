@@ -88,6 +88,7 @@ Partial Class CDIndicatore
                 Else
                     Wsql = "SELECT SUM(" & CampoC & ") as ttt FROM " & NomeT & " WHERE [" & CampoD & "] BETWEEN " & Dati(0) & " AND " & Dati(1) & " AND eli=-1000 AND arc<9000"
                 End If
+                If Not NT.FiltroRacchiuso(SQL) Then FM.VisualizzaErrore(NT.TR("SQLNOCORRET") & " (" & SQL & ")") : Exit Sub
                 If SQL <> "" Then Wsql &= " AND (" & SQL & ")"
 
                 Dim TAB As DataTable = NT.Sistema.Tabella(Wsql)

@@ -103,6 +103,7 @@ Partial Class CDObbiettivoR
                         "WHERE [" & Cdata & "] BETWEEN " & Dati(0) & " AND " & Dati(1) & " " & _
                         "AND eli=-1000 AND arc<9000"
                 End If
+                If Not NT.FiltroRacchiuso(SQL) Then FM.VisualizzaErrore(NT.TR("SQLNOCORRET") & " (" & SQL & ")") : Exit Sub
                 If SQL <> "" Then SQLAttuale = SQLAttuale & " AND (" & SQL & ")"
                 Dim TA As DataTable = NT.Sistema.Tabella(SQLAttuale)
                 LabelComponent1.Text = 0

@@ -195,6 +195,7 @@ Friend Class CDTabella
                 Me.GridColumn2.FieldName = "so_so"
 
                 If SQLFILTER <> "" Then
+                    If Not MMain.NT.FiltroRacchiuso(SQLFILTER) Then MMain.FM.VisualizzaErrore(MMain.NT.TR("SQLNOCORRET") & " (" & SQLFILTER & ")") : Exit Sub
                     Sql &= " AND (" & SQLFILTER & ")"
                 End If
 

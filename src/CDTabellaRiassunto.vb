@@ -224,6 +224,7 @@ Friend Class CDTabellaRiassunto
 
                 GridColumn2.FieldName = "so_so"
 
+                If Not NT.FiltroRacchiuso(SQL) Then FM.VisualizzaErrore(NT.TR("SQLNOCORRET") & " (" & SQL & ")") : Exit Sub
                 If SQL <> "" Then STRSQL &= " AND (" & SQL & ")"
                 If ORDERSQL <> "" Then
                     STRSQL &= " ORDER BY " & ORDERSQL

@@ -189,6 +189,34 @@ Partial Friend Class CPocketSell
         Return ListaRitorno
     End Function
 
+    ''' <summary>
+    ''' True when a free SQL filter, put inside " AND (" and ")", stays inside those brackets: outside
+    ''' quotes and [names] it closes no bracket it did not open, leaves none open and holds no comment
+    ''' that could hide one. For example "(a=1 OR b=')')" is True, "a=1) OR (b=2" is False.
+    ''' </summary>
+    Public Function FiltroRacchiuso(Filtro As String) As Boolean
+        Dim Livello As Integer = 0
+        Dim Chiusura As String = ""
+        For I As Integer = 1 To Len(Filtro)
+            Dim C As String = Mid(Filtro, I, 1)
+            If Chiusura <> "" Then
+                If C = Chiusura Then Chiusura = ""
+            ElseIf C = "'" Or C = """" Or C = "`" Then
+                Chiusura = C
+            ElseIf C = "[" Then
+                Chiusura = "]"
+            ElseIf C = "(" Then
+                Livello += 1
+            ElseIf C = ")" Then
+                Livello -= 1
+                If Livello < 0 Then Return False
+            ElseIf Mid(Filtro, I, 2) = "--" Or Mid(Filtro, I, 2) = "/*" Then
+                Return False
+            End If
+        Next
+        Return Livello = 0 And Chiusura = ""
+    End Function
+
     Public Function EstraiDizionarioCondizioni(Stringa As String) As Dictionary(Of String, String)
         Dim ListaRitorno As List(Of String) = EstraiListaCondizioni(Stringa)
         Dim DizionarioRitorno = New Dictionary(Of String, String)
