@@ -190,6 +190,12 @@ Partial Class CPaginaStore
                     End Using
                     Pacchetto = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(File.ReadAllText(MMain.NT.PercorsoTemp & "estrazione.txt"))
 
+                    If Not MMain.NT.ControllaSuperSeme(Pacchetto, MMain.Errore) Then
+                        MMain.FM("", "") = False
+                        MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
+                        Exit Sub
+                    End If
+
                     Dim Sincro As New CSincro
                     If Not Sincro.InstallaPacchetto(MMain.NT.AccountMCP(MMain.NT.AccountAttuale), MMain.NT.Sistema, True, Pacchetto, False, True, False, False, MMain.Errore, MMain.FM.NavButton2, MMain.FM.TileNavPane1, True) Then
                         MMain.FM("", "") = False

@@ -211,6 +211,27 @@ Public Class AcquistoTest
         End Try
     End Sub
 
+    ''' <summary>An add-on the store page installs, made for another seed, asks the admin as My Zenrerex does; answered No, nothing is installed.</summary>
+    <Fact>
+    Public Sub NegozioNonInstallaIlPacchettoDiUnAltroSeme()
+        Dim E As New CPocketSell.CErrore
+        Dim Origine As CSistema = Ambiente.NuovoSistema()
+        Origine.Seme = "MAGAZZINO"
+        Assert.True(MMain.DB.CreaTabella("clienti", Origine, E), E.MessaggioErrore)
+        Dim P = Server()
+        Try
+            Assert.True(MMain.NT.SalvaPacchetto(Path.Combine(Cartella, "templates", "magazzino." & MMain.EstensionePacchetto), New CSincro().EstraiDataBase(Origine, True, E), E, MMain.DB.ElencoCampiFileXEsportazione(Origine, New List(Of String) From {"*"})), E.MessaggioErrore)
+            Dim S = Principale()
+            Dim Negozio As New CPaginaStore
+            ' Yes to install the add-on, then No to the question on the seed.
+            Rispondi(Of FMessaggio)(Sub(M) Rispondi(Of FMessaggio)(Sub(N) N.Valore = FMessaggio.TipoMessaggio.No))
+            Negozio.WebBrowser2.Navigate("install://app.packages.example/templates/magazzino." & MMain.EstensionePacchetto)
+            Assert.Equal(0, S.Tabella("SELECT * FROM so_tables WHERE tablename='clienti'").Rows.Count)
+        Finally
+            Ferma(P)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ModelliOnLineDalServer()
         Dim E As New CPocketSell.CErrore
