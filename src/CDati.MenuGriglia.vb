@@ -159,6 +159,7 @@ Partial Friend Class CDati
                             TEMP.GGUIDRifOLD = "" 'gguid old vale sono per sostituzione file
                             TEMP.NomeCampo = CC.NomeCampo
                             TEMP.NomeTabella = CC.NomeTabella 'nome della tabella
+                            If TA.ElencoTEMPFile.ContainsKey(SGUID) Then TA.ElencoTEMPFile.Remove(SGUID)
                             TA.ElencoTEMPFile.Add(SGUID, TEMP)
                         End If
                     End If
@@ -407,6 +408,7 @@ Partial Friend Class CDati
                             TEMP.GGUIDRifOLD = "" 'gguid old vale sono per sostituzione file
                             TEMP.NomeCampo = CC.NomeCampo 'nome del campo
                             TEMP.NomeTabella = CC.NomeTabella 'nome della tabella
+                            If TA.ElencoTEMPFile.ContainsKey(SGUID) Then TA.ElencoTEMPFile.Remove(SGUID)
                             TA.ElencoTEMPFile.Add(SGUID, TEMP)
                         End If
                     End If

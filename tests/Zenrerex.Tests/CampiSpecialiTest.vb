@@ -199,6 +199,75 @@ Public Class CampiSpecialiTest
         D.FORMD.Close()
     End Sub
 
+    ' A card whose extra table Righe holds one saved row, with that table's page shown; T is the table.
+    Private Function SchedaConRigaSalvata(S As CSistema, Righe As String, ByRef T As CTabella) As CDettaglioMobile
+        Dim Tab = Tabella(S, "nome", CDati.TipoCampo.Testo)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""" & Righe & """]}' WHERE tablename='" & Tab & "'", E, "T1"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Dim D = Scheda(Tab)
+        T = D.TabelleAggiuntive(Righe)
+        T.AggiungiRiga()
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim Pagina As Control = T
+        While Not TypeOf Pagina Is DevExpress.XtraTab.XtraTabPage : Pagina = Pagina.Parent : End While
+        D.ContenitoreTAB.SelectedTabPage = Pagina
+        Return D
+    End Function
+
+    ' A file loaded on a row already saved, then deleted before the card is saved again, leaves the row without a file.
+    <Fact>
+    Public Sub FileCaricatoEPoiEliminatoNellaRigaSalvata()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Righe = Tabella(S, "allegato", CDati.TipoCampo.File)
+        Dim T As CTabella = Nothing
+        Dim D = SchedaConRigaSalvata(S, Righe, T)
+        Dim Griglia = Discendenti(T).OfType(Of DataGridView).First
+        Dim Voce = Function(Verbo As String)
+                       Griglia.CurrentCell = Griglia.Rows(0).Cells(Griglia.Columns.Cast(Of DataGridViewColumn).First(Function(C) C.DataPropertyName = "file_allegato").Index)
+                       Griglia.BeginEdit(False)
+                       Mouse(Discendenti(Discendenti(T).OfType(Of DevExpress.XtraEditors.ButtonEdit).First).OfType(Of TextBox).First, "OnClick", 5, 5)
+                       Return MMain.FM.BottoniMenuPop.First(Function(B) TypeOf B.Tag Is Object() AndAlso CStr(B.Tag(0)) = Verbo)
+                   End Function
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(Origine, "riga")
+        RispondiFile(Origine)
+        Voce("CARICAFILE").PerformClick()
+        Voce("CANCELLAFILE").PerformClick()
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Righe).Rows(0)
+        Assert.Equal({"", ""}, {CStr(R("file_allegato")), CStr(R("allegato"))})
+        D.FORMD.Close()
+    End Sub
+
+    ' An image loaded on a row already saved, then deleted before the card is saved again, leaves the row without an image.
+    <Fact>
+    Public Sub ImmagineCaricataEPoiEliminataNellaRigaSalvata()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Righe = Tabella(S, "foto", CDati.TipoCampo.Immagine)
+        Dim T As CTabella = Nothing
+        Dim D = SchedaConRigaSalvata(S, Righe, T)
+        Dim Griglia = Discendenti(T).OfType(Of DataGridView).First
+        Griglia.CurrentCell = Griglia.Rows(0).Cells(Griglia.Columns.Cast(Of DataGridViewColumn).First(Function(C) C.DataPropertyName = "thumb_foto").Index)
+        ' the image cell's menu items, as its click makes them
+        Dim Voce = Function(Verbo As String)
+                       Dim B = MMain.FM.AggiungiVocePopMenu("", {Verbo, T.VistaGriglia, T.VistaGriglia.FocusedColumn.Tag}, Nothing, False)
+                       AddHandler B.ItemClick, AddressOf MMain.DB.PremoBottonePOPDaGriglia
+                       Return B
+                   End Function
+        Dim Foto = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".png")
+        Using B As New Drawing.Bitmap(30, 20)
+            B.Save(Foto, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        RispondiFile(Foto)
+        Voce("CARICAIM").PerformClick()
+        Voce("CANCELLAIM").PerformClick()
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim R As DataRow = S.Tabella("SELECT * FROM " & Righe).Rows(0)
+        Assert.Equal("", CStr(R("foto")))
+        Assert.True(IsDBNull(R("thumb_foto")))
+        D.FORMD.Close()
+    End Sub
+
     ''' <summary>The link the HTML editor's link button L writes from a link dialog filled with Valori (key, value...), read back as its click reads it.</summary>
     Private Function LinkInserito(L As Func(Of FHtml, DevExpress.XtraBars.BarButtonItem), ParamArray Valori() As String) As Newtonsoft.Json.Linq.JObject
         Ambiente.NuovoSistema()
