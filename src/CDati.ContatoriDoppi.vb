@@ -200,6 +200,7 @@ Partial Friend Class CDati
                             End If
                         End If
                     Next
+                    ACodice.Parametri.Add("records", Lista)
                     Ritorno.Add(ACodice)
 
                 End If

@@ -69,6 +69,19 @@ Public Class ImpostazioniTest
         Assert.Equal(7, CInt(S.Tabella("SELECT countervalue FROM so_counters").Rows(0)(0)))
     End Sub
 
+    ' The check of all counters names the records that share a counter value.
+    <Fact>
+    Public Sub ContatoreDoppioNominaIRecord()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("fatture", S, E), E.MessaggioErrore)
+        Dim Campo As New CDati.CCampo With {.NomeCampo = "numero", .NomeTabella = "fatture", .EtichettaCampo = "numero", .TipoCampo = CDati.TipoCampo.ContatoreGlobale, .VisualizzaColonna = True}
+        Assert.True(MMain.DB.SalvaCampo(Campo, S, E, False) AndAlso MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO fatture (gguid,numero) VALUES ('f1','FT-0007/A')", E, "T1") AndAlso S.EseguiSQL("INSERT INTO fatture (gguid,numero) VALUES ('f2','FT-0007/A')", E, "T2"), E.MessaggioErrore)
+        Dim Avviso = Assert.Single(MMain.DB.ControlloTotaleContatoriDoppi(S, E))
+        Dim Records = CType(Avviso.Parametri("records"), IEnumerable(Of Object)).Cast(Of Dictionary(Of String, Object))
+        Assert.Equal({"f1", "f2"}, Records.Select(Function(R) CStr(R("gguid"))).OrderBy(Function(G) G))
+    End Sub
+
     ''' <summary>A click on a grid's cell, as the user makes it: the cell becomes the current one and its editor opens.</summary>
     Private Shared Sub Clic(T As DataGridView, Colonna As Integer, Riga As Integer)
         T.CurrentCell = T(Colonna, Riga)
