@@ -424,7 +424,7 @@ Partial Friend Class CDati
                     ' Only errore is written.
                     If Not PNL.Load(CE) Then
                         errore.CodiceErrore = "P-EX-SAVE"
-                        errore.CodiceErrore = errore.MessaggioErrore
+                        errore.MessaggioErrore = CE.Message
                     End If
                 Next
 

@@ -230,7 +230,7 @@ Partial Class CDati
 
                 If tabella.Delete(MyError) = False Then
                     errore.CodiceErrore = "P-EX-SAVE"
-                    errore.CodiceErrore = errore.MessaggioErrore
+                    errore.MessaggioErrore = MyError.Message
                     Return False
                 End If
 

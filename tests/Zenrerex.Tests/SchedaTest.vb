@@ -152,6 +152,57 @@ Public Class SchedaTest
         Assert.Equal(1, A.CTabella1.VistaGriglia.RowCount)
     End Sub
 
+    ''' <summary>A custom panel whose Load and Delete fail with its own message.</summary>
+    Private Class PannelloCheNonCarica
+        Implements IPanelE
+        Public Property GGUID As String Implements IPanelE.GGUID
+        Public Property SEED As String = "*" Implements IPanelE.SEED
+        Public Property TableName As String = "clienti" Implements IPanelE.TableName
+        Public Property PanelName As String Implements IPanelE.PanelName
+        Public Property PanelControl As Windows.Forms.Control Implements IPanelE.PanelControl
+        Public Property Detail As CZenrerex.CDetail Implements IPanelE.Detail
+        Public Property N4 As CZenrerex Implements IPanelE.N4
+        Public Property Version As Integer Implements IPanelE.Version
+        Public Function Load(errorn As CZenrerex.CError) As Boolean Implements IPanelE.Load
+            errorn.Message = "archivio del pannello assente"
+            Return False
+        End Function
+        Public Function Save(errorn As CZenrerex.CError) As Boolean Implements IPanelE.Save
+            Return True
+        End Function
+        Public Function Setup(errorn As CZenrerex.CError) As Boolean Implements IPanelE.Setup
+            Return True
+        End Function
+        Public Function Update(errorn As CZenrerex.CError) As Boolean Implements IPanelE.Update
+            Return True
+        End Function
+        Public Function Delete(errorn As CZenrerex.CError) As Boolean Implements IPanelE.Delete
+            Return Load(errorn)
+        End Function
+    End Class
+
+    ''' <summary>A saved record's card reloaded with a panel that cannot load gives the panel's message.</summary>
+    <Fact>
+    Public Sub PannelloCheNonCaricaDaIlSuoErrore()
+        Sezione()
+        Assert.True(MMain.NT.Sistema.EseguiSQL("INSERT INTO clienti (gguid,tid,eli,arc,ut,uta,ind,nome) VALUES ('g1',1,0,0,'','',1,'Rossi')", E, "T1", False), E.MessaggioErrore)
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("clienti", "g1", E)
+        D.ListaPannelli.Add(New PannelloCheNonCarica)
+        MMain.DB.CaricaDettaglio(MMain.NT.Sistema, D, E)
+        Assert.Contains("archivio del pannello assente", E.MessaggioErrore)
+    End Sub
+
+    ''' <summary>A record put in the trash with a panel that cannot delete gives the panel's message.</summary>
+    <Fact>
+    Public Sub PannelloCheNonEliminaDaIlSuoErrore()
+        Sezione()
+        Assert.True(MMain.NT.Sistema.EseguiSQL("INSERT INTO clienti (gguid,tid,eli,arc,ut,uta,ind,nome) VALUES ('g1',1,0,0,'','',1,'Rossi')", E, "T1", False), E.MessaggioErrore)
+        Dim D As IDettaglio = MMain.FM.CaricaDettaglioMobile("clienti", "g1", E)
+        D.ListaPannelli.Add(New PannelloCheNonCarica)
+        Assert.False(MMain.DB.EliminaPerCestino(MMain.NT.Sistema, D, E))
+        Assert.Contains("archivio del pannello assente", E.MessaggioErrore)
+    End Sub
+
     ''' <summary>An amount given as text with the local decimal comma keeps its cents in the card's field.</summary>
     <Fact>
     Public Sub ImportoConVirgolaLocaleTieneIDecimali()
