@@ -127,9 +127,8 @@ Partial Class CEditorVista
 
 
                         Dim nuovatraccia As New Dictionary(Of String, String)
-                        ' The copied entry keeps the link fields of the row above but takes this
-                        ' row's own gguid column.
-                        nuovatraccia.Add("gguid", riga.Item("gguid"))
+                        ' The copied entry keeps the record and link fields of the row above.
+                        nuovatraccia.Add("gguid", gguid)
                         nuovatraccia.Add("fname", fname)
                         nuovatraccia.Add("fvalue", fvalue)
                         nuovatraccia.Add("fname2", fname2)
@@ -170,19 +169,20 @@ Partial Class CEditorVista
                     ' PreparaCampoXSQL stands as the whole SQL literal.
                     Dim valore1 As String = oObject.Item("cond").ToString        ' Mi serve per il .Like, se fosse una stringa
                     Dim Valore As String = oObject.Item("cond").ToString
+                    Dim Valore2 As String = ""
                     If tipo = CDati.TipoCampo.Data Then
                         If CInt(oObject.Item("tcond")) = 7 Then
-                            If Not Valore.Contains(",") Then
+                            If Valore.Contains(",") Then
                                 Dim valori As String() = Split(Valore, ",")
                                 Valore = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, valori(0))
-                                Dim Valore2 As String = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, valori(1))
+                                Valore2 = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, valori(1))
                             Else
                                 Valore = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, Valore)
-                                Dim Valore2 As String = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, Valore)
+                                Valore2 = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, valore1)
                             End If
                         Else
                             Valore = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, Valore)
-                            Dim Valore2 As String = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, Valore)
+                            Valore2 = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, valore1)
                         End If
                     Else
                         Valore = MMain.DB.PreparaCampoXSQL(tipo, MMain.NT.Sistema.TipoDB, Valore)
@@ -208,6 +208,8 @@ Partial Class CEditorVista
                         Case 6
                             Sql &= " >="
                             Sql &= Valore
+                        Case 7
+                            Sql &= " BETWEEN " & Valore & " AND " & Valore2
                         Case 8
                             ' Quotes are doubled inside the pattern, for example O'Neil becomes
                             ' LIKE '%O''Neil%'.

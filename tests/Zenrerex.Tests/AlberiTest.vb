@@ -150,4 +150,63 @@ Public Class AlberiTest
             MMain.FM.Dispose()
         End Try
     End Sub
+
+    ' A view of customers with their orders: the second order of a customer has a row of its own that
+    ' takes the customer's name from the row above. The name changed in that row's box and saved is the
+    ' customer's.
+    <Fact>
+    Public Sub NomeCambiatoNellaRigaDelSecondoOrdine()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E) AndAlso MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Testo, "ordini", "articolo", "Articolo"), S, E, False, False, False), E.MessaggioErrore)
+        For Each Q In {"INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", "INSERT INTO ordini (gguid,gguidp,ind,articolo) VALUES ('o1','c1',1,'viti')", "INSERT INTO ordini (gguid,gguidp,ind,articolo) VALUES ('o2','c1',2,'bulloni')"}
+            Assert.True(S.EseguiSQL(Q, E, "T1", False), E.MessaggioErrore)
+        Next
+        Dim Campo = Function(T As String, C As String) "{""gguid"":""" & C & """,""tablename"":""" & T & """,""fieldname"":""" & C & """,""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}"
+        Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[" & Campo("clienti", "nome") & "," & Campo("ordini", "articolo") & "]," &
+            """tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}"
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            Dim V = ApriVista(S, E)
+            Dim Righe = V.CTabella3.TabellaDati.Rows
+            Assert.Equal({"Rossi", "Rossi"}, {Righe(0)("clienti.nome"), Righe(1)("clienti.nome")})
+            Dim Box As New FBoxVista With {.VistaPadre = V, .Riga = Righe(1)}
+            CType(Box.ElencoCampi("clienti.nome").Controllo, CTesto).TextEdit1.EditValue = "Bianchi"
+            Assert.True(Box.Salva(E), E.MessaggioErrore)
+            Assert.Equal("Bianchi", S.Tabella("SELECT nome FROM clienti WHERE gguid='c1'").Rows(0)(0))
+        Finally
+            MMain.FM.Dispose()
+        End Try
+    End Sub
+
+    ' A condition on a date field of a view's table: "equal" to a day, then "between" two days written
+    ' with a comma, each keeps only the customers of those days.
+    <Fact>
+    Public Sub CondizioneSuUnaDataDellaVista()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Data, "clienti", "nato", "Nato"), S, E, False, False, False), E.MessaggioErrore)
+        For Each Q In {"INSERT INTO clienti (gguid,nome,nato,ind) VALUES ('c1','Rossi','2026-03-01 00:00:00',1)", "INSERT INTO clienti (gguid,nome,nato,ind) VALUES ('c2','Verdi','2026-05-01 00:00:00',2)", "INSERT INTO clienti (gguid,nome,nato,ind) VALUES ('c3','Bianchi','2026-09-01 00:00:00',3)"}
+            Assert.True(S.EseguiSQL(Q, E, "T1", False), E.MessaggioErrore)
+        Next
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','{}','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            For Each Caso In {({"2026-05-01", "1"}, {"Verdi"}), ({"2026-02-01,2026-06-01", "7"}, {"Rossi", "Verdi"})}
+                Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Clienti"",""default"":true,""fields"":[" &
+                    "{""gguid"":""nome"",""tablename"":""clienti"",""fieldname"":""nome"",""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}," &
+                    "{""gguid"":""nato"",""tablename"":""clienti"",""fieldname"":""nato"",""sel"":false,""cond"":""" & Caso.Item1(0) & """,""tfield"":" & CInt(CDati.TipoCampo.Data) & ",""tcond"":" & Caso.Item1(1) & "}]," &
+                    """tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[]}]}]}"
+                Assert.True(S.EseguiSQL("UPDATE so_forms SET param='" & Viste & "' WHERE gguid='sezione-vista'", E, "T1", False), E.MessaggioErrore)
+                Dim V = ApriVista(S, E)
+                Assert.Equal(Caso.Item2, V.CTabella3.TabellaDati.Rows.Cast(Of DataRow).Select(Function(r) r("clienti.nome").ToString).ToArray())
+                MMain.FM.ContenitoreTAB.TabPages.Remove(MMain.FM.ContenitoreTAB.SelectedTabPage)
+            Next
+        Finally
+            MMain.FM.Dispose()
+        End Try
+    End Sub
 End Class
