@@ -477,9 +477,9 @@ Friend Class CElencoStampe
             PAR.Add("box_w", Editor.LarghezzaPagina)
             PAR.Add("box_h", Editor.AltezzaPagina)
             PAR.Add("box_top", Editor.MargineSuperiore)
-            PAR.Add("box_left", Editor.MargineDestro)
+            PAR.Add("box_left", Editor.MargineSinistro)
             PAR.Add("box_bottom", Editor.MargineInferiore)
-            PAR.Add("box_right", Editor.MargineSinistro)
+            PAR.Add("box_right", Editor.MargineDestro)
             PAR.Add("box_name", Editor.NomeFormatoPagina)
             PAR.Add("landscape", Editor.InOrizzontale)
             PAR.Add("box_kind", Editor.KindPagina)
@@ -489,9 +489,9 @@ Friend Class CElencoStampe
                 PAR.Add("box_w_lb", CType(Editor, CEditorEtichetta).LarghezzaEtichetta)
                 PAR.Add("box_h_lb", CType(Editor, CEditorEtichetta).AltezzaEtichetta)
                 PAR.Add("box_top_lb", CType(Editor, CEditorEtichetta).MargineSuperioreEtichetta)
-                PAR.Add("box_left_lb", CType(Editor, CEditorEtichetta).MargineDestroEtichetta)
+                PAR.Add("box_left_lb", CType(Editor, CEditorEtichetta).MargineSinistroEtichetta)
                 PAR.Add("box_bottom_lb", CType(Editor, CEditorEtichetta).MargineInferioreEtichetta)
-                PAR.Add("box_right_lb", CType(Editor, CEditorEtichetta).MargineSinistroEtichetta)
+                PAR.Add("box_right_lb", CType(Editor, CEditorEtichetta).MargineDestroEtichetta)
             End If
 
             If TypeOf Editor Is CEditorStampa Then

@@ -427,6 +427,8 @@ Partial Friend Class CStampa
                                     Campo.Text = ""
                                 End If
                                 Testo.TextFields.Remove(Campo, True)
+                                riprova = True
+                                Exit For
                             End If
 
                             ' controllo totale pagine
@@ -437,10 +439,9 @@ Partial Friend Class CStampa
                                     Campo.Text = ""
                                 End If
                                 Testo.TextFields.Remove(Campo, True)
+                                riprova = True
+                                Exit For
                             End If
-
-                            riprova = True
-                            Exit For
 
                         End If
 

@@ -81,6 +81,34 @@ Public Class StampaTest
         Assert.Equal("Impossibile trovare la stampa richiesta!", Errore.MessaggioErrore)
     End Sub
 
+    ''' <summary>A template with a 25 mm left and a 10 mm right margin keeps each on its side in the mobile format it is saved with.</summary>
+    <Fact>
+    Public Sub MarginiNelFormatoMobile()
+        Dim S = Ambiente.NuovoSistema()
+        NuoviRecord(S)
+        Dim EL As New CElencoStampe
+        Dim ED As New CEditorStampa With {.GGUID = "", .ElencoStampe = EL, .NomeTabellaPadre = "clienti", .NomeStampa = "Scheda cliente", .MargineSinistro = 25, .MargineDestro = 10}
+        Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
+        Dim F = Newtonsoft.Json.Linq.JObject.Parse(S.Tabella("SELECT printmobile FROM so_prints WHERE gguid='" & ED.GGUID & "'").Rows(0)(0))("format")
+        Assert.Equal({25, 10}, {CInt(F("box_left")), CInt(F("box_right"))})
+    End Sub
+
+    ' A template whose report header holds a field of a kind this version does not fill ("<N>", named as the editor names
+    ' its fields) still prints with its pages numbered. The print runs aside, so a print that never ends fails the case.
+    <Fact>
+    Public Sub CampoSconosciutoNonFermaLaStampa()
+        Dim S = Ambiente.NuovoSistema()
+        Dim R = NuoviRecord(S, "Rossi Spa")
+        Dim EL As New CElencoStampe
+        Dim ED As New CEditorStampa With {.GGUID = "", .ElencoStampe = EL, .NomeTabellaPadre = "clienti", .NomeStampa = "Scheda cliente"}
+        ED.StringheSQL.Add(New Dictionary(Of String, Object) From {{"id", 1}, {"tablename", "clienti"}, {"copy", 1}, {"stringasql", "SELECT * FROM clienti WHERE gguid='[gguid]'"}})
+        ED.Blocchi.First(Function(B) B.TipoBlocco = CEditorStampa.TipoBlocco.InizioReport).Testo.TextFields.Add(New TXTextControl.TextField With {.Text = "<N>", .Name = "{""NC"":""<N>""}"})
+        Assert.True(EL.SalvaStampa(ED, Errore), Errore.MessaggioErrore)
+        Dim Stampa = Threading.Tasks.Task.Run(Function() (New CStampa).Stampa(S, ED.GGUID, R(0), New Dictionary(Of String, Object), False, Errore, True))
+        Assert.True(Stampa.Wait(60000))
+        Assert.True(Stampa.Result IsNot Nothing, Errore.MessaggioErrore)
+    End Sub
+
     ' A print's between rule opened in its rule editor (FSQLStampa.PremutoImpostazione) shows its own second value.
     <Fact>
     Public Sub RegolaDiStampaTieneIlSecondoValore()
