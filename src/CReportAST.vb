@@ -108,9 +108,9 @@ Friend Class CReportAST
                     CO.Caption = tesLabel & CO.Caption
                     CO.OptionsColumn.FixedWidth = True
                     CO.Width = 150
-                    ' The footer summary is bound to the aliased field name, and its type is left
-                    ' as None here.
-                    CO.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.None
+                    ' The footer summary is bound to the aliased field name and always sums the
+                    ' column, whatever function CGROUP applied to it.
+                    CO.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum
                     CO.SummaryItem.FieldName = CO.FieldName
                     ' The default is two decimals. Currency and decimal fields that have an ND
                     ' parameter use that many instead, so ND = 3 gives "{0:n3}".

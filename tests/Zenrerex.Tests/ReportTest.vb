@@ -134,6 +134,18 @@ Public Class ReportTest
         Assert.Equal({"Viti"}, Colonna(T, "articolo"))
         Assert.Equal({7.0}, Colonna(T, "SUM_qta").Select(Function(V) CDbl(V)))
     End Sub
+
+    ''' <summary>A sub-table report's numeric column totals its values in the footer the report turns on.</summary>
+    <Fact>
+    Public Sub ReportValoriSottoTabellaTotaleNelPiede()
+        Dim S = Ambiente.NuovoSistema()
+        Vendite(S)
+        NuovaTabella(S, "righe", "articolo", CDati.TipoCampo.Testo, "qta", CDati.TipoCampo.NumeroIntero)
+        NuovaRiga(S, "righe", "gguidp", MMain.NT.Sistema.Tabella("SELECT gguid FROM vendite").Rows(0)(0).ToString, "articolo", "Viti", "qta", 3)
+        DefinisciReport("Articoli", CDati.TipoReport.ValoriSottoTabella, Corpo("TAB", "vendite", "STAB", "righe", "CDATE", "data", "CTEXT1", "articolo", "CNUM1", "qta", "CGROUP1", "SUM"))
+        Dim RB = EseguiReport("Articoli")
+        Assert.Equal(DevExpress.Data.SummaryItemType.Sum, RB.CTabella1.VistaGriglia.Columns("SUM_qta").SummaryItem.SummaryType)
+    End Sub
     ''' <summary>Answers the next file dialog as the user does: the name typed in its name box, then Save.</summary>
     Private Sub RispondiDialogo(Nome As String)
         Dim T As New Timer With {.Interval = 200}
