@@ -281,6 +281,7 @@ Partial Class FCampo
                     FM.VisualizzaErrore(Errore.MessaggioErrore)
                     Exit Sub
                 End If
+                Contatori.Add(New Object() {NomeContatore, Riga("gguid")})
 
 
                 For Each r In ParametriCampo

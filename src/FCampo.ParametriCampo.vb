@@ -171,7 +171,6 @@ Partial Friend Class FCampo
                     ParametriCampo.Add(Riga)
                 Case CDati.TipoCampo.Albero
 
-                    Elenchi.Clear()
                     Riga = New EditorRow
                     Riga.Properties.Caption = MMain.NT.TR("SELECTTREE")
                     Riga.Height = 25
@@ -197,6 +196,7 @@ Partial Friend Class FCampo
                     Next
 
                     If Presente = False Then
+                        Alberi.Clear()
                         Dim RepC2 As New RepositoryItemComboBox
                         RepC2.TextEditStyle = TextEditStyles.DisableTextEditor
                         RepC2.Tag = "##elencoalberi##"
@@ -319,7 +319,6 @@ Partial Friend Class FCampo
 
                 Case CDati.TipoCampo.ContatoreGlobale
 
-                    Contatori.Clear()
                     Riga = New EditorRow
                     Riga.Properties.Caption = MMain.NT.TR("SELECTCOUNTER")
                     Riga.Height = 25
@@ -360,6 +359,7 @@ Partial Friend Class FCampo
                     Next
 
                     If Presente = False Then
+                        Contatori.Clear()
                         Dim RepC2 As New RepositoryItemComboBox
                         RepC2.TextEditStyle = TextEditStyles.DisableTextEditor
                         RepC2.Tag = "##elencocontatori##"

@@ -165,6 +165,61 @@ Public Class StatiDocumentoTest
         D.FORMD.Close()
     End Sub
 
+    ' A list field switched to tree and back to list in its editor still saves with the list picked.
+    <Fact>
+    Public Sub ElencoDopoAlberoSiSalva()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "clienti", "zona", CDati.TipoCampo.Elenco)
+        Assert.NotEqual("", MMain.DB.CreaLista(S, "Zone", E))
+        Dim F = EditorCampo(S, "clienti", "zona")
+        F.TipoCampoAttuale = CDati.TipoCampo.Albero
+        F.TipoCampoAttuale = CDati.TipoCampo.Elenco
+        F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "elenco").Properties.Value = "Zone"
+        F.SimpleButton4.PerformClick()
+        Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
+        F.Close()
+    End Sub
+
+    ' A global counter field switched to text and back to counter in its editor keeps the counter picked.
+    <Fact>
+    Public Sub ContatoreDopoTestoSiSalvaColContatore()
+        Dim S = Ambiente.NuovoSistema()
+        Assert.True(S.EseguiSQL("INSERT INTO so_counters (gguid,eli,counterlabel,countervalue,countermask) VALUES ('k1',0,'fatture',0,'')", E, "T1"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CreaTabella("fatture", S, E), E.MessaggioErrore)
+        Dim C As New CDati.CCampo(CDati.TipoCampo.ContatoreGlobale, "fatture", "numero", "numero")
+        C.Parametri("gcounter") = "k1"
+        Assert.True(MMain.DB.SalvaCampo(C, S, E, False), E.MessaggioErrore)
+        Dim F = EditorCampo(S, "fatture", "numero")
+        F.TipoCampoAttuale = CDati.TipoCampo.Testo
+        F.TipoCampoAttuale = CDati.TipoCampo.ContatoreGlobale
+        F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "contatore").Properties.Value = "fatture"
+        F.SimpleButton4.PerformClick()
+        Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
+        F.Close()
+        Assert.Contains("""gcounter"":""k1""", CStr(S.Tabella("SELECT param FROM so_fields WHERE tablename='fatture' AND fieldname='numero'").Rows(0)(0)))
+    End Sub
+
+    ' A counter made with the "+" of the counter field's editor is the one the field saves.
+    <Fact>
+    Public Sub ContatoreNuovoDalPiuSiSalvaColCampo()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "fatture", "numero", CDati.TipoCampo.ContatoreGlobale)
+        Dim F = EditorCampo(S, "fatture", "numero")
+        Assert.True(MMain.FM.PaginaOpzioni.CEditorContatori1.CaricaContatori(E), E.MessaggioErrore)
+        Rispondi(Of FInputBox)(Sub(I)
+                                   I.Valore = "fatture"
+                                   I.Close()
+                               End Sub)
+        Dim B As DevExpress.XtraEditors.Repository.RepositoryItemComboBox = F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "contatore").Properties.RowEdit
+        B.RaiseButtonClick(Nothing, New DevExpress.XtraEditors.Controls.ButtonPressedEventArgs(B.Buttons(0)))
+        Timers.ForEach(Sub(T) T.Stop())
+        F.SimpleButton4.PerformClick()
+        Assert.True(F.CampoCorretto, MMain.FM.NavButton2.Caption)
+        F.Close()
+        Dim K As String = S.Tabella("SELECT gguid FROM so_counters WHERE counterlabel='fatture'").Rows(0)(0)
+        Assert.Contains("""gcounter"":""" & K & """", CStr(S.Tabella("SELECT param FROM so_fields WHERE tablename='fatture' AND fieldname='numero'").Rows(0)(0)))
+    End Sub
+
     ' A suspended document whose rows sum to a fractional quantity keeps it under a decimal-comma locale
     ' (ControllaDocumentiInSospeso, CDati.DocumentiInSospeso.vb:88).
     <Fact>
