@@ -617,6 +617,7 @@ Partial Friend Class FStart
                     If Not CS.InstallaPacchetto(SAccount, SSistema, False, nn, False, True, False, False, Errore, Nothing, Nothing, False) Then
                         VisualizzaAttesa = False
                         VisualizzaErrore(Errore.MessaggioErrore)
+                        Exit Sub
                     End If
                     If Not CS.CambiaCampiValuta(SSistema, Errore) Then
                         VisualizzaAttesa = False
@@ -1153,6 +1154,11 @@ Partial Friend Class FStart
                                     SSistema = SincroP.CreaDataBasePocketSell(SAccount.TokenAccount, CTestone7.TestoInserito, Errore)
                                 Else
                                     SSistema = SincroP.CreaDataBasePocketSell(SUtente, SPassword, CTestone7.TestoInserito, Errore)
+                                End If
+                                If IsNothing(SSistema) Then
+                                    VisualizzaErrore(Errore.MessaggioErrore)
+                                    VisualizzaAttesa = False
+                                    Exit Sub
                                 End If
 
                                 If Not IsNothing(DB) Then

@@ -126,7 +126,7 @@ Partial Friend Class FStart
 
                 Dim RecuperoDati As Dictionary(Of String, Object) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(File.ReadAllText(NT.PercorsoTemp & "estrazione.txt"))
 
-                Dim SemeAttuale As String = NT.Sistema.Seme
+                Dim SemeAttuale As String = If(IsNothing(NT.Sistema), "", NT.Sistema.Seme)
 
                 If RecuperoDati.ContainsKey("data") Then
                     Dim obj = CType(RecuperoDati("data"), Newtonsoft.Json.Linq.JObject)

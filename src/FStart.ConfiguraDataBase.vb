@@ -194,6 +194,11 @@ Partial Friend Class FStart
                     Else
                         SSistema = sincro.CreaDataBasePocketSell(NomeAccount, AccountPassword, CTestone7.TestoInserito, Errore)
                     End If
+                    If IsNothing(SSistema) Then
+                        VisualizzaErrore(Errore.MessaggioErrore)
+                        VisualizzaAttesa = False
+                        Exit Sub
+                    End If
 
                     If Not IsNothing(DB) Then
                         SSistema.IDUtente = SAccount.IdAccount

@@ -229,6 +229,8 @@ Partial Class FStart
         Catch ex As Exception
             Errore.CodiceErrore = "E337X"
             Errore.MessaggioErrore = ex.Message
+            VisualizzaAttesa() = False
+            VisualizzaErrore(ex.Message)
             Return False
         End Try
         Return True

@@ -159,6 +159,48 @@ Public Class AvvioTest
         End Try
     End Sub
 
+    ''' <summary>"Create cloud database" with a default template and no database open: the wizard asks for the name.</summary>
+    <Fact>
+    Public Sub NuovoCloudDaTemplatePredefinitoSenzaSistema()
+        Dim E As New CPocketSell.CErrore
+        Dim Origine As CSistema = Ambiente.NuovoSistema()
+        Dim Cartella As String = Path.Combine(MMain.NT.PercorsoProgramma, "template", "database")
+        Directory.CreateDirectory(Cartella)
+        Try
+            Assert.True(MMain.NT.SalvaPacchetto(Path.Combine(Cartella, "dbdefault.zenrerex"), New CSincro().EstraiDataBase(Origine, True, E), E, MMain.DB.ElencoCampiFileXEsportazione(Origine, New List(Of String) From {"*"})), E.MessaggioErrore)
+            MMain.NT.Sistema = Nothing
+            Using F As New FStart With {.Storia = FStart.TipoStoria.NuovoDataBaseCloud}
+                F.Show()
+                Assert.Same(F.XtraTabPage10, F.XtraTabControl1.SelectedTabPage)
+            End Using
+        Finally
+            Directory.Delete(Path.Combine(MMain.NT.PercorsoProgramma, "template"), True)
+        End Try
+    End Sub
+
+    ''' <summary>A cloud database the service cannot create (here: it cannot be reached): the wizard shows why and stays on the name.</summary>
+    <Fact>
+    Public Sub NuovoCloudNonCreatoMostraErrore()
+        Ambiente.Prepara()
+        Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        L.Start() : Dim Porta As Integer = CType(L.LocalEndpoint, Net.IPEndPoint).Port : L.Stop()
+        MMain.NT.Proxy = "http://127.0.0.1" : MMain.NT.PortaProxy = Porta.ToString
+        Try
+            Using F As New FStart With {.Storia = FStart.TipoStoria.NuovaInstallazione}
+                F.Show()
+                F.SAccount = New CPocketSell.CSettaggi With {.NomeAccount = "n@example.com", .TokenAccount = "t", .Sistemi = New List(Of CSistema), .UtenteRegistrato = True}
+                F.XtraTabControl1.SelectedTabPage = F.XtraTabPage10
+                F.RadioGroup2.SelectedIndex = 0
+                F.CTestone7.TestoInserito = "Nuvola"
+                Avanti(F)
+                Assert.Same(F.XtraTabPage10, F.XtraTabControl1.SelectedTabPage)
+                Assert.Empty(F.SAccount.Sistemi)
+            End Using
+        Finally
+            MMain.NT.Proxy = ""
+        End Try
+    End Sub
+
     Private Shared Sub Avanti(F As FStart)
         GetType(FStart).GetMethod("Avanti", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, Nothing)
     End Sub
