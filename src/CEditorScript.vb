@@ -376,6 +376,7 @@ Partial Class CEditorScript
         NuovaRiga("tedita") = NT.TR("EDIT1")
         NuovaRiga("scriptbody") = NT.CRIPTA(CaricaTemplateScript(Tipo), "")
         NuovaRiga("scriptenable") = 1
+        NuovaRiga("abilitato") = 1
         Dim Oneo As Integer = 0
         For Each Rg As DataRow In T.Rows
             If Rg.RowState <> DataRowState.Deleted AndAlso Rg("ind") > Oneo Then
@@ -571,7 +572,8 @@ Partial Class CEditorScript
                 SQL = SQL & "scriptname='" & NT.CONVAP(Riga("scriptname")) & "',"
                 Riga("scripttype") = ListaTipiScriptTONumero(Riga("tscripttype"))
                 SQL = SQL & "scripttype=" & Riga("scripttype") & ","
-                SQL = SQL & "scriptenable=" & Riga("abilitato") & ","
+                Riga("scriptenable") = Riga("abilitato")
+                SQL = SQL & "scriptenable=" & Riga("scriptenable") & ","
                 SQL = SQL & "scriptbody='" & NT.CONVAP(Riga("scriptbody")) & "' WHERE gguid='" & NT.CONVAP(Riga("gguid").ToString) & "'"
                 If NT.Sistema.EseguiSQL(SQL, errore, "310", False) = False Then Return False
                 Riga("NN") = False

@@ -946,8 +946,8 @@ Friend Class CEditorSettaggiLANVEBEX
                     j = New JObject
                     j.Add("tablename", CStr(rigadati("tablename")))
                     j.Add("key", CStr(rigadati("key")))
-                    j.Add("easy", CInt(rigadati("easy")))
-                    j.Add("description", CStr(rigadati("description")))
+                    j.Add("easy", If(IsDBNull(rigadati("easy")), 0, CInt(rigadati("easy"))))
+                    j.Add("description", rigadati("description").ToString)
                     j.Add("system", EstraiBitWise(rigadati("system"), Sistemi))
                     j.Add("device", EstraiBitWise(rigadati("device"), Dispositivi))
                     j.Add("event", EstraiBitWise(rigadati("event"), Eventi))

@@ -449,6 +449,13 @@ Partial Friend Class CElencoUtenti
             Exit Sub
         End If
 
+        ' Only the local user's dialog asks for the password twice.
+        If Not MMain.NT.Sistema.Cloud AndAlso CStr(F.Valore("P1")) <> CStr(F.Valore("P2")) Then
+            MMain.FM.VisualizzaErrore(MMain.NT.TR("NOMATCHPASSWORD"))
+            F.ValoriControllati = False
+            Exit Sub
+        End If
+
         F.ValoriControllati = True
     End Sub
 

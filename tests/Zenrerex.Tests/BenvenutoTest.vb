@@ -79,4 +79,21 @@ Public Class BenvenutoTest
             F.Dispose()
         End Try
     End Sub
+
+    ' A guide video stored without its Easy flag: the Settings D-One page saves, and keeps the video.
+    <Fact>
+    Public Sub VideoSenzaEasySalvato()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        S.Video.Add(Newtonsoft.Json.Linq.JObject.Parse("{""tablename"":""info"",""key"":""k1"",""description"":""guida"",""system"":1,""device"":1,""event"":1}"))
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM = New FMain
+        Dim E As New CPocketSell.CErrore
+        Using F As New Form, C As New CEditorSettaggiLANVEBEX
+            F.Controls.Add(C) : F.Show()
+            Assert.True(C.CaricaSettaggi(E) AndAlso C.Salva(E), E.MessaggioErrore)
+        End Using
+        MMain.FM.Dispose()
+        Assert.Equal("k1", S.Video.Single()("key").ToString)
+    End Sub
 End Class

@@ -222,4 +222,28 @@ Public Class ImpostazioniTest
         Assert.True(L.Salva(E), E.MessaggioErrore)
         Assert.Equal({"blu", "rosso", "verde"}, MMain.DB.RecuperaElenco(S.Tabella("SELECT gguid FROM so_lists").Rows(0)(0), S, E).Select(Function(O) O("v").ToString))
     End Sub
+
+    ' A local user added from a users field, with two different passwords typed, is refused and not saved.
+    <Fact>
+    Public Sub UtenteDelCampoConPasswordDiverseRifiutato()
+        Dim S = Sistema()
+        Dim C As CElencoUtenti = Mostra(New CElencoUtenti)
+        Dim Rifiutato As Boolean = False
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               Dim G = Application.OpenForms.OfType(Of FSceltaSuVGriglia).LastOrDefault(Function(x) x.Visible)
+                               If G Is Nothing Then Return
+                               T.Stop()
+                               For Each V In {({"NOME", "mario"}), ({"P1", "segreta"}), ({"P2", "segreto"})}
+                                   G.Valore(V(0)) = V(1)
+                               Next
+                               G.PremutoInvio()
+                               Rifiutato = Not G.ValoriControllati
+                               G.Close()
+                           End Sub
+        T.Start()
+        GetType(CElencoUtenti).GetMethod("TextEdit1_ButtonPressed", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {C.TextEdit1, New DevExpress.XtraEditors.Controls.ButtonPressedEventArgs(C.TextEdit1.Properties.Buttons(2))})
+        Assert.True(Rifiutato)
+        Assert.Equal(0, S.Tabella("SELECT * FROM so_localusers WHERE username='mario'").Rows.Count)
+    End Sub
 End Class

@@ -182,4 +182,24 @@ Public Class ScriptTest
         Assert.Equal("nuovo", S.ElencoScript.Single()(2))
         Assert.NotSame(Vecchio, S.ElencoScript.Single()(3))
     End Sub
+
+    ' A VB script unticked in the Enable column and saved stops at once, and a new one runs, each as it is stored.
+    <Fact>
+    Public Sub ScriptVBabilitatoComeSalvato()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        SalvaScript(S, "so_scripts", Global.Zenrerex.My.Resources.Script_Program, CPocketSell.TipoScript.AzioneProgramma)
+        Assert.True(S.CaricaElencoScript(True, Errore), Errore.MessaggioErrore)
+        MMain.FM = New FMain
+        Using F As New Windows.Forms.Form, V As New CEditorScript
+            F.Controls.Add(V) : F.Show()
+            Assert.True(V.CaricaScript(Errore), Errore.MessaggioErrore)
+            ' As the Enable check box does.
+            V.CTabella1.TabellaDati.Rows(0)("abilitato") = 0 : V.CTabella1.TabellaDati.Rows(0)("NN") = True
+            V.AggiungiNuovaRigaTabella("**" & MMain.NomeProgramma, CPocketSell.TipoScript.AzioneProgramma, "nuovo")
+            Assert.True(V.Salva(Errore), Errore.MessaggioErrore)
+        End Using
+        Assert.Equal({"0 prova", "1 nuovo"}, S.Tabella("SELECT scriptenable, scriptname FROM so_scripts ORDER BY ind").Rows.Cast(Of DataRow).Select(Function(R) R(0) & " " & R(1)))
+        Assert.Equal("nuovo", S.ElencoScript.Single()(2))
+    End Sub
 End Class
