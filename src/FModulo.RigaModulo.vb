@@ -269,8 +269,8 @@ Partial Friend Class FModulo
                                     Case 2 : FS = MMain.NT.TR("2COLUMN")
                                     Case 3 : FS = MMain.NT.TR("3COLUMN")
                                     Case 4 : FS = MMain.NT.TR("4COLUMN")
-                                    Case 5 : FS = MMain.NT.TR("4COLUMN")
-                                    Case 6 : FS = MMain.NT.TR("4COLUMN")
+                                    Case 5 : FS = MMain.NT.TR("5COLUMN")
+                                    Case 6 : FS = MMain.NT.TR("6COLUMN")
                                 End Select
                             End If
                             ro.Properties.Value = FS
@@ -374,6 +374,7 @@ Partial Friend Class FModulo
                         Dim d As Dictionary(Of String, Object) = MMain.NT.ConvertiInDizionario(R("param"))
                         If Not IsNothing(d) Then
                             If d.ContainsKey("TREE") Then
+                                Alberi.Add({R("fieldname"), d("TREE")})
                                 'guardiamo se ha un sql esistente 
                                 If Elencoalberi.ContainsKey(d("TREE")) Then
                                     rowEdit.Items.Add(R("fieldname"))
@@ -384,7 +385,6 @@ Partial Friend Class FModulo
                             End If
 
                         End If
-                        Alberi.Add({R("fieldname"), d("TREE")})
                     Next
                     ro.Properties.Value = ALBERO
                     category.ChildRows.Add(ro)

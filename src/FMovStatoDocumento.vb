@@ -347,7 +347,7 @@ Friend Class FMovStatoDocumento
                 For Each NomeTab As String In ListaChiaviTabelle
                     .Items.Add(NomeTab)
                 Next
-                AddHandler .SelectedIndexChanged, AddressOf CambioTabellaArrivo
+                AddHandler .SelectedIndexChanged, AddressOf CambioTabellaDistinta
             End With
             NuovaColonna.ColumnEdit = RepositoryItemComboBox
             CTabella1.Griglia.RepositoryItems.Add(RepositoryItemComboBox)
@@ -602,6 +602,15 @@ Friend Class FMovStatoDocumento
         If IsNothing(DataRow) Then Exit Sub
         DataRow("campoqtaarrivo") = ""
         DataRow("campoqtacontrolomov") = ""
+        CTabella1.VistaGriglia.CloseEditor()
+        CTabella1.VistaGriglia.PostEditor()
+    End Sub
+    Private Sub CambioTabellaDistinta(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim DataRow As DataRow
+        DataRow = CTabella1.VistaGriglia.GetDataRow(CTabella1.VistaGriglia.FocusedRowHandle)
+        If IsNothing(DataRow) Then Exit Sub
+        DataRow("campogguidmov") = ""
+        DataRow("campoqtamov") = ""
         CTabella1.VistaGriglia.CloseEditor()
         CTabella1.VistaGriglia.PostEditor()
     End Sub

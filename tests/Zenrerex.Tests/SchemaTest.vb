@@ -96,6 +96,46 @@ Public Class SchemaTest
         Assert.Contains(Testi(MMain.FM.AccordionControl1.Elements), Function(t) t = "Fornitori")
     End Sub
 
+    ' The parameters window of a new section of the given type on table clienti, as the Forms tab opens it (ApriParametriModulo).
+    Private Shared Function ParametriSezione(S As CSistema, Tipo As CDati.TipoModulo, Param As String) As FModulo
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaCategorie(S, E) AndAlso MMain.DB.CaricaCategorieUtenti(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Dim Editor As New CEditorSezioni
+        Assert.True(Editor.CaricaModuli(E), E.MessaggioErrore)
+        Dim R As DataRow = Editor.CTabella4.AggiungiRiga()
+        R("formlabel") = "Clienti" : R("tablename") = "clienti" : R("param") = Param
+        R("ttipo_modulo") = MMain.DB.TipiModuli.First(Function(t) MMain.DB.TipiModuliTONumero(t(0)) = Tipo)(0)
+        Dim F As New FModulo
+        F.RigaModulo = R
+        F.Show()
+        Return F
+    End Function
+
+    ' A card section saved with six columns per cell keeps six when its parameters are opened and confirmed.
+    <Fact>
+    Public Sub SezioneASeiColonneLeTiene()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Using F = ParametriSezione(S, CDati.TipoModulo.Anagrafica, "{""SCELL"":6}")
+            F.SimpleButton4.PerformClick()
+            Assert.Contains("""SCELL"":6", CStr(F.RigaModulo("param")))
+        End Using
+    End Sub
+
+    ' A tree field saved with no tree picked leaves the section's parameters whole, with the tree choice.
+    <Fact>
+    Public Sub SezioneConCampoAlberoSenzaAlbero()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Assert.True(MMain.DB.SalvaCampo(New CDati.CCampo(CDati.TipoCampo.Albero, "clienti", "zona", "Zona"), S, E, False, False, False), E.MessaggioErrore)
+        Using F = ParametriSezione(S, CDati.TipoModulo.Anagrafica, "{}")
+            Assert.Contains(F.category.ChildRows.OfType(Of DevExpress.XtraVerticalGrid.Rows.EditorRow), Function(r) r.Tag = "albero")
+        End Using
+    End Sub
+
     Private Shared Function Testi(Elementi As IEnumerable) As IEnumerable(Of String)
         Return Elementi.Cast(Of DevExpress.XtraBars.Navigation.AccordionControlElement).SelectMany(Function(x) {x.Text}.Concat(Testi(x.Elements)))
     End Function

@@ -106,6 +106,21 @@ Public Class StatiDocumentoTest
         D1.FORMD.Close()
     End Sub
 
+    ' Changing a move's bill-of-materials table clears that table's fields and keeps the arrival table's.
+    <Fact>
+    Public Sub CambioTabellaDistintaSvuotaISuoiCampi()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "articoli", "giacenza", CDati.TipoCampo.NumeroVirgola)
+        Using M As New FMovStatoDocumento
+            M.NomeTabella = "articoli"
+            Dim R = M.CTabella1.AggiungiRiga()
+            R("tabellaarrivo") = "articoli" : R("campoqtaarrivo") = "giacenza" : R("campoqtacontrolomov") = "giacenza"
+            R("tabelladistinta") = "articoli" : R("campogguidmov") = "gguid" : R("campoqtamov") = "giacenza"
+            CType(M.CTabella1.VistaGriglia.Columns("tabelladistinta").ColumnEdit, DevExpress.XtraEditors.Repository.RepositoryItemComboBox).RaiseSelectedIndexChanged(Nothing, EventArgs.Empty)
+            Assert.Equal({"giacenza", "giacenza", "", ""}, {R("campoqtaarrivo"), R("campoqtacontrolomov"), R("campogguidmov"), R("campoqtamov")})
+        End Using
+    End Sub
+
     ' A condition of the state (FConStatoDocumento) that stops the save refuses it with the condition's own message.
     <Fact>
     Public Sub CondizioneDelloStatoFermaIlSalvataggio()
