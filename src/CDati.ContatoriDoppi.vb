@@ -262,10 +262,11 @@ Partial Friend Class CDati
                                                   ByVal ValoreCampo As String,
                                                   ByVal Campo As CCampoControllo,
                                                   ByVal ValoreCampoData As Date,
-                                                  ByVal CampoData As CCampoControllo
+                                                  ByVal CampoData As CCampoControllo,
+                                                  ByRef errore As CPocketSell.CErrore
                                                   ) As Boolean
 
-        ' Any exception sets MMain.Errore and the function then returns False.
+        ' Any exception sets errore and the function then returns False.
         Try
 
 
@@ -277,10 +278,8 @@ Partial Friend Class CDati
                     For Each r As DataRow In Dt.Rows
                         ' The record being checked (same gguid) never counts as a clash.
                         If r("gguid") <> GGUIDRiferimento Then
-                            ' The error is reported through MMain.Errore, since there is no error
-                            ' parameter.
-                            MMain.Errore.CodiceErrore = "EDOP"
-                            MMain.Errore.MessaggioErrore = NT.TR("EXISTCOUNTER")
+                            errore.CodiceErrore = "EDOP"
+                            errore.MessaggioErrore = NT.TR("EXISTCOUNTER")
                             Return False
                         End If
                     Next
@@ -295,16 +294,16 @@ Partial Friend Class CDati
                             ' A row with a null date counts as a clash, because its year cannot be
                             ' compared.
                             If IsDBNull(r(CampoData.NomeCampo)) = True Or IsDBNull(ValoreCampoData) = True Then
-                                MMain.Errore.CodiceErrore = "EDOP"
-                                MMain.Errore.MessaggioErrore = NT.TR("EXISTCOUNTER")
+                                errore.CodiceErrore = "EDOP"
+                                errore.MessaggioErrore = NT.TR("EXISTCOUNTER")
                                 Return False
                             End If
                             Dim data1 As Date = r(CampoData.NomeCampo)
 
                             ' The same counter value in two different years passes.
                             If data1.Year = ValoreCampoData.Year Then
-                                MMain.Errore.CodiceErrore = "EDOP"
-                                MMain.Errore.MessaggioErrore = NT.TR("EXISTCOUNTER")
+                                errore.CodiceErrore = "EDOP"
+                                errore.MessaggioErrore = NT.TR("EXISTCOUNTER")
                                 Return False
                             End If
                         End If
@@ -315,7 +314,7 @@ Partial Friend Class CDati
 
 
         Catch ex As Exception
-            MMain.Errore.MessaggioErrore = ex.Message
+            errore.MessaggioErrore = ex.Message
             Return False
         End Try
 

@@ -99,7 +99,7 @@ Partial Class CDati
                         If trovato = False Then
                             controllo = Nothing
                         End If
-                        If Not MMain.DB.ControlloSingolaRigaDoppiContatori(Sistema, Dettaglio.ElencoCampi("gguid")(False), Dettaglio.ElencoCampi(k)(False), Dettaglio.ElencoCampi(k), dt, controllo) Then
+                        If Not MMain.DB.ControlloSingolaRigaDoppiContatori(Sistema, Dettaglio.ElencoCampi("gguid")(False), Dettaglio.ElencoCampi(k)(False), Dettaglio.ElencoCampi(k), dt, controllo, errore) Then
                             ' Only a duplicate (EDOP) marks the field; any other error returns
                             ' with errore as the check left it.
                             If errore.CodiceErrore = "EDOP" Then

@@ -887,7 +887,7 @@ Friend Class CEDettaglio
 
 
         If tipo = "ALTEZZA_AUTOMATICA" Then
-            Dim Campo As CECampo = e.Item.Tag(1)
+            Dim Campo As IECampo = e.Item.Tag(1)
             Campo.AltezzaControllo = -1
             Campo.Cella.Allinea()
             _MODATT = True
@@ -979,7 +979,9 @@ Friend Class CEDettaglio
         End If
         If tipo = "ELIMINA_TABELLA" Then
             Dim Tabella As CETabella = e.Item.Tag(1)
-            Tabella.Cella.Controls.Clear()
+            Tabella.Cella.TableLayoutPanel2.Controls.Remove(Tabella)
+            Tabella.Cella.Controlli.Remove(Tabella)
+            Tabella.Cella.Allinea()
             ElencoTabelle.Remove(Tabella.NomeTabella)
             Tabella.Dispose()
             Tabella = Nothing

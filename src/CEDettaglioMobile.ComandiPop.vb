@@ -84,8 +84,9 @@ Partial Class CEDettaglioMobile
                     RigaSchema.Item("schemetype") = Visualizzazione
                     RigaSchema.Item("displayable") = Permesso
                     RigaSchema.Item("schemename") = Label1.Text
+                    RigaSchema.Item("tablename") = _NomeTabella
 
-                    Dim elemento_sync As Dictionary(Of String, Object) = New CSincro().Estrai_RigaXSynBOX(MMain.NT.Sistema, RigaSchema, "so_schemesmo", TabellaSchema, MMain.NT.Sistema.ElencoTipoCampi("so_lists"), 0, MMain.Errore)
+                    Dim elemento_sync As Dictionary(Of String, Object) = New CSincro().Estrai_RigaXSynBOX(MMain.NT.Sistema, RigaSchema, "so_schemesmo", TabellaSchema, MMain.NT.Sistema.ElencoTipoCampi("so_schemesmo"), 0, MMain.Errore)
                     Dim values As New Dictionary(Of String, Object)
                     values.Add("tables", New List(Of Object))
                     values.Add("fields", New List(Of Object))

@@ -191,7 +191,7 @@ Partial Friend Class CTabella
                                             ' field is configured or the column is absent. An
                                             ' empty date is checked without the date field, as
                                             ' the record's own counters are.
-                                            If DB.ControlloSingolaRigaDoppiContatori(NT.Sistema, riga("gguid"), riga(ElencoCampi(c).NomeCampo), ElencoCampi(c), If(IsDBNull(datadoc), Nothing, CDate(datadoc)), If(IsDBNull(datadoc), Nothing, campodata)) = False Then
+                                            If DB.ControlloSingolaRigaDoppiContatori(NT.Sistema, riga("gguid"), riga(ElencoCampi(c).NomeCampo), ElencoCampi(c), If(IsDBNull(datadoc), Nothing, CDate(datadoc)), If(IsDBNull(datadoc), Nothing, campodata), MMain.Errore) = False Then
                                                 riga.Item("CC") = 1
                                                 ' Only the message is set here. CodiceErrore stays
                                                 ' as Reset left it, unlike the in-table duplicate

@@ -206,3 +206,42 @@ Partial Public Class DisegnoSchedaTest
         Assert.Same(Scheda.TABPrincipale, Scheda.ElencoCampi("nota").Controllo.PaginaTab)
     End Sub
 End Class
+Partial Public Class DisegnoSchedaTest
+    ' A label of a cell (AGGIUNGIETICHETTA_CELLA) with a fixed height goes back to automatic height (ALTEZZA_AUTOMATICA).
+    <Fact>
+    Public Sub EtichettaAltezzaAutomatica()
+        Tabella("clienti", "nome")
+        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
+            Rispondi("Titolo")
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIETICHETTA_CELLA", Cella)
+            Dim Etichetta As CEEtichetta = Cella.Controlli.OfType(Of CEEtichetta).Single()
+            Etichetta.AltezzaControllo = 40
+            Voce(AddressOf D.PremoBottonePOP, "ALTEZZA_AUTOMATICA", Etichetta)
+            Assert.Equal(-1, Etichetta.AltezzaControllo)
+        End Using
+    End Sub
+
+    ' A table inserted in a cell (INSERISCITABELLA_CELLA) and deleted (ELIMINA_TABELLA) leaves the cell and the saved schema.
+    <Fact>
+    Public Sub TabellaEliminataDallaCella()
+        Dim S As CSistema = Tabella("clienti", "nome")
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E), E.MessaggioErrore)
+        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
+            Scegli("tablename", "ordini")
+            Voce(AddressOf D.PremoBottonePOP, "INSERISCITABELLA_CELLA", Cella)
+            Voce(AddressOf D.PremoBottonePOP, "ELIMINA_TABELLA", Cella.Controlli.OfType(Of CETabella).Single())
+            Assert.Contains(Cella.PictureBox3, Ambiente.Discendenti(Cella))
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Assert.DoesNotContain("ordini", CStr(S.Tabella("SELECT schemetable FROM so_schemes").Rows(0)(0)))
+    End Sub
+End Class

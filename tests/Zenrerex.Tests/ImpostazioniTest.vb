@@ -82,6 +82,21 @@ Public Class ImpostazioniTest
         Assert.Equal({"f1", "f2"}, Records.Select(Function(R) CStr(R("gguid"))).OrderBy(Function(G) G))
     End Sub
 
+    ' A new card given the counter value of another record is refused as a duplicate.
+    <Fact>
+    Public Sub ContatoreDoppioRifiutaLaScheda()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("fatture", S, E), E.MessaggioErrore)
+        Dim Campo As New CDati.CCampo With {.NomeCampo = "numero", .NomeTabella = "fatture", .EtichettaCampo = "numero", .TipoCampo = CDati.TipoCampo.ContatoreGlobale, .VisualizzaColonna = True}
+        Assert.True(MMain.DB.SalvaCampo(Campo, S, E, False) AndAlso MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO fatture (gguid,numero) VALUES ('f1','FT-0007/A')", E, "T1"), E.MessaggioErrore)
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("fatture", "", E)
+        Assert.True(MMain.FM.AggiungiDettaglioMobile(D, E), E.MessaggioErrore)
+        D.ElencoCampi("numero")(False) = "FT-0007/A"
+        Assert.False(D.Salva(E))
+        Assert.Equal("EDOP", E.CodiceErrore)
+    End Sub
+
     ''' <summary>A click on a grid's cell, as the user makes it: the cell becomes the current one and its editor opens.</summary>
     Private Shared Sub Clic(T As DataGridView, Colonna As Integer, Riga As Integer)
         T.CurrentCell = T(Colonna, Riga)

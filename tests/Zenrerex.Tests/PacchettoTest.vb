@@ -215,4 +215,22 @@ Public Class PacchettoTest
         Assert.True(Importatore.Importa(E), E.MessaggioErrore)
         Assert.Equal(1, CInt(S.Tabella("SELECT arc FROM clienti WHERE nome='Bianchi'").Rows(0)("arc")))
     End Sub
+
+    ' A mobile card layout exported from its designer (ESPORTA) and installed in another database keeps its table.
+    <Fact>
+    Public Sub SchemaMobileEsportatoTieneLaTabella()
+        Dim E As New CPocketSell.CErrore
+        Dim S As CSistema = SistemaConClienti(E)
+        MMain.FM = New FMain
+        Dim D As New CEDettaglioMobile With {.Visualizzazione = CEDettaglioMobile.TipoVisualizzazione.Windows, .GGUIDSchemaMobile = "", .NomeSchemaMobile = "", .Permesso = 1}
+        D.NomeTabella = "clienti"
+        Dim File As String = NuovoFile(MMain.EstensionePacchetto)
+        Rispondi(File)
+        D.PremoBottonePOP(Nothing, New DevExpress.XtraBars.ItemClickEventArgs(New DevExpress.XtraBars.BarButtonItem With {.Tag = {"ESPORTA"}}))
+        Dim Altro As CSistema = Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        Rispondi()
+        Assert.True(MMain.NT.InstallaFilePacchetto(New CPocketSell.CSettaggi, Altro, File, E), E.CodiceErrore & " " & E.MessaggioErrore)
+        Assert.Equal("clienti", Altro.Tabella("SELECT tablename FROM so_schemesmo").Rows(0)(0))
+    End Sub
 End Class
