@@ -105,7 +105,9 @@ Partial Friend Class CLUA
                 stream.Write(dati, 0, dati.Length)
                 stream.Close()
                 Res = Req.GetResponse
-                resJ = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(New System.IO.StreamReader(Res.GetResponseStream(), System.Text.Encoding.Default).ReadToEnd)
+                Using Lettore As New System.IO.StreamReader(Res.GetResponseStream(), System.Text.Encoding.Default)
+                    resJ = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Lettore.ReadToEnd)
+                End Using
                 If resJ("result") = "KO" Then
                     If Not IsNothing(FM) Then FM.VisualizzaErrore(resJ("message"))
                     Return ""

@@ -238,8 +238,13 @@ Class CReportAD
                 a = New Date(a.Year, a.Month, a.Day, 23, 59, 59)
 
                 ' Rows with a null date are excluded, and Datevalue drops the time part before the
-                ' range test.
-                flt &= " AND isnull(" & cd & ")=false AND (Datevalue(" & cd & ") BETWEEN " & MMain.NT.NDATA(da) & " AND " & MMain.NT.NDATA(a) & ")"
+                ' range test. Other databases have no Datevalue: they compare the stored value from
+                ' 00:00:00 to 23:59:59, and BETWEEN leaves out null dates.
+                If MMain.NT.Sistema.TipoDB = CDati.TipoDataBase.Access Then
+                    flt &= " AND isnull(" & cd & ")=false AND (Datevalue(" & cd & ") BETWEEN " & MMain.NT.NDATA(da) & " AND " & MMain.NT.NDATA(a) & ")"
+                Else
+                    flt &= " AND (" & cd & " BETWEEN " & MMain.NT.NDATA(da) & " AND " & MMain.NT.NDATA(a) & ")"
+                End If
             End If
 
             If _Settaggi.Item("CSEARCH").ToString <> "" Then

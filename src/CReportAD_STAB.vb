@@ -282,7 +282,13 @@ Class CReportAD_STAB
                 AData = New Date(AData.Year, AData.Month, AData.Day, 23, 59, 59)
 
                 ' Datevalue compares only the date part of the field, and null dates are excluded.
-                L &= " AND isnull(" & CampoData & ")=false AND (Datevalue(" & CampoData & ") BETWEEN " & NT.NDATA(DaData) & " AND " & NT.NDATA(AData) & ")"
+                ' Other databases have no Datevalue: they compare the stored value from 00:00:00 to
+                ' 23:59:59, and BETWEEN leaves out null dates.
+                If NT.Sistema.TipoDB = CDati.TipoDataBase.Access Then
+                    L &= " AND isnull(" & CampoData & ")=false AND (Datevalue(" & CampoData & ") BETWEEN " & NT.NDATA(DaData) & " AND " & NT.NDATA(AData) & ")"
+                Else
+                    L &= " AND (" & CampoData & " BETWEEN " & NT.NDATA(DaData) & " AND " & NT.NDATA(AData) & ")"
+                End If
             End If
 
             Dim TTS As String = _ReportBase.ValoreSottoTabella("SOTTOTAB")

@@ -254,7 +254,13 @@ Friend Class CReportAST
                 Dim dataA = CDate(valoreDataA)
                 dataA = New Date(dataA.Year, dataA.Month, dataA.Day, 23, 59, 59)
                 ' costruisce la condizione data
-                having1 = having1 & " AND isnull(" & campoOrder & ")=false AND (Datevalue(" & campoOrder & ") BETWEEN " & NT.NDATA(dataDa) & " AND " & NT.NDATA(dataA) & ")"
+                ' Other databases have no Datevalue: they compare the stored value from 00:00:00 to
+                ' 23:59:59, and BETWEEN leaves out null dates.
+                If NT.Sistema.TipoDB = CDati.TipoDataBase.Access Then
+                    having1 = having1 & " AND isnull(" & campoOrder & ")=false AND (Datevalue(" & campoOrder & ") BETWEEN " & NT.NDATA(dataDa) & " AND " & NT.NDATA(dataA) & ")"
+                Else
+                    having1 = having1 & " AND (" & campoOrder & " BETWEEN " & NT.NDATA(dataDa) & " AND " & NT.NDATA(dataA) & ")"
+                End If
             End If
             ' costruisce la stringa group by
             If _Settaggi("CSEARCH").ToString <> "" Then

@@ -266,10 +266,15 @@ Friend Class CReportAST_STAB
                 Dim DataFinale As Date = prov2
                 DataFinale = New Date(DataFinale.Year, DataFinale.Month, DataFinale.Day, 23, 59, 59)
                 ' Null dates are excluded, and Datevalue drops the time part so both ends of the
-                ' range are inclusive.
-                MFiltro &= " AND isnull(" & campodata & ")=false AND (Datevalue(" & campodata & ") BETWEEN " &
-                    NT.NDATA(DataIniziale) & " AND " &
-                    NT.NDATA(DataFinale) & ")"
+                ' range are inclusive. Other databases have no Datevalue: they compare the stored value
+                ' from 00:00:00 to 23:59:59, and BETWEEN leaves out null dates.
+                If NT.Sistema.TipoDB = CDati.TipoDataBase.Access Then
+                    MFiltro &= " AND isnull(" & campodata & ")=false AND (Datevalue(" & campodata & ") BETWEEN " &
+                        NT.NDATA(DataIniziale) & " AND " &
+                        NT.NDATA(DataFinale) & ")"
+                Else
+                    MFiltro &= " AND (" & campodata & " BETWEEN " & NT.NDATA(DataIniziale) & " AND " & NT.NDATA(DataFinale) & ")"
+                End If
 
             End If
 

@@ -260,8 +260,14 @@ Class CReportAT
                 Dim AA As Date = CDate(A)
                 AA = New Date(AA.Year, AA.Month, AA.Day, 23, 59, 59)
                 ' Datevalue drops the time of the stored value, so the range covers whole days
-                ' from DAA to AA. Rows with a null date are excluded.
-                SQLWhere = SQLWhere & " AND isnull(" & [CDATE] & ")=false AND (Datevalue(" & [CDATE] & ") BETWEEN " & NT.NDATA(DAA) & " AND " & NT.NDATA(AA) & ")"
+                ' from DAA to AA. Rows with a null date are excluded. Other databases have no
+                ' Datevalue: they compare the stored value from 00:00:00 to 23:59:59, and BETWEEN
+                ' leaves out null dates.
+                If NT.Sistema.TipoDB = CDati.TipoDataBase.Access Then
+                    SQLWhere = SQLWhere & " AND isnull(" & [CDATE] & ")=false AND (Datevalue(" & [CDATE] & ") BETWEEN " & NT.NDATA(DAA) & " AND " & NT.NDATA(AA) & ")"
+                Else
+                    SQLWhere = SQLWhere & " AND (" & [CDATE] & " BETWEEN " & NT.NDATA(DAA) & " AND " & NT.NDATA(AA) & ")"
+                End If
             End If
             If _Settaggi("CSEARCH").ToString <> "" Then
                 Dim RS As String = _ReportBase.Valore("CAMPOCERCA")

@@ -275,8 +275,13 @@ Friend Class CReportAT_STAB
                         ' The end date is included up to 23:59:59.
                         a1 = New Date(a1.Year, a1.Month, a1.Day, 23, 59, 59)
                         ' Rows with no date are excluded. Only the date part of the field is
-                        ' compared.
-                        SEL &= " AND  isnull(" & CD & ")=false AND (Datevalue(" & CD & ") BETWEEN " & NT.NDATA(da1) & " AND " & NT.NDATA(a1) & ")"
+                        ' compared. Other databases have no Datevalue: they compare the stored
+                        ' value from 00:00:00 to 23:59:59, and BETWEEN leaves out null dates.
+                        If NT.Sistema.TipoDB = CDati.TipoDataBase.Access Then
+                            SEL &= " AND  isnull(" & CD & ")=false AND (Datevalue(" & CD & ") BETWEEN " & NT.NDATA(da1) & " AND " & NT.NDATA(a1) & ")"
+                        Else
+                            SEL &= " AND (" & CD & " BETWEEN " & NT.NDATA(da1) & " AND " & NT.NDATA(a1) & ")"
+                        End If
                     End If
                 End If
             End If
