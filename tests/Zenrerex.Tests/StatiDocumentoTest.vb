@@ -121,6 +121,29 @@ Public Class StatiDocumentoTest
         End Using
     End Sub
 
+    ' The bill-of-materials GUID field picked with its "..." while the grid is scrolled to it is written in the move.
+    <Fact>
+    Public Sub CampoDistintaSceltoAGrigliaScorsa()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "articoli", "giacenza", CDati.TipoCampo.NumeroVirgola)
+        Using M As New FMovStatoDocumento
+            M.NomeTabella = "articoli"
+            M.Show()
+            Dim R = M.CTabella1.AggiungiRiga()
+            R("tabelladistinta") = "articoli"
+            Dim V = M.CTabella1.VistaGriglia
+            V.FocusedColumn = V.Columns("campogguidmov") 'scrolls the grid right to the column
+            Rispondi(Of FSceltaSuTabella)(Sub(F)
+                                              F.RigaSelezionata = F.CTabella1.TabellaDati.Rows.Cast(Of DataRow).First(Function(x) x("nomecampo") = "gguid")
+                                              F.SimpleButton4.PerformClick()
+                                          End Sub)
+            Dim B As DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit = V.Columns("campogguidmov").ColumnEdit
+            B.RaiseButtonClick(Nothing, New DevExpress.XtraEditors.Controls.ButtonPressedEventArgs(B.Buttons(0)))
+            Timers.ForEach(Sub(T) T.Stop())
+            Assert.Equal("gguid", R("campogguidmov"))
+        End Using
+    End Sub
+
     ' A condition of the state (FConStatoDocumento) that stops the save refuses it with the condition's own message.
     <Fact>
     Public Sub CondizioneDelloStatoFermaIlSalvataggio()

@@ -673,6 +673,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             If t Is Nothing OrElse _Blocco > 0 Then Return
             _Blocco += 1
             Try
+                ' Back to the first column: the grid keeps its scroll as a column index while the columns are rebuilt and paints from it.
+                If t.CurrentCell IsNot Nothing Then FocusedRowHandle = t.CurrentCell.RowIndex
                 t.Columns.Clear()
                 For Each c In ColonneVisibili()
                     Dim tipo As Type = GetType(String)
