@@ -583,7 +583,7 @@ Partial Friend Class CEditorDataBase
                 Dim CampiImmagini As Dictionary(Of String, CDati.TipoCampo) = NT.Sistema.ElencoCampiFileImmagini(TabelleFile)
                 If Not FM.ScaricaTuttiIFile(CampiImmagini, errore) Then Return False
             End If
-            If Not NT.SalvaPacchetto(SFD.FileName, ESTRAZIONE, errore, ElencoFile) Then
+            If Not NT.SalvaPacchetto(SFD.FileName, ESTRAZIONE, errore, ElencoFile, SS) Then
                 FM.Cursor = Cursors.Default
                 Return False
             End If
@@ -1137,8 +1137,8 @@ Partial Friend Class CEditorDataBase
                         TabelleFile.Add("*logo*")
                         TabelleFile.Add("*")
                     End If
-                    ElencoFile = DB.ElencoCampiFileXEsportazione(NT.Sistema, TabelleFile)
-                    If Not NT.SalvaPacchetto(Percorso, PACCHETTO, Errore, ElencoFile) Then
+                    ElencoFile = DB.ElencoCampiFileXEsportazione(SS, TabelleFile)
+                    If Not NT.SalvaPacchetto(Percorso, PACCHETTO, Errore, ElencoFile, SS) Then
                         FM.VisualizzaErrore(Errore.MessaggioErrore)
                         Return
                     End If

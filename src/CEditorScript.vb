@@ -196,7 +196,7 @@ Partial Class CEditorScript
                 ListaOpTAB.Add(ITM)
                 ITM = FM.AggiungiVocePopMenu(NT.TR("ONRECEIVCOUNTERTROW"), {"SCRIPTTABELLA", TipoScript.AcquisizioneContatoreRiga}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP
-                ListaOpSCHEDA.Add(ITM)
+                ListaOpTAB.Add(ITM)
                 ITM = FM.AggiungiVocePopMenu(NT.TR("ONPOSTSAVEROW"), {"SCRIPTTABELLA", TipoScript.PostSalvataggioRigaTabella}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP
                 ListaOpTAB.Add(ITM)
@@ -217,17 +217,17 @@ Partial Class CEditorScript
                 ListaOpTAB.Add(ITM)
                 ITM = FM.AggiungiVocePopMenu(NT.TR("ONPREARCROW"), {"SCRIPTTABELLA", TipoScript.PreArchiviazioneRiga}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP
-                ListaOpSCHEDA.Add(ITM)
+                ListaOpTAB.Add(ITM)
                 ITM = FM.AggiungiVocePopMenu(NT.TR("ONPOSTARCROW"), {"SCRIPTTABELLA", TipoScript.PostArchiviazioneRiga}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP
-                ListaOpSCHEDA.Add(ITM)
+                ListaOpTAB.Add(ITM)
 
                 ITM = FM.AggiungiVocePopMenu(NT.TR("PREPRINTROW"), {"SCRIPTTABELLA", TipoScript.PreStampaRiga}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP
-                ListaOpSCHEDA.Add(ITM)
+                ListaOpTAB.Add(ITM)
                 ITM = FM.AggiungiVocePopMenu(NT.TR("POSTPRINTROW"), {"SCRIPTTABELLA", TipoScript.PostStampaRiga}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP
-                ListaOpSCHEDA.Add(ITM)
+                ListaOpTAB.Add(ITM)
 
                 ITM = FM.AggiungiVocePopMenu(NT.TR("ACTION"), {"SCRIPTTABELLA2", TipoScript.AzioneRigaTabella}, My.Resources.script32, False)
                 AddHandler ITM.ItemClick, AddressOf PremoBottonePOP

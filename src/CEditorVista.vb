@@ -342,7 +342,7 @@ Partial Class CEditorVista
                 End If
             End If
         Catch ex As Exception
-
+            MMain.FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 
@@ -634,6 +634,8 @@ Partial Class CEditorVista
 
     Private Sub PannelloBottoni_ButtonClick(sender As Object, e As DevExpress.XtraBars.Docking2010.ButtonEventArgs) Handles PannelloBottoni.ButtonClick
         If TypeOf (e.Button) Is WindowsUIButton Then
+            ' Keeps the ticks and conditions made in the field grid, which CreaVista rebuilds from _Campi.
+            _Campi = Me.Campi
             ' Tags 1 and 2 come from the designer buttons, and any other tag does nothing.
             Select Case CInt(Val(DirectCast(e.Button, DevExpress.XtraEditors.ButtonPanel.BaseButton).Tag))
                 Case 1      ' aggiunta di Tabella

@@ -380,7 +380,7 @@ Partial Friend Class CPocketSell
     ''' zip and "ec" plus EstensionePacchetto writes UTF-8 JSON. Any other extension writes nothing
     ''' and still returns True.
     ''' </summary>
-    Public Function SalvaPacchetto(ByVal PercorsoFile As String, ByVal Pacchetto As Dictionary(Of String, Object), ByRef errore As CErrore, Optional listafilecampi As Dictionary(Of String, List(Of Object())) = Nothing) As Boolean
+    Public Function SalvaPacchetto(ByVal PercorsoFile As String, ByVal Pacchetto As Dictionary(Of String, Object), ByRef errore As CErrore, Optional listafilecampi As Dictionary(Of String, List(Of Object())) = Nothing, Optional SistemaFile As CSistema = Nothing) As Boolean
         errore.Reset()
         Try
             Dim Pezzi As DatPercorsoFile = MMain.NT.SmontaPercorso(PercorsoFile)
@@ -397,7 +397,7 @@ Partial Friend Class CPocketSell
                 Dim Confezione As New ZipFile
                 Try
                 If Not IsNothing(listafilecampi) Then
-                    If InserisciFileXEsportazione(Sistema, Confezione, Pacchetto, listafilecampi, errore) = False Then Return False
+                    If InserisciFileXEsportazione(If(SistemaFile, Sistema), Confezione, Pacchetto, listafilecampi, errore) = False Then Return False
                 End If
 
 

@@ -181,6 +181,55 @@ Public Class AlberiTest
         End Try
     End Sub
 
+    ' A field ticked in the view editor's field grid stays ticked when another table is removed from the tree.
+    <Fact>
+    Public Sub CampoSpuntatoRestaDopoLaRimozioneDiUnaTabella()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E), E.MessaggioErrore)
+        Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[],""tables"":[" &
+            "{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[]},{""gguid"":""n2"",""tname"":""ordini"",""fname"":"""",""fvalue"":"""",""snodes"":[]}]}]}"
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            Dim V = ApriVista(S, E)
+            V.VistaEditazione = True : Application.DoEvents()
+            CType(V.Griglia.DataSource, DataTable).Select("fieldname='nome'").Single()("seleziona") = True
+            V.Albero.FocusedNode = V.Albero.Nodes(1)
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(V.Albero, {EventArgs.Empty})
+            Premi(V.Albero, 2)
+            Assert.Equal({"clienti"}, Testi(V.Albero.Nodes))
+            Assert.True(CType(V.Griglia.DataSource, DataTable).Select("fieldname='nome'").Single()("seleziona"))
+        Finally
+            MMain.FM.Dispose()
+        End Try
+    End Sub
+
+    ' A view of customers with their orders through the orders' link field: the error that stops the
+    ' loading of the records is shown in the status bar.
+    <Fact>
+    Public Sub ErroreNelCaricamentoDellaVistaMostrato()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E), E.MessaggioErrore)
+        Dim Cliente As New CDati.CCampo(CDati.TipoCampo.SottoTabella, "ordini", "cliente", "Cliente")
+        Cliente.Parametri.Add("ntab", "clienti")
+        Assert.True(MMain.DB.SalvaCampo(Cliente, S, E, False), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", E, "T1", False), E.MessaggioErrore)
+        Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Clienti"",""default"":true,""fields"":[{""gguid"":""a"",""tablename"":""clienti"",""fieldname"":""nome"",""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}]," &
+            """tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguid_cliente"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}"
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            ApriVista(S, E)
+            Assert.Contains("cliente", MMain.FM.NavButton2.Caption)
+        Finally
+            MMain.FM.Dispose()
+        End Try
+    End Sub
+
     ' A condition on a date field of a view's table: "equal" to a day, then "between" two days written
     ' with a comma, each keeps only the customers of those days.
     <Fact>

@@ -60,6 +60,25 @@ Public Class ScriptTest
         End Using
     End Sub
 
+    ' The VB script tab's "+" menu lists the row counter, archive and print scripts under Table.
+    <Fact>
+    Public Sub PiuMetteGliScriptDiRigaSottoTabella()
+        Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        MMain.FM = New FMain
+        Using F As New Windows.Forms.Form, V As New CEditorScript
+            F.Controls.Add(V) : F.Show()
+            Assert.True(V.CaricaScript(Errore), Errore.MessaggioErrore)
+            SchemaTest.Premi(V.CTabella1, CTabella.TipoBottone.Aggiungi)
+            MMain.FM.PM.Hide()
+            Dim Tabella = CType(MMain.FM.BottoniMenuPop.Single(Function(b) b.Caption = MMain.NT.TR("TABLE")), DevExpress.XtraBars.BarSubItem)
+            Dim Tipi = Tabella.LinksPersistInfo.Cast(Of DevExpress.XtraBars.LinkPersistInfo).Select(Function(l) CInt(l.Item.Tag(1))).ToList()
+            For Each T In {CPocketSell.TipoScript.AcquisizioneContatoreRiga, CPocketSell.TipoScript.PreArchiviazioneRiga, CPocketSell.TipoScript.PostStampaRiga}
+                Assert.Contains(CInt(T), Tipi)
+            Next
+        End Using
+    End Sub
+
     ' The "Edit" link of a script row opens its editor; the click closes the cell's link, and the program goes on.
     <Fact>
     Public Sub LinkModificaApreLoScript()
