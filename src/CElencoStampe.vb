@@ -622,7 +622,7 @@ Friend Class CElencoStampe
                             errore.CodiceErrore = "E307E"
                             errore.MessaggioErrore = NT.TR("") & " (" & NT.TR("ENDPRINTREPORT") & ")"
                         End If
-
+                        Return Nothing
 
                     End If
 
@@ -1390,7 +1390,12 @@ Friend Class CElencoStampe
     Private Sub BarButtonItem10_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem10.ItemClick
         Dim Report As IEditorStampa = ContenitoreTAB.SelectedTabPage.Controls(0)
 
-        Dim FILEWIN As Dictionary(Of String, Object) = GeneraFileStampa(Report, Errore)("WINDOWS")
+        Dim FILESTAMPA As Dictionary(Of String, Object) = GeneraFileStampa(Report, Errore)
+        If IsNothing(FILESTAMPA) Then
+            FM.VisualizzaErrore(Errore.MessaggioErrore)
+            Exit Sub
+        End If
+        Dim FILEWIN As Dictionary(Of String, Object) = FILESTAMPA("WINDOWS")
         FILEWIN = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(JsonConvert.SerializeObject(FILEWIN))
 
         Dim DectTable As DataTable = NT.Sistema.Tabella("SELECT gguid FROM " & Report.StringheSQL(0).Item("tablename") & " WHERE eli=0")

@@ -407,6 +407,8 @@ Friend Class CFile
                             IO.File.WriteAllBytes(PercorsoDove, FileBuffer)
                         Catch ex As Exception
                             'ho ricevuto una secondary thread exception con questo codice
+                            FM.VisualizzaErrore(ex.Message)
+                            Exit Sub
                         End Try
                         ' Process.Start with a file path opens it in the application Windows
                         ' associates with its extension.
@@ -489,6 +491,8 @@ Friend Class CFile
                     Try
                         IO.File.WriteAllBytes(PercorsoDove, FileDaDb)
                     Catch ex As Exception
+                        FM.VisualizzaErrore(ex.Message)
+                        Exit Sub
                     End Try
                     Process.Start(PercorsoDove) 'MMainRichiamaFileEsterno(PercorsoDove) non richiamiamo direttamente con il load del file ma prima verifichiamo l'esistenza
                     Exit Sub

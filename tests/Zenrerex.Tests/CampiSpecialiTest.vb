@@ -199,6 +199,31 @@ Public Class CampiSpecialiTest
         D.FORMD.Close()
     End Sub
 
+    ' "Open" on a saved file whose temp copy a viewer still holds: the write error is shown, not the stale copy opened.
+    <Fact>
+    Public Sub FileApertoConCopiaTempBloccata()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Tab = Tabella(S, "documento", CDati.TipoCampo.File)
+        Dim D = Scheda(Tab)
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(Origine, "nuovo")
+        RispondiFile(Origine)
+        Premi(D.ElencoCampi("documento").Controllo, 0)
+        Assert.True(D.Salva(E), E.MessaggioErrore)
+        Dim Temp = MMain.NT.PercorsoTemp & Path.GetFileName(Origine)
+        File.WriteAllText(Temp, "vecchio")
+        Using Visore As New FileStream(Temp, FileMode.Open, FileAccess.Read, FileShare.None)
+            Dim Atteso = Assert.ThrowsAny(Of IOException)(Sub() File.WriteAllBytes(Temp, {1})).Message
+            Rispondi(Function(F) TypeOf F Is FMessaggio, Sub(F)
+                                                             CType(F, FMessaggio).Valore = FMessaggio.TipoMessaggio.Si
+                                                             F.Close()
+                                                         End Sub)
+            Premi(D.ElencoCampi("documento").Controllo, 3)
+            Assert.Equal(Atteso, MMain.FM.NavButton2.Caption)
+        End Using
+        D.FORMD.Close()
+    End Sub
+
     ' A card whose extra table Righe holds one saved row, with that table's page shown; T is the table.
     Private Function SchedaConRigaSalvata(S As CSistema, Righe As String, ByRef T As CTabella) As CDettaglioMobile
         Dim Tab = Tabella(S, "nome", CDati.TipoCampo.Testo)
