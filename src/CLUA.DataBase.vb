@@ -160,13 +160,13 @@ Partial Friend Class CLUA
                     json.Add("gguidfile", gguidfile)
                     json.Add("nomefile", NT.SmontaPercorso(pathfile).NomeFileCompleto)
 
-                    If Not NT.Sistema.EseguiSQL("UPDATE " & tablename & " SET " & fieldname & "='" & NT.CONVAP(JsonConvert.SerializeObject(json)) & "' WHERE gguid='" & Replace(gguidrecord, "'", "''") & "'", MMain.Errore, "LUAFILE", False) Then
-                        Return False
-                    End If
-
                     imagebuffer = System.IO.File.ReadAllBytes(pathfile)
                     img = Image.FromStream(New System.IO.MemoryStream(imagebuffer))
                     If Not DB.InserisciFile(NT.Sistema, tablename, gguidfile, pathfile, img, CDati.CTEMPFile.TipoFile.Immagine, NT.NTID, MMain.Errore) Then
+                        Return False
+                    End If
+
+                    If Not NT.Sistema.EseguiSQL("UPDATE " & tablename & " SET " & fieldname & "='" & NT.CONVAP(JsonConvert.SerializeObject(json)) & "' WHERE gguid='" & Replace(gguidrecord, "'", "''") & "'", MMain.Errore, "LUAFILE", False) Then
                         Return False
                     End If
 
@@ -195,12 +195,12 @@ Partial Friend Class CLUA
                     json.Add("nomefile", NT.SmontaPercorso(pathfile).NomeFileCompleto)
                     json.Add("tid", NT.NTID)
 
-                    If Not NT.Sistema.EseguiSQL("UPDATE " & tablename & " SET " & fieldname & "='" & NT.CONVAP(JsonConvert.SerializeObject(json)) & "',file_" & fieldname & "='" & NT.NPAR(NT.SmontaPercorso(pathfile).NomeFileCompleto) & "' WHERE gguid='" & Replace(gguidrecord, "'", "''") & "'", MMain.Errore, "LUAFILE", False) Then
+                    filebuffer = System.IO.File.ReadAllBytes(pathfile)
+                    If Not DB.InserisciFile(NT.Sistema, tablename, gguidfile, pathfile, filebuffer, CDati.CTEMPFile.TipoFile.File, NT.NTID, MMain.Errore) Then
                         Return False
                     End If
 
-                    filebuffer = System.IO.File.ReadAllBytes(pathfile)
-                    If Not DB.InserisciFile(NT.Sistema, tablename, gguidfile, pathfile, filebuffer, CDati.CTEMPFile.TipoFile.File, NT.NTID, MMain.Errore) Then
+                    If Not NT.Sistema.EseguiSQL("UPDATE " & tablename & " SET " & fieldname & "='" & NT.CONVAP(JsonConvert.SerializeObject(json)) & "',file_" & fieldname & "='" & NT.NPAR(NT.SmontaPercorso(pathfile).NomeFileCompleto) & "' WHERE gguid='" & Replace(gguidrecord, "'", "''") & "'", MMain.Errore, "LUAFILE", False) Then
                         Return False
                     End If
 

@@ -21,6 +21,8 @@ Partial Class CLUA
                 FM.TInizioReport.PageSize.Width = pagewidth
                 FM.TInizioReport.PageSize.Height = pageheight
                 pagenumber = 0
+                npagine = 0
+                calcolato = False
                 Dim pagine = FM.TInizioReport.GetPages().GetEnumerator
                 pagine.MoveNext()
                 ' The upper bound is read once, when the loop starts. The enumerator moves on after
@@ -38,12 +40,9 @@ Partial Class CLUA
                     pagine.MoveNext()
                 Next
                 SistemaPagine(FM.TInizioReport)
-                ' npagine grows on every call, so exporting twice counts the main document's pages
-                ' twice.
                 npagine += pagenumber
-                ' Sub-documents are appended and "<P>" fields filled only on the first of
-                ' savehtml, savepdf or show for this instance. Later calls load Stampa again but
-                ' skip this block.
+                ' Stampa is loaded again on every call, so npagine and calcolato start over above
+                ' and sub-documents are appended and "<P>" fields filled on every call.
                 If Not calcolato Then
                     Dim calcolapagenumber_prec As Integer
                     calcolapagenumber_prec = pagenumber
@@ -132,6 +131,8 @@ Partial Class CLUA
                 FM.TInizioReport.PageSize.Width = pagewidth
                 FM.TInizioReport.PageSize.Height = pageheight
                 pagenumber = 0
+                npagine = 0
+                calcolato = False
                 Dim pagine = FM.TInizioReport.GetPages().GetEnumerator
                 pagine.MoveNext()
                 For i As Integer = 0 To FM.TInizioReport.GetPages.Count - 1 Step 1
@@ -254,6 +255,8 @@ Partial Class CLUA
                 f.Testo.PageSize.Width = pagewidth
                 f.Testo.PageSize.Height = pageheight
                 pagenumber = 0
+                npagine = 0
+                calcolato = False
                 Dim pagine = f.Testo.GetPages().GetEnumerator
                 pagine.MoveNext()
                 For i As Integer = 0 To f.Testo.GetPages.Count - 1 Step 1

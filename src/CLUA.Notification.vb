@@ -291,8 +291,7 @@ Partial Friend Class CLUA
         Private _pageheight As Single = 0
         Public calcolato As Boolean = False
         ''' <summary>
-        ''' npagine is never reset in this class, so each export adds this document's pages to
-        ''' it again and shifts later "&lt;p" numbers.
+        ''' npagine is reset at the start of each export, as the document is loaded again.
         ''' </summary>
         Public npagine As Integer = 0
         ''' <summary>
@@ -311,6 +310,8 @@ Partial Friend Class CLUA
                 MMain.FM.TInizioReport.PageSize.Width = pagewidth
                 MMain.FM.TInizioReport.PageSize.Height = pageheight
                 pagenumber = 0
+                npagine = 0
+                calcolato = False
                 Dim pages As TXTextControl.PageCollection.PageEnumerator = MMain.FM.TInizioReport.GetPages().GetEnumerator()
                 pages.MoveNext()
                 ' The bound is read once. Only pages longer than one character are counted, and
@@ -332,8 +333,8 @@ Partial Friend Class CLUA
                 SistemaPagine(MMain.FM.TInizioReport)
                 npagine += pagenumber
 
-                ' calcolato is set after the first upload or export. From then on the children
-                ' are not appended and the <P> fill does not run again.
+                ' calcolato starts over above, as Stampa was loaded again, so the children are
+                ' appended and the <P> fill runs on every upload or export.
                 If calcolato = False Then
                     Dim ii As Integer = pagenumber
                     Dim iii As Integer = 1
@@ -448,6 +449,8 @@ Partial Friend Class CLUA
                     MMain.FM.TestoCopia.PageSize.Height = pageheight
 
                     pagenumber = 0
+                    npagine = 0
+                    calcolato = False
                     Dim pages As TXTextControl.PageCollection.PageEnumerator = MMain.FM.TestoCopia.GetPages().GetEnumerator()
                     pages.MoveNext()
                     For i As Integer = 0 To MMain.FM.TestoCopia.GetPages().Count - 1

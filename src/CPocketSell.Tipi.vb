@@ -256,6 +256,8 @@ Partial Class CPocketSell
                 MMain.FM.TestoCopia.PageSize.Width = .pagewidth
                 MMain.FM.TestoCopia.PageSize.Height = .pageheight
                 .pagenumber = 0
+                .npagine = 0
+                .calcolato = False
                 ' Only pages with more than one character are counted and step the enumerator; the
                 ' loop bound is read once, before any page is edited.
                 Dim pagine = MMain.FM.TestoCopia.GetPages().GetEnumerator()
@@ -275,11 +277,11 @@ Partial Class CPocketSell
                 Next
 
                 .SistemaPagine(MMain.FM.TestoCopia)
-                ' npagine adds up across calls, while pagenumber holds only this document's own
-                ' pages.
+                ' npagine adds up the pages of this call, while pagenumber holds only this
+                ' document's own pages.
                 .npagine += .pagenumber
-                ' Child prints and the total page field are handled only on the first call;
-                ' calcolato stops a later call from appending the children again.
+                ' Child prints and the total page field are handled on every call, as Stampa is
+                ' loaded again and calcolato starts over above.
                 If Not .calcolato Then
                     Dim npagine As Integer = .pagenumber
                     For Each ch In .Stampe

@@ -202,4 +202,35 @@ Public Class ScriptTest
         Assert.Equal({"0 prova", "1 nuovo"}, S.Tabella("SELECT scriptenable, scriptname FROM so_scripts ORDER BY ind").Rows.Cast(Of DataRow).Select(Function(R) R(0) & " " & R(1)))
         Assert.Equal("nuovo", S.ElencoScript.Single()(2))
     End Sub
+
+    ' database.loadfile on a record that has a file, when the new file cannot be stored (files kept in a folder that is not set): the record keeps its file.
+    <Fact>
+    Public Sub LoadfileNonMemorizzatoLasciaIlFilePrecedente()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim Errore As New CPocketSell.CErrore
+        Dim Tab = "t" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Assert.True(MMain.DB.CreaTabella(Tab, S, Errore) AndAlso MMain.DB.SalvaCampo(New CDati.CCampo("allegato", Tab, CDati.TipoCampo.File), S, Errore, False), Errore.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO " & Tab & "(gguid) VALUES ('r1')", Errore, "T1"), Errore.MessaggioErrore)
+        Dim Origine = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(Origine, "primo")
+        Dim D As New CLUA.DataBase
+        Assert.True(D.loadfile(Origine, Tab, "allegato", "r1"))
+        S.SalvaFileInDB = False : S.PercorsoSalvataggioFile = ""
+        Assert.False(D.loadfile(Origine, Tab, "allegato", "r1"))
+        Dim GG As String = JObject.Parse(S.Tabella("SELECT allegato FROM " & Tab).Rows(0)(0))("gguidfile").ToString
+        Assert.Equal("primo", System.Text.Encoding.UTF8.GetString(MMain.DB.RecuperaFile(S, Tab, GG)))
+    End Sub
+
+    ' A script saves the same document with an appended one as HTML twice: the second file has the appended document too.
+    <Fact>
+    Public Sub SavehtmlDueVolteConDocumentoAggiunto()
+        Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        Dim Doc As New CLUA.Document With {.Stampa = System.Text.Encoding.UTF8.GetBytes("principale"), .pagewidth = 8.27, .pageheight = 11.69}
+        Doc.adddocument(New CLUA.Document With {.Stampa = System.Text.Encoding.UTF8.GetBytes("allegato")})
+        Dim Uscita = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".html")
+        Doc.savehtml(Uscita)
+        Doc.savehtml(Uscita)
+        Assert.Contains("allegato", File.ReadAllText(Uscita))
+    End Sub
 End Class
