@@ -147,11 +147,11 @@ Friend Class FEstrazioni
             Exit Sub
         End If
 
-        If RigaEstrazione("tabellaaggiuntiva") = "" Then
+        If RigaEstrazione("tabellaaggiuntiva").ToString = "" Then
             FM.VisualizzaErrore(NT.TR("SELECTADTABTOUSE"))
             Exit Sub
         End If
-        If RigaEstrazione("tabella") = "" Then
+        If RigaEstrazione("tabella").ToString = "" Then
             FM.VisualizzaErrore(NT.TR("SELECTTABARRIVALU"))
             Exit Sub
         End If
@@ -257,7 +257,7 @@ Friend Class FEstrazioni
     Public Sub ValidazionePreChiusura(Finestra As FSceltaSuTabella)
         Dim Tabella As DataTable = Finestra.CTabella1.TabellaDati
         For Each RR As DataRow In Tabella.Rows
-            If RR("tabella1") = "" Or RR("tabella2") = "" Or RR("formula") = "" Then
+            If RR("tabella1").ToString = "" Or RR("tabella2").ToString = "" Or RR("formula").ToString = "" Then
                 FM.VisualizzaErrore(NT.TR("MOSTCOMPILEALLDATA"))
                 Finestra.Validato = False
                 Exit Sub
@@ -317,11 +317,11 @@ Friend Class FEstrazioni
         CTabella1.VistaGriglia.PostEditor()
 
         For Each R As DataRow In CTabella1.TabellaDati.Rows
-            If R("tabellaaggiuntiva") = "" Then
+            If R("tabellaaggiuntiva").ToString = "" Then
                 FM.VisualizzaErrore(NT.TR("WRONGDATACOMPILED"))
                 Exit Sub
             End If
-            If R("tabella") = "" Then
+            If R("tabella").ToString = "" Then
                 FM.VisualizzaErrore(NT.TR("WRONGDATACOMPILED"))
                 Exit Sub
             End If

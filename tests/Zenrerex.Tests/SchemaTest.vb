@@ -262,4 +262,67 @@ Public Class SchemaTest
         Assert.Contains("prove", Nomi)
         Assert.DoesNotContain(Nomi, Function(n) n.StartsWith("so_"))
     End Sub
+
+    ' A table cell of a grid emptied in its editor, as the user does after picking one: the grid writes a null.
+    Private Shared Sub Svuota(T As CTabella, R As DataRow, Campo As String, Valore As String)
+        R(Campo) = Valore
+        Dim G = Discendenti(T).OfType(Of DataGridView).First
+        G.CurrentCell = G.Rows(T.TabellaDati.Rows.IndexOf(R)).Cells(G.Columns.Cast(Of DataGridViewColumn).First(Function(C) C.DataPropertyName = Campo).Index)
+        G.BeginEdit(False)
+        Discendenti(Discendenti(T).OfType(Of DevExpress.XtraEditors.ComboBoxEdit).First).OfType(Of ComboBox).First.Text = ""
+        T.VistaGriglia.CloseEditor()
+        Assert.True(IsDBNull(R(Campo)))
+    End Sub
+
+    ' The extractions of a table (FEstrazioni) with a row whose arrival table was emptied: OK shows the message and keeps the window.
+    <Fact>
+    Public Sub EstrazioneConTabellaSvuotata()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Using F As New FEstrazioni
+            F.RigaTabella = S.Tabella("SELECT * FROM so_tables").Rows(0)
+            F.Show()
+            Dim R = F.CTabella1.AggiungiRiga()
+            R("tabellaaggiuntiva") = "righe"
+            Svuota(F.CTabella1, R, "tabella", "clienti")
+            F.SimpleButton4.PerformClick()
+            Assert.False(F.EstrazioniCorrette)
+            Assert.Equal(MMain.NT.TR("WRONGDATACOMPILED"), MMain.FM.NavButton2.Caption)
+        End Using
+    End Sub
+
+    ' The matches of an extraction with a row whose formula was emptied: OK shows the message and keeps the matches.
+    <Fact>
+    Public Sub AbbinamentoConFormulaSvuotata()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E) AndAlso MMain.DB.CreaTabella("righe", S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Using F As New FEstrazioni
+            F.RigaTabella = S.Tabella("SELECT * FROM so_tables").Rows(0)
+            F.Show()
+            Dim R = F.CTabella1.AggiungiRiga()
+            R("tabellaaggiuntiva") = "righe" : R("tabella") = "clienti"
+            Dim Messaggio As String = Nothing
+            Dim T As New Timer With {.Interval = 200}
+            AddHandler T.Tick, Sub()
+                                   Dim D = Application.OpenForms.OfType(Of FSceltaSuTabella).LastOrDefault(Function(x) x.Visible)
+                                   If D Is Nothing Then Return
+                                   T.Stop()
+                                   Dim A = D.CTabella1.AggiungiRiga()
+                                   A("tabella1") = "gguid" : A("tabella2") = "gguid"
+                                   Svuota(D.CTabella1, A, "formula", "SUM")
+                                   D.SimpleButton4.PerformClick()
+                                   Messaggio = MMain.FM.NavButton2.Caption
+                                   D.Close()
+                               End Sub
+            T.Start()
+            F.CTabella1.VistaGriglia.Columns("tabbinamenti").ColumnEdit.RaiseClick(Nothing, EventArgs.Empty)
+            T.Stop()
+            Assert.Equal(MMain.NT.TR("MOSTCOMPILEALLDATA"), Messaggio)
+            Assert.Equal("", R("abbinamenti"))
+        End Using
+    End Sub
 End Class
