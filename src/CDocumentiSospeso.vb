@@ -1050,7 +1050,7 @@ Partial Friend Class CDocumentiSospeso
                                                 R.Eliminata2 = True
                                             End If
                                         End If
-                                        If R.Documento.GGUID = DocumentoAttuale.GGUID Then
+                                        If Not IsNothing(DocumentoAttuale) AndAlso R.Documento.GGUID = DocumentoAttuale.GGUID Then
                                             Call CaricaDocumento(DocumentoAttuale, Errore)
                                         End If
                                         AggiungiRigaUsata(D, Riga, R)
@@ -1435,6 +1435,10 @@ Partial Friend Class CDocumentiSospeso
 
     Private Sub SimpleButton3_Click(sender As Object, e As EventArgs) Handles SimpleButton3.Click
         'depenno le righe che sono selezionate dalla griglia...
+        If IsNothing(DocumentoAttuale) Then
+            VisualizzaErrore("Selezionare documento da depennare!")
+            Exit Sub
+        End If
 
         Dim Rowsindexes() As Integer = VistaGriglia2.GetSelectedRows
         Dim Righe As New List(Of DataRow)

@@ -648,6 +648,7 @@ Partial Friend Class CMyNios
 
                     If Not ok Then
                         If Not ScaricaEInstallaPacchetto(Sincro, Riga, MMain.Errore) Then
+                            If MMain.Errore.CodiceErrore = "" Then Continue For
                             MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                             Exit Sub
                         End If

@@ -844,6 +844,7 @@ Partial Class CPaginaStore
 
                 If Not Saltato Then
                     If Not ScaricaEInstallaPacchetto(Sincro, Riga, MMain.Errore) Then
+                        If MMain.Errore.CodiceErrore = "" Then Continue For
                         MMain.FM.VisualizzaErrore(MMain.Errore.MessaggioErrore)
                         Exit Sub
                     End If

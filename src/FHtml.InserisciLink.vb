@@ -430,10 +430,13 @@ Partial Friend Class FHtml
         End If
         Dim etichetta As String = fv.Valore("ETICHETTA")
         Dim Risultati As String = fv.Valore("VALORI")
+        Dim Permessi As String = fv.Valore("PERMESSI")
 
         fv.Dispose()
         fv = Nothing
         If etichetta = "" Or Risultati = "" Then Exit Sub
+        ' With categories chosen, the bitwise displayable value is inserted before the closing brace.
+        If Permessi <> "" Then Risultati = Mid(Risultati, 1, Len(Risultati) - 1) & ", &quot;displayable&quot;:" & DB.GeneraBitWiseCategorieUtenti(MMain.NT.Sistema, Permessi) & "}"
         Dim documento = TextEdit1.Document
         Dim ps = documento.Range.Start
         Dim h1 As Hyperlink = documento.Hyperlinks.Create(documento.InsertText(documento.CaretPosition, etichetta))

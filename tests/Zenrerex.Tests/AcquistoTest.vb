@@ -295,4 +295,18 @@ Public Class AcquistoTest
         Verbo("INFOPROGRAMMA")
         Assert.Equal(Application.ProductVersion, Versione)
     End Sub
+
+    ''' <summary>Install all on the store page goes past a key of the list that is already used, and ends with the confirmation.</summary>
+    <Fact>
+    Public Sub NegozioInstallaTuttoOltreLaChiaveGiaUsata()
+        Dim E As New CPocketSell.CErrore
+        Dim S = Principale()
+        Dim Chiave = Path.GetTempFileName : File.WriteAllText(Chiave, "{""KEY"":""k1""}")
+        Assert.True(S.EseguiSQL("INSERT INTO so_my (gguid,tid,eli,arc,ut,uta,exp,gguidp,ind,[url],[name],[seed],[released],[system],[product_code],[installed],[updated],[type],[used],tap,dsp,dsc,dsq1,dsq2,utc,tidc) VALUES ('k1',1,0,0,'','','','',0,'" & New Uri(Chiave).AbsoluteUri & "','chiave','" & S.Seme & "',1,'" & LCase(MMain.NomeProgramma) & "','',1,0,6,1,'','','',0,0,'',0)", E, "T1"), E.MessaggioErrore)
+        Dim Negozio As New CPaginaStore
+        Negozio.CaricaDati()
+        Dim B = MMain.FM.AggiungiVocePopMenu("x", {"INSTALLATUT"}, Nothing, True)
+        Negozio.PremoBottonePOP(B, New DevExpress.XtraBars.ItemClickEventArgs(B))
+        Assert.Equal(MMain.NT.TR("PACKMYNIOSINSTALLCOR"), MMain.FM.NavButton2.Caption)
+    End Sub
 End Class

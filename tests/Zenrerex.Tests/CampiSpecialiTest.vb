@@ -271,6 +271,8 @@ Public Class CampiSpecialiTest
     ''' <summary>The link the HTML editor's link button L writes from a link dialog filled with Valori (key, value...), read back as its click reads it.</summary>
     Private Function LinkInserito(L As Func(Of FHtml, DevExpress.XtraBars.BarButtonItem), ParamArray Valori() As String) As Newtonsoft.Json.Linq.JObject
         Ambiente.NuovoSistema()
+        ' The user categories the first-installation wizard makes, for the links' display restriction.
+        Assert.True(MMain.DB.CreaCategorie(MMain.NT.Sistema, E) AndAlso MMain.DB.CaricaCategorieUtenti(MMain.NT.Sistema, E), E.MessaggioErrore)
         Using H As New FHtml
             Rispondi(Function(F) TypeOf F Is FSceltaSuVGriglia, Sub(F)
                                                                     Dim V As FSceltaSuVGriglia = F
@@ -294,5 +296,11 @@ Public Class CampiSpecialiTest
         Dim J = LinkInserito(Function(H) H.BarButtonItem6, "ETICHETTA", "Esegui", "GGUID", "g1", "PARAM", "{""a"":""1""}")
         Assert.Equal("1", J("setparams")("a").ToString)
         Assert.Equal("Esegui", J("description").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub LinkMenuTieneLeCategorie()
+        Dim J = LinkInserito(Function(H) H.BarButtonItem7, "ETICHETTA", "Menu", "VALORI", "nios://{&quot;type&quot;:2,&quot;menu&quot;:[]}", "PERMESSI", "(guest)")
+        Assert.Equal(4, CInt(J("displayable")))
     End Sub
 End Class

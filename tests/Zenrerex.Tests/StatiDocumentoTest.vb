@@ -278,4 +278,47 @@ Public Class StatiDocumentoTest
         End Try
         Assert.Equal(0.5, CDbl(S.Tabella("SELECT dsq1 FROM ordini WHERE gguid='o1'").Rows(0)(0)))
     End Sub
+
+    ' A quantity typed in a card row that takes a suspended document's row, with no document focused
+    ' in the list, counts against that row.
+    <Fact>
+    Public Sub QuantitaSospesaModificataSenzaDocumentoAttuale()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "righe", "qta", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "ordini", "cliente", CDati.TipoCampo.Testo)
+        NuovaTabella(S, "righefatt", "qta", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "fatture", "cliente", CDati.TipoCampo.Testo)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""righefatt""],""DIS"":[{""TAAR"":""righefatt"",""TACONF"":""ordini"",""TARE"":""righe"",""TQTAR"":""[qta]"",""TQTRE"":""[qta]"",""CDESC"":"""",""CPCOL"":""[cliente]"",""TARC"":"""",""ARC"":"""",""ABBI"":[]}]}' WHERE tablename='fatture'", E, "T1"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("fatture", "", E)
+        Dim C As New CDocumentiSospeso With {.Dettaglio = D}
+        Dim Doc As New CDocumentiSospeso.CSospeso.DatDocumento With {.GGUID = "o1", .Sospeso = C.Sospesi.Single}
+        Doc.Righe.Add(New CDocumentiSospeso.CSospeso.DatRiga With {.GGUID = "r1", .Documento = Doc, .Qta1 = 5})
+        C.ElencoDocumenti.Add(Doc)
+        Dim Riga = D.TabelleAggiuntive("righefatt").AggiungiRiga()
+        Riga("dsc") = "{""GU"":[{""G"":""r1""}]}" : Riga("qta") = 2
+        C.ModificatoValoreTabella(D, D.TabelleAggiuntive("righefatt"), New CDati.CCampoControllo With {.NomeCampo = "qta"}, Riga)
+        Assert.Equal(2, CDbl(Newtonsoft.Json.Linq.JObject.Parse(Riga("dsc"))("GU")(0)("Q1")))
+    End Sub
+
+    ' Striking rows still shown in the second grid when no document is current (e.g. after including a
+    ' group) asks for a document instead of closing the program.
+    <Fact>
+    Public Sub DepennaRigheSenzaDocumentoAttuale()
+        Ambiente.NuovoSistema()
+        MMain.FM = New FMain
+        Dim C As New CDocumentiSospeso
+        Dim T As New DataTable
+        For Each Nome In {"gguid", "xxqtausataxx", "xxqtausabilexx"} : T.Columns.Add(Nome) : Next
+        T.Rows.Add("r1", 1, 0)
+        Using F As New Form
+            F.Controls.Add(C) : F.Show()
+            C.Griglia2.DataSource = T
+            C.SimpleButton2.PerformClick()
+            C.SimpleButton3.PerformClick()
+        End Using
+        Assert.Equal("Selezionare documento da depennare!", MMain.FM.NavButton2.Caption)
+        Assert.Equal(1, T.Rows.Count)
+    End Sub
 End Class
