@@ -570,7 +570,7 @@ Partial Friend Class CDati
             End Select
 
         Catch ex As Exception
-
+            FM.VisualizzaErrore(ex.Message)
         End Try
     End Sub
 

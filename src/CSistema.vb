@@ -312,6 +312,8 @@ Friend Class CSistema
         Dim Tab As DataTable = NT.Sistema.Tabella("SELECT username,param FROM so_localusers WHERE eli=0")
         For Each Riga As DataRow In Tab.Rows
             NU = Riga("username")
+            DIS = ""
+            ini = ""
             Dim JO As Newtonsoft.Json.Linq.JObject = Nothing
             Try
                 JO = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(Riga.Item("param"))
@@ -346,6 +348,8 @@ Friend Class CSistema
         Tab = NT.Sistema.Tabella("SELECT username,param FROM so_users WHERE eli=0")
         For Each Riga As DataRow In Tab.Rows
             NU = Riga("username")
+            DIS = ""
+            ini = ""
             Dim JO As Newtonsoft.Json.Linq.JObject = Nothing
             Try
                 JO = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Newtonsoft.Json.Linq.JObject)(Riga.Item("param"))
@@ -1262,7 +1266,7 @@ Friend Class CSistema
                     If EseguiSQL(s, errore, "194") = False Then Return False
                     Dim FG As Newtonsoft.Json.Linq.JArray = FormeGriglie(R)
                     FormeGriglie.Remove(R)
-                    FormeGriglie.Add(Rar(0) & "-" & nuovoGGUID, FG)
+                    FormeGriglie.Add(Rar(0) & "|" & nuovoGGUID, FG)
                 ElseIf FormeGriglie.ContainsKey(R) Then
                     s = "UPDATE so_gridusers SET tid=" & NT.NTID & ",ut='" & NT.CONVAP(NomeUtente) & "',[param]='" & NT.CONVAP(Newtonsoft.Json.JsonConvert.SerializeObject(FormeGriglie(R))) & "' WHERE gguid='" & Rar(1) & "'"
                     If EseguiSQL(s, errore, "197") = False Then Return False
@@ -1625,7 +1629,7 @@ Friend Class CSistema
         Next
         Dim ELO As DataTable = Me.CN.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, NomeTabella, Nothing})
         For i As Integer = 0 To ELO.Rows.Count - 1
-            If ELO.Rows(i).Item("DATA_TYPE").ToString = "3" Or ELO.Rows(i).Item("DATA_TYPE").ToString = "5" And Not ElencoCampiEffettivi.Contains(ELO.Rows(i).Item("COLUMN_NAME").ToString) Then
+            If (ELO.Rows(i).Item("DATA_TYPE").ToString = "3" Or ELO.Rows(i).Item("DATA_TYPE").ToString = "5") And Not ElencoCampiEffettivi.Contains(ELO.Rows(i).Item("COLUMN_NAME").ToString) Then
                 'Non è incluso.
                 If ELO.Rows(i).Item("DATA_TYPE").ToString = "3" Then
                     ElencoCampi.Add(New CDati.CCampo(CDati.TipoCampo.NumeroIntero, ELO.Rows(i).Item("COLUMN_NAME").ToString, ELO.Rows(i).Item("COLUMN_NAME").ToString, 100))

@@ -210,6 +210,10 @@ Partial Friend Class FCampo
                             If RAlbero("gguid") = IdAlbero Then DescrAlbero = RAlbero("nodename")
                             Alberi.Add(New Object() {RAlbero("nodename"), RAlbero("gguid")})
                         Next
+                    Else
+                        For Each L In Alberi
+                            If L(1) = IdAlbero Then DescrAlbero = L(0)
+                        Next
                     End If
 
                     Riga.Properties.Value = DescrAlbero
@@ -383,6 +387,10 @@ Partial Friend Class FCampo
                             RepC2.Items.Add(RContatori("counterlabel"))
                             If RContatori("gguid") = IdContatore Then DescrContatore = RContatori("counterlabel")
                             Contatori.Add(New Object() {RContatori("counterlabel"), RContatori("gguid")})
+                        Next
+                    Else
+                        For Each L In Contatori
+                            If L(1) = IdContatore Then DescrContatore = L(0)
                         Next
                     End If
 
@@ -1106,6 +1114,10 @@ Partial Friend Class FCampo
                             RepC2.Items.Add(RElenco("listname"))
                             If RElenco("gguid") = IdLista Then DescrLista = RElenco("listname")
                             Elenchi.Add(New Object() {RElenco("listname"), RElenco("gguid")})
+                        Next
+                    Else
+                        For Each L In Elenchi
+                            If L(1) = IdLista Then DescrLista = L(0)
                         Next
                     End If
 

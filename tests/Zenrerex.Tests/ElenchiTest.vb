@@ -205,6 +205,21 @@ Public Class ElenchiTest
         Assert.False(A.CTabella1.VistaGriglia.OptionsView.ColumnAutoWidth)
     End Sub
 
+    ' A new grid layout saved, then changed and saved again, is kept in the same row.
+    <Fact>
+    Public Sub FormaGrigliaNuovaSalvataDueVolte()
+        Dim S As CSistema = Ambiente.NuovoSistema()
+        Dim E As New CPocketSell.CErrore
+        S.FormeGriglie.Add("clienti|", New Newtonsoft.Json.Linq.JArray(1))
+        S.FormeGriglieDaSalvare.Add("clienti|")
+        Assert.True(S.SalvaSettaggi(E), E.MessaggioErrore)
+        Dim K As String = S.FormeGriglie.Keys.Single(Function(x) x.StartsWith("clienti"))
+        S.FormeGriglie(K) = New Newtonsoft.Json.Linq.JArray(2)
+        S.FormeGriglieDaSalvare.Add(K)
+        Assert.True(S.SalvaSettaggi(E), E.MessaggioErrore)
+        Assert.Equal("[2]", CStr(Righe("SELECT param FROM so_gridusers WHERE tablename='clienti'").Rows.Cast(Of DataRow).Single()(0)))
+    End Sub
+
     ' A field deleted while two sections on the same table are open leaves neither list with its column.
     <Fact>
     Public Sub CampoEliminatoSparisceDaOgniElenco()

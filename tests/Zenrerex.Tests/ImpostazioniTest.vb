@@ -261,4 +261,13 @@ Public Class ImpostazioniTest
         Assert.True(Rifiutato)
         Assert.Equal(0, S.Tabella("SELECT * FROM so_localusers WHERE username='mario'").Rows.Count)
     End Sub
+
+    ' A user without a display name, listed after one with it, is shown by their own username.
+    <Fact>
+    Public Sub UtenteSenzaNomeVisualizzatoMostraIlSuo()
+        Dim S = Sistema()
+        Assert.True(S.EseguiSQL("UPDATE so_localusers SET param='{""display_name"":""Capo""}' WHERE username='admin'", E, "T1"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO so_localusers (gguid,eli,username,param) VALUES ('zz',0,'mario','{}')", E, "T2"), E.MessaggioErrore)
+        Assert.Equal("mario", S.RecuperaNomeUtente("mario"))
+    End Sub
 End Class

@@ -258,6 +258,28 @@ Public Class StatiDocumentoTest
         Assert.Contains("""gcounter"":""" & K & """", CStr(S.Tabella("SELECT param FROM so_fields WHERE tablename='fatture' AND fieldname='numero'").Rows(0)(0)))
     End Sub
 
+    ' A list field switched to another list kind in its editor still shows the list picked.
+    <Fact>
+    Public Sub ElencoCambiatoDiGenereMostraLaLista()
+        Dim S = Ambiente.NuovoSistema()
+        Assert.True(MMain.DB.CreaTabella("clienti", S, E), E.MessaggioErrore)
+        Dim C As New CDati.CCampo(CDati.TipoCampo.Elenco, "clienti", "zona", "zona")
+        C.Parametri("glist") = MMain.DB.CreaLista(S, "Zone", E)
+        Assert.True(MMain.DB.SalvaCampo(C, S, E, False), E.MessaggioErrore)
+        Dim F = EditorCampo(S, "clienti", "zona")
+        F.TipoCampoAttuale = CDati.TipoCampo.ElencoStati
+        Assert.Equal("Zone", F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "elenco").Properties.Value)
+        F.Close()
+    End Sub
+
+    ' The numeric fields offered to a move list an integer field of the table once.
+    <Fact>
+    Public Sub CampoInteroUnaVoltaTraINumerici()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "articoli", "pezzi", CDati.TipoCampo.NumeroIntero)
+        Assert.Single(S.ElencoCampiNumerici("articoli").Where(Function(c) c.NomeCampo = "pezzi"))
+    End Sub
+
     ' A suspended document whose rows sum to a fractional quantity keeps it under a decimal-comma locale
     ' (ControllaDocumentiInSospeso, CDati.DocumentiInSospeso.vb:88).
     <Fact>
