@@ -268,6 +268,26 @@ Public Class CampiSpecialiTest
         D.FORMD.Close()
     End Sub
 
+    ' A file that is not a picture, loaded as a row's image, says why it was not loaded.
+    <Fact>
+    Public Sub FileNonImmagineNellaRigaMostraLErrore()
+        Dim S = Ambiente.NuovoSistema()
+        Dim Righe = Tabella(S, "foto", CDati.TipoCampo.Immagine)
+        Dim T As CTabella = Nothing
+        Dim D = SchedaConRigaSalvata(S, Righe, T)
+        Dim Griglia = Discendenti(T).OfType(Of DataGridView).First
+        Griglia.CurrentCell = Griglia.Rows(0).Cells(Griglia.Columns.Cast(Of DataGridViewColumn).First(Function(C) C.DataPropertyName = "thumb_foto").Index)
+        Dim B = MMain.FM.AggiungiVocePopMenu("", {"CARICAIM", T.VistaGriglia, T.VistaGriglia.FocusedColumn.Tag}, Nothing, False)
+        AddHandler B.ItemClick, AddressOf MMain.DB.PremoBottonePOPDaGriglia
+        Dim Foto = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".png")
+        File.WriteAllText(Foto, "non una foto")
+        RispondiFile(Foto)
+        MMain.FM.NavButton2.Caption = ""
+        B.PerformClick()
+        Assert.NotEqual("", MMain.FM.NavButton2.Caption)
+        D.FORMD.Close()
+    End Sub
+
     ''' <summary>The link the HTML editor's link button L writes from a link dialog filled with Valori (key, value...), read back as its click reads it.</summary>
     Private Function LinkInserito(L As Func(Of FHtml, DevExpress.XtraBars.BarButtonItem), ParamArray Valori() As String) As Newtonsoft.Json.Linq.JObject
         Ambiente.NuovoSistema()
