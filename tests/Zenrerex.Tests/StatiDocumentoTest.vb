@@ -267,7 +267,7 @@ Public Class StatiDocumentoTest
         C.Parametri("glist") = MMain.DB.CreaLista(S, "Zone", E)
         Assert.True(MMain.DB.SalvaCampo(C, S, E, False), E.MessaggioErrore)
         Dim F = EditorCampo(S, "clienti", "zona")
-        F.TipoCampoAttuale = CDati.TipoCampo.ElencoStati
+        F.TipoCampoAttuale = CDati.TipoCampo.ElencoCheck
         Assert.Equal("Zone", F.category1.ChildRows.OfType(Of EditorRow).First(Function(r) r.Tag = "elenco").Properties.Value)
         F.Close()
     End Sub
