@@ -191,6 +191,7 @@ Friend Class CEDettaglio
                             PrimaRiga = False
                         Else
                             Dim indice As Integer = tabx.LA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+                            tabx.LA.RowCount = indice + 1
                             rigax = CreaRiga(tabx, indice, Errore)
                             If IsNothing(rigax) Then
                                 FM.VisualizzaErrore(Errore.MessaggioErrore)
@@ -1617,17 +1618,15 @@ Friend Class CEDettaglio
 
             Cella.TabPadre.LA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
 
-            Cella.TabPadre.LA.RowCount = Cella.LAPadre.RowCount + 1
+            Cella.TabPadre.LA.RowCount = Cella.TabPadre.Righe.Count + 1
             If IsNothing(CreaRiga(Cella.TabPadre, rigaseleziona + 1, Errore)) Then
                 FM.VisualizzaErrore(Errore.MessaggioErrore)
             End If
-            For i = 0 To Cella.TabPadre.LA.RowCount - 1
-                Dim OK As System.Windows.Forms.Control = Cella.TabPadre.LA.GetControlFromPosition(0, i)
-                If Not IsNothing(OK) Then
-                    DirectCast(OK, CERiga).IndiceRiga = i
-                    Cella.TabPadre.LA.SetRow(OK, i)
-                    DirectCast(OK, CERiga).Allinea()
-                End If
+            For i = 0 To Cella.TabPadre.Righe.Count - 1
+                Dim OK As CERiga = Cella.TabPadre.Righe(i)
+                OK.IndiceRiga = i
+                Cella.TabPadre.LA.SetRow(OK, i)
+                OK.Allinea()
             Next
             _MODATT = True
             Exit Sub
@@ -1724,14 +1723,11 @@ Friend Class CEDettaglio
             ncolonna.TabPadre = Cella.TabPadre
             ncolonna.LAPadre.Controls.Add(ncolonna, Cella.IndiceColonna + 1, 0)
             ncolonna.Dock = DockStyle.Fill
-            Cella.Riga.Celle.Add(ncolonna)
+            Cella.Riga.Celle.Insert(Cella.IndiceColonna + 1, ncolonna)
 
-            For i = 0 To Cella.Riga.LA.ColumnCount - 1
-                Dim O As System.Windows.Forms.Control = Cella.Riga.LA.GetControlFromPosition(i, 0)
-                If Not IsNothing(O) Then
-                    DirectCast(O, CECella).IndiceColonna = i
-                    Cella.Riga.LA.SetColumn(O, i)
-                End If
+            For i = 0 To Cella.Riga.Celle.Count - 1
+                Cella.Riga.Celle(i).IndiceColonna = i
+                Cella.Riga.LA.SetColumn(Cella.Riga.Celle(i), i)
             Next
             ncolonna.Riga.Allinea()
             Return ncolonna
@@ -1754,7 +1750,7 @@ Friend Class CEDettaglio
             nuovariga.IndiceRiga = IndiceRiga
             nuovariga.TABPadre = Tab
             nuovariga.Inizializza()
-            Tab.Righe.Add(nuovariga)
+            Tab.Righe.Insert(IndiceRiga, nuovariga)
             Tab.LA.Controls.Add(nuovariga, 0, IndiceRiga)
             nuovariga.Dock = DockStyle.Fill
             Return nuovariga
@@ -2059,6 +2055,9 @@ Friend Class CEDettaglio
                     Try
                         RIGHE.Add(EstraiRiga(riga))
                     Catch ex1 As Exception
+                        errore.CodiceErrore = "E085"
+                        errore.MessaggioErrore = ex1.Message
+                        Return Nothing
                     End Try
                 Next
                 TABELLA.Add("R", RIGHE)

@@ -245,3 +245,77 @@ Partial Public Class DisegnoSchedaTest
         Assert.DoesNotContain("ordini", CStr(S.Tabella("SELECT schemetable FROM so_schemes").Rows(0)(0)))
     End Sub
 End Class
+Partial Public Class DisegnoSchedaTest
+    ' The fields of each cell of the saved rows of the first tab (so_schemes.schemetable), one string per row, cells by ",".
+    Private Shared Function RigheSalvate(S As CSistema) As String()
+        Dim Schema As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(CStr(S.Tabella("SELECT schemetable FROM so_schemes").Rows(0)(0)))
+        Return Schema("TAB")(0)("R").Select(Function(r) String.Join(",", r("C").Select(Function(c) String.Join("+", c("CA").Select(Function(x) x("NC").ToString))))).ToArray
+    End Function
+
+    ' A column added (AGGIUNGICOLONNA_CELLA) next to a cell that is not the last one goes right after it,
+    ' and the cell that was after it is saved one place further on.
+    <Fact>
+    Public Sub ColonnaAccantoACellaNonUltima()
+        Dim S As CSistema = Tabella("clienti", "nome", "citta")
+        Dim E As New CPocketSell.CErrore
+        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGICOLONNA_CELLA", Cella)
+            Scegli("nomecampo", "citta")
+            Voce(AddressOf D.PremoBottonePOP, "INSERISCICAMPO_CELLA", Cella.Riga.Celle(1))
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGICOLONNA_CELLA", Cella)
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Assert.Equal({",,citta"}, RigheSalvate(S))
+    End Sub
+
+    ' Rows added (AGGIUNGIRIGA_CELLA) under the first row of a tab that already has several rows go right under it;
+    ' the first row then deleted (ELIMINARIGA_CELLA), the other two are saved in their order.
+    <Fact>
+    Public Sub RigaAggiuntaInTabConPiuRighe()
+        Dim S As CSistema = Tabella("clienti", "nome", "citta")
+        Dim E As New CPocketSell.CErrore
+        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+            Scegli("nomecampo", "citta")
+            Voce(AddressOf D.PremoBottonePOP, "INSERISCICAMPO_CELLA", Cella.TabPadre.Righe(1).Celle(0))
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+            Voce(AddressOf D.PremoBottonePOP, "ELIMINARIGA_CELLA", Cella)
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Assert.Equal({"", "citta"}, RigheSalvate(S))
+    End Sub
+
+    ' A saved schema with three rows in its tab reopened (GGUIDSchema) and its first row deleted is saved with the other two.
+    <Fact>
+    Public Sub RigaEliminataInSchemaRiaperto()
+        Dim S As CSistema = Tabella("clienti", "nome")
+        Dim E As New CPocketSell.CErrore
+        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Dim G As String = D.GGUIDSchema
+        D = New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            D.GGUIDSchema = G
+            Voce(AddressOf D.PremoBottonePOP, "ELIMINARIGA_CELLA", Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing))
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Assert.Equal(2, RigheSalvate(S).Length)
+    End Sub
+End Class
