@@ -104,9 +104,14 @@ Partial Class CEditorVista
                     ' {"A":{"gguid":"g1","fname":"","fvalue":"","fname2":"","fvalue2":""},"B":{"gguid":"g7","fname":"gguidp","fvalue":"g1","fname2":"","fvalue2":""}}.
                     Dim Traccia As Dictionary(Of String, Dictionary(Of String, String)) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Dictionary(Of String, String)))(riga.Item("xxxxx_traccia_record"))
                     ' A missing table means CreaRigaDato put only a later child record in this
-                    ' row. The first row has no row above it and is skipped.
+                    ' row, or that a parent table had no record here, so the table was never
+                    ' read for this row. The first row has no row above it and is skipped.
                     If Not Traccia.ContainsKey(tabella) AndAlso Not IsNothing(rigap) Then
                         Dim TracciaP As Dictionary(Of String, Dictionary(Of String, String)) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Dictionary(Of String, String)))(rigap.Item("xxxxx_traccia_record"))
+                        ' The row above lacks the table too when its parent table had no record
+                        ' there either. There is nothing to copy, and rigap lacking it serves the
+                        ' next row as well.
+                        If Not TracciaP.ContainsKey(tabella) Then Continue For
                         ' This reads the entry for the table from the row above. Rows are walked
                         ' top to bottom, so a row filled on this pass serves the row after it.
                         Dim gguid As String = TracciaP(tabella)("gguid")
@@ -842,7 +847,7 @@ Partial Class CEditorVista
                         MMain.FM.VisualizzaErrore(MMain.NT.TR("SELECTNODETODELETE"))
                         Exit Sub
                     End If
-                    Albero.Nodes.Remove(NodoAttuale)
+                    If IsNothing(NodoAttuale.ParentNode) Then Albero.Nodes.Remove(NodoAttuale) Else NodoAttuale.ParentNode.Nodes.Remove(NodoAttuale)
                     ' The removed node must not stay selected, or the next add would go under it.
                     NodoAttuale = Nothing
                     CreaVista()

@@ -230,6 +230,56 @@ Public Class AlberiTest
         End Try
     End Sub
 
+    ' A view of customers, their orders and the orders' lines: a child table selected in the tree and
+    ' removed is gone from under its parent, and from the view's tables.
+    <Fact>
+    Public Sub TabellaFigliaRimossaDallaVista()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E) AndAlso MMain.DB.CreaTabella("righe", S, E), E.MessaggioErrore)
+        Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[],""tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[" &
+            "{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[{""gguid"":""n3"",""tname"":""righe"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}]}"
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            Dim V = ApriVista(S, E)
+            V.VistaEditazione = True : Application.DoEvents()
+            V.Albero.FocusedNode = V.Albero.Nodes(0).Nodes(0)
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(V.Albero, {EventArgs.Empty})
+            Premi(V.Albero, 2)
+            Assert.Empty(V.Albero.Nodes(0).Nodes)
+            Assert.Equal({"clienti"}, V.ElencoTabelle)
+        Finally
+            MMain.FM.Dispose()
+        End Try
+    End Sub
+
+    ' A view of customers, their orders and the orders' lines, where two customers in a row have no
+    ' orders: the rows are loaded with no error.
+    <Fact>
+    Public Sub ClientiSenzaOrdiniInFilaNellaVista()
+        Dim S = Sistema()
+        Assert.True(MMain.DB.CreaTabella("ordini", S, E) AndAlso MMain.DB.CreaTabella("righe", S, E), E.MessaggioErrore)
+        For Each Q In {"INSERT INTO clienti (gguid,nome,ind) VALUES ('c1','Rossi',1)", "INSERT INTO clienti (gguid,nome,ind) VALUES ('c2','Verdi',2)"}
+            Assert.True(S.EseguiSQL(Q, E, "T1", False), E.MessaggioErrore)
+        Next
+        Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[{""gguid"":""a"",""tablename"":""clienti"",""fieldname"":""nome"",""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}],""tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[" &
+            "{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[{""gguid"":""n3"",""tname"":""righe"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}]}"
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+        Try
+            MMain.FM.NavButton2.Caption = ""
+            Dim V = ApriVista(S, E)
+            Assert.Equal({"Rossi", "Verdi"}, V.CTabella3.TabellaDati.Rows.Cast(Of DataRow).Select(Function(r) r("clienti.nome").ToString).ToArray())
+            Assert.Equal("", MMain.FM.NavButton2.Caption)
+        Finally
+            MMain.FM.Dispose()
+        End Try
+    End Sub
+
     ' A condition on a date field of a view's table: "equal" to a day, then "between" two days written
     ' with a comma, each keeps only the customers of those days.
     <Fact>
