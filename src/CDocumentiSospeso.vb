@@ -349,7 +349,7 @@ Partial Friend Class CDocumentiSospeso
             End If
 
         Catch ex As Exception
-
+            VisualizzaErrore(ex.Message)
         End Try
     End Sub
     Private Function AggiungiDocumento(Sospeso As CSospeso, NomeTabella As String, tabelladb As CDati.CTabellaDB, Riga As DataRow) As CSospeso.DatDocumento

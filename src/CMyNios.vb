@@ -270,7 +270,7 @@ Partial Friend Class CMyNios
 
                     Dim Opzioni = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(reader.ReadToEnd)
 
-                    If MMain.NT.CBOX(MMain.NT.TR(""), FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.No Then
+                    If MMain.NT.CBOX(MMain.NT.TR("CONVERTCLOUDQUEST"), FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.No Then
                         errore.CodiceErrore = ""
                         Return False
                     End If

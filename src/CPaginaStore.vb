@@ -504,7 +504,7 @@ Partial Class CPaginaStore
 
                     Dim DatiCloud As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(Lettore.ReadToEnd)
 
-                    If MMain.NT.CBOX(MMain.NT.TR(""), FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.No Then
+                    If MMain.NT.CBOX(MMain.NT.TR("CONVERTCLOUDQUEST"), FMessaggio.TipoPulsanti.SINO, FMessaggio.TipoIcona.Domanda, "OK") = FMessaggio.TipoMessaggio.No Then
                         errore.CodiceErrore = ""
                         Return False
                     End If

@@ -309,4 +309,23 @@ Public Class AcquistoTest
         Negozio.PremoBottonePOP(B, New DevExpress.XtraBars.ItemClickEventArgs(B))
         Assert.Equal(MMain.NT.TR("PACKMYNIOSINSTALLCOR"), MMain.FM.NavButton2.Caption)
     End Sub
+
+    ''' <summary>A cloud conversion package the store page installs asks its question with a text; answered No, the database stays local.</summary>
+    <Fact>
+    Public Sub NegozioConversioneCloudChiedeConUnTesto()
+        Dim S = Principale()
+        Dim Pacchetto = Path.GetTempFileName : File.WriteAllText(Pacchetto, "{""matricola"":"""",""label"":""cloud"",""cloud_db_name"":""c1""}")
+        Dim T As New DataTable
+        T.Columns.Add("url", GetType(String)) : T.Columns.Add("type", GetType(Integer)) : T.Columns.Add("installed", GetType(Integer)) : T.Columns.Add("gguid", GetType(String))
+        Dim Riga = T.Rows.Add(New Uri(Pacchetto).AbsoluteUri, 9, 0, "c1")
+        Dim Testo As String = Nothing
+        Rispondi(Of FMessaggio)(Sub(M)
+                                    Testo = M.Label1.Text
+                                    M.Valore = FMessaggio.TipoMessaggio.No
+                                End Sub)
+        Dim E As New CPocketSell.CErrore
+        Assert.False(New CPaginaStore().ScaricaEInstallaPacchetto(Nothing, Riga, E))
+        Assert.False(String.IsNullOrEmpty(Testo))
+        Assert.False(S.Cloud)
+    End Sub
 End Class

@@ -343,4 +343,27 @@ Public Class StatiDocumentoTest
         Assert.Equal("Selezionare documento da depennare!", MMain.FM.NavButton2.Caption)
         Assert.Equal(1, T.Rows.Count)
     End Sub
+
+    ' Suspended documents whose rows are in the table they are looked up in (a row with a parent is a
+    ' line of that parent): a row that cannot be added to its document is not left out in silence,
+    ' the error naming the missing quantity column shows.
+    <Fact>
+    Public Sub RigaSospesaNonAggiuntaMostraLErrore()
+        Dim S = Ambiente.NuovoSistema()
+        NuovaTabella(S, "ordini", "numero", CDati.TipoCampo.Testo)
+        NuovaTabella(S, "righe", "cliente", CDati.TipoCampo.Testo, "qta", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "righefatt", "qta", CDati.TipoCampo.NumeroVirgola)
+        NuovaTabella(S, "fatture", "cliente", CDati.TipoCampo.Testo)
+        Assert.True(S.EseguiSQL("UPDATE so_tables SET param='{""additionals_tables"":[""righefatt""],""DIS"":[{""TAAR"":""righefatt"",""TACONF"":""righe"",""CPCONF"":""[cliente]"",""TARE"":""righe"",""TQTAR"":""[qta]"",""TQTRE"":""[qta]"",""CDESC"":"""",""CPCOL"":""[cliente]"",""TARC"":"""",""ARC"":"""",""ABBI"":[],""SQL"":""""}]}' WHERE tablename='fatture'", E, "T1"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO ordini (gguid,numero) VALUES ('o1','1')", E, "T2"), E.MessaggioErrore)
+        Assert.True(S.EseguiSQL("INSERT INTO righe (gguid,gguidp,tap,cliente,qta) VALUES ('r1','o1','ordini','Rossi',5)", E, "T3"), E.MessaggioErrore)
+        Assert.True(MMain.DB.CaricaTabelleBase(S, E), E.MessaggioErrore)
+        MMain.FM = New FMain
+        Dim D As CDettaglioMobile = MMain.FM.CaricaDettaglioMobile("fatture", "", E)
+        Dim C As New CDocumentiSospeso With {.Dettaglio = D}
+        MMain.FM.NavButton2.Caption = ""
+        C.ValoreCambiato(New CDati.CCampoControllo With {.NomeCampo = "cliente", .ValoreCampo = "Rossi"}, True)
+        Assert.Equal("o1", C.ElencoDocumenti.Single.GGUID)
+        Assert.Contains("qta", MMain.FM.NavButton2.Caption)
+    End Sub
 End Class
