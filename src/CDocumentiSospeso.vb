@@ -257,7 +257,7 @@ Partial Friend Class CDocumentiSospeso
                                         For Each ET In TabDB.CampiEtichetta
                                             SCampi = SCampi & NT.NPAR(ET) & ","
                                         Next
-                                        SQL = "SELECT " & SCampi & "gguid,gguidp,tap,dsc,dsp,dsq1,dsq2 FROM " & Elemento.OggettoBase("TACONF").ToString & " WHERE " & Elemento.OggettoBase("CPCONF").ToString & "='" & NT.CONVAP(Campo.ValoreCampo) & "' AND eli=0 and arc=0 and arc<9000 and (dsq" & Elemento.LivelloQta.ToString & " < " & NT.NPAR(Elemento.OggettoBase("TQTRE").ToString & " OR dsq" & Elemento.LivelloQta.ToString & "=0)")
+                                        SQL = "SELECT * FROM " & Elemento.OggettoBase("TACONF").ToString & " WHERE " & Elemento.OggettoBase("CPCONF").ToString & "='" & NT.CONVAP(Campo.ValoreCampo) & "' AND eli=0 and arc=0 and arc<9000 and (dsq" & Elemento.LivelloQta.ToString & " < " & NT.NPAR(Elemento.OggettoBase("TQTRE").ToString & " OR dsq" & Elemento.LivelloQta.ToString & "=0)")
                                         If Not Elemento.OggettoBase("SQL").ToString = "" Then
                                             SQL = SQL & " AND (" & Elemento.OggettoBase("SQL").ToString & ") order by ind"
                                         Else

@@ -345,10 +345,9 @@ Public Class StatiDocumentoTest
     End Sub
 
     ' Suspended documents whose rows are in the table they are looked up in (a row with a parent is a
-    ' line of that parent): a row that cannot be added to its document is not left out in silence,
-    ' the error naming the missing quantity column shows.
+    ' line of that parent): the row is read with all its columns and added to its document.
     <Fact>
-    Public Sub RigaSospesaNonAggiuntaMostraLErrore()
+    Public Sub RigaSospesaNellaStessaTabellaAggiuntaAlDocumento()
         Dim S = Ambiente.NuovoSistema()
         NuovaTabella(S, "ordini", "numero", CDati.TipoCampo.Testo)
         NuovaTabella(S, "righe", "cliente", CDati.TipoCampo.Testo, "qta", CDati.TipoCampo.NumeroVirgola)
@@ -364,6 +363,7 @@ Public Class StatiDocumentoTest
         MMain.FM.NavButton2.Caption = ""
         C.ValoreCambiato(New CDati.CCampoControllo With {.NomeCampo = "cliente", .ValoreCampo = "Rossi"}, True)
         Assert.Equal("o1", C.ElencoDocumenti.Single.GGUID)
-        Assert.Contains("qta", MMain.FM.NavButton2.Caption)
+        Assert.Equal(5, C.ElencoDocumenti.Single.Righe.Single.Qta1)
+        Assert.Equal("", MMain.FM.NavButton2.Caption)
     End Sub
 End Class
