@@ -841,7 +841,7 @@ Partial Friend Class FCampo
                         RepL.Properties.RowEdit = Rep
                     End If
 
-                    RepL.Properties.Value = 1
+                    RepL.Properties.Value = True
                     category1.ChildRows.Add(RepL)
                     ParametriCampo.Add(RepL)
 

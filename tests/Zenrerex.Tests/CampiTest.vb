@@ -138,6 +138,18 @@ Public Class CampiTest
         D.FORMD.Close()
     End Sub
 
+    ''' <summary>Options › Fields › "+", type changed to sub-table: the new field's "free text" row shows ticked.</summary>
+    <Fact>
+    Public Sub CampoSottoTabellaNuovoConTestoLiberoSpuntato()
+        Dim S = Ambiente.NuovoSistema()
+        Dim F As New FCampo With {.NomeTabella = NuovaTabella(S, "ordini")}
+        F.Show()
+        F.TipoCampoAttuale = CDati.TipoCampo.SottoTabella
+        Dim Riga = F.category1.ChildRows.OfType(Of DevExpress.XtraVerticalGrid.Rows.EditorRow).Single(Function(R) R.Tag = "txt")
+        Assert.Equal(CType(Riga.Properties.RowEdit, DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit).ValueChecked, Riga.Properties.Value)
+        F.Close()
+    End Sub
+
     <Fact>
     Public Sub NotaConfermataDalPopup()
         Dim S = Ambiente.NuovoSistema()
