@@ -108,6 +108,14 @@ Public Class AlberiTest
     End Sub
 
     ''' <summary>The view editor of the section "Vista" opened from the menu.</summary>
+    ' A menu section of type Vista with the views in Param, shown in the main window of a local account.
+    Private Sub SezioneVista(S As CSistema, Param As String)
+        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Param & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
+        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
+        MMain.NT.AccountAttuale = "locale"
+        MMain.FM.Show()
+    End Sub
+
     Private Shared Function ApriVista(S As CSistema, E As CPocketSell.CErrore) As CEditorVista
         Assert.True(MMain.DB.CaricaTabelleBase(S, E) AndAlso MMain.FM.GeneraMenu(True, E), E.MessaggioErrore)
         MMain.FM.SelezioneVoceMenu(MMain.FM.VociMenu.First(Function(v) v.Etichetta = "Vista"))
@@ -121,10 +129,7 @@ Public Class AlberiTest
     Public Sub VistaConLeSueTabelle()
         Dim S = Sistema()
         Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", E, "T1", False), E.MessaggioErrore)
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','{}','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, "{}")
         Try
             Dim V = ApriVista(S, E)
             Dim T As New Timer With {.Interval = 200}
@@ -164,10 +169,7 @@ Public Class AlberiTest
         Dim Campo = Function(T As String, C As String) "{""gguid"":""" & C & """,""tablename"":""" & T & """,""fieldname"":""" & C & """,""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}"
         Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[" & Campo("clienti", "nome") & "," & Campo("ordini", "articolo") & "]," &
             """tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}"
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, Viste)
         Try
             Dim V = ApriVista(S, E)
             Dim Righe = V.CTabella3.TabellaDati.Rows
@@ -188,10 +190,7 @@ Public Class AlberiTest
         Assert.True(MMain.DB.CreaTabella("ordini", S, E), E.MessaggioErrore)
         Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[],""tables"":[" &
             "{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[]},{""gguid"":""n2"",""tname"":""ordini"",""fname"":"""",""fvalue"":"""",""snodes"":[]}]}]}"
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, Viste)
         Try
             Dim V = ApriVista(S, E)
             V.VistaEditazione = True : Application.DoEvents()
@@ -218,10 +217,7 @@ Public Class AlberiTest
         Assert.True(S.EseguiSQL("INSERT INTO clienti (gguid,nome) VALUES ('c1','Rossi')", E, "T1", False), E.MessaggioErrore)
         Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Clienti"",""default"":true,""fields"":[{""gguid"":""a"",""tablename"":""clienti"",""fieldname"":""nome"",""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}]," &
             """tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguid_cliente"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}"
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, Viste)
         Try
             ApriVista(S, E)
             Assert.Contains("cliente", MMain.FM.NavButton2.Caption)
@@ -238,10 +234,7 @@ Public Class AlberiTest
         Assert.True(MMain.DB.CreaTabella("ordini", S, E) AndAlso MMain.DB.CreaTabella("righe", S, E), E.MessaggioErrore)
         Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[],""tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[" &
             "{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[{""gguid"":""n3"",""tname"":""righe"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}]}"
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, Viste)
         Try
             Dim V = ApriVista(S, E)
             V.VistaEditazione = True : Application.DoEvents()
@@ -266,10 +259,7 @@ Public Class AlberiTest
         Next
         Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Ordini"",""default"":true,""fields"":[{""gguid"":""a"",""tablename"":""clienti"",""fieldname"":""nome"",""sel"":true,""cond"":"""",""tfield"":0,""tcond"":0}],""tables"":[{""gguid"":""n1"",""tname"":""clienti"",""fname"":"""",""fvalue"":"""",""snodes"":[" &
             "{""gguid"":""n2"",""tname"":""ordini"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[{""gguid"":""n3"",""tname"":""righe"",""fname"":""gguidp"",""fvalue"":""gguid"",""snodes"":[]}]}]}]}]}"
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','" & Viste & "','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, Viste)
         Try
             MMain.FM.NavButton2.Caption = ""
             Dim V = ApriVista(S, E)
@@ -289,10 +279,7 @@ Public Class AlberiTest
         For Each Q In {"INSERT INTO clienti (gguid,nome,nato,ind) VALUES ('c1','Rossi','2026-03-01 00:00:00',1)", "INSERT INTO clienti (gguid,nome,nato,ind) VALUES ('c2','Verdi','2026-05-01 00:00:00',2)", "INSERT INTO clienti (gguid,nome,nato,ind) VALUES ('c3','Bianchi','2026-09-01 00:00:00',3)"}
             Assert.True(S.EseguiSQL(Q, E, "T1", False), E.MessaggioErrore)
         Next
-        Assert.True(S.EseguiSQL("INSERT INTO so_forms (gguid,tid,ind,displayable,clienttype,tablename,param,formlabel,formtype,formgroup,formicon,barbutton) VALUES ('sezione-vista',1,1,'7',31,'','{}','Vista'," & CInt(CDati.TipoModulo.Vista) & ",'',0,0)", E, "T1", False), E.MessaggioErrore)
-        MMain.NT.AccountMCP("locale") = New CPocketSell.CSettaggi With {.NomeAccount = "locale"}
-        MMain.NT.AccountAttuale = "locale"
-        MMain.FM.Show()
+        SezioneVista(S, "{}")
         Try
             For Each Caso In {({"2026-05-01", "1"}, {"Verdi"}), ({"2026-02-01,2026-06-01", "7"}, {"Rossi", "Verdi"})}
                 Dim Viste As String = "{""VIEWS"":[{""gguid"":""v1"",""title"":""Clienti"",""default"":true,""fields"":[" &

@@ -246,6 +246,19 @@ Partial Public Class DisegnoSchedaTest
     End Sub
 End Class
 Partial Public Class DisegnoSchedaTest
+    ' A new desktop layout "A" of clienti in a form: Azioni get it and the first cell of its first tab, then it is saved.
+    Private Shared Function Disegna(Azioni As Action(Of CEDettaglio, CECella)) As CEDettaglio
+        Dim E As New CPocketSell.CErrore
+        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Using F As New Form
+            F.Controls.Add(D)
+            F.Show()
+            Azioni(D, Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing))
+            Assert.True(D.Salva(E), E.MessaggioErrore)
+        End Using
+        Return D
+    End Function
+
     ' The fields of each cell of the saved rows of the first tab (so_schemes.schemetable), one string per row, cells by ",".
     Private Shared Function RigheSalvate(S As CSistema) As String()
         Dim Schema As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(CStr(S.Tabella("SELECT schemetable FROM so_schemes").Rows(0)(0)))
@@ -257,18 +270,12 @@ Partial Public Class DisegnoSchedaTest
     <Fact>
     Public Sub ColonnaAccantoACellaNonUltima()
         Dim S As CSistema = Tabella("clienti", "nome", "citta")
-        Dim E As New CPocketSell.CErrore
-        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
-        Using F As New Form
-            F.Controls.Add(D)
-            F.Show()
-            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
-            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGICOLONNA_CELLA", Cella)
-            Scegli("nomecampo", "citta")
-            Voce(AddressOf D.PremoBottonePOP, "INSERISCICAMPO_CELLA", Cella.Riga.Celle(1))
-            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGICOLONNA_CELLA", Cella)
-            Assert.True(D.Salva(E), E.MessaggioErrore)
-        End Using
+        Disegna(Sub(D, Cella)
+                    Voce(AddressOf D.PremoBottonePOP, "AGGIUNGICOLONNA_CELLA", Cella)
+                    Scegli("nomecampo", "citta")
+                    Voce(AddressOf D.PremoBottonePOP, "INSERISCICAMPO_CELLA", Cella.Riga.Celle(1))
+                    Voce(AddressOf D.PremoBottonePOP, "AGGIUNGICOLONNA_CELLA", Cella)
+                End Sub)
         Assert.Equal({",,citta"}, RigheSalvate(S))
     End Sub
 
@@ -277,19 +284,13 @@ Partial Public Class DisegnoSchedaTest
     <Fact>
     Public Sub RigaAggiuntaInTabConPiuRighe()
         Dim S As CSistema = Tabella("clienti", "nome", "citta")
-        Dim E As New CPocketSell.CErrore
-        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
-        Using F As New Form
-            F.Controls.Add(D)
-            F.Show()
-            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
-            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
-            Scegli("nomecampo", "citta")
-            Voce(AddressOf D.PremoBottonePOP, "INSERISCICAMPO_CELLA", Cella.TabPadre.Righe(1).Celle(0))
-            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
-            Voce(AddressOf D.PremoBottonePOP, "ELIMINARIGA_CELLA", Cella)
-            Assert.True(D.Salva(E), E.MessaggioErrore)
-        End Using
+        Disegna(Sub(D, Cella)
+                    Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+                    Scegli("nomecampo", "citta")
+                    Voce(AddressOf D.PremoBottonePOP, "INSERISCICAMPO_CELLA", Cella.TabPadre.Righe(1).Celle(0))
+                    Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+                    Voce(AddressOf D.PremoBottonePOP, "ELIMINARIGA_CELLA", Cella)
+                End Sub)
         Assert.Equal({"", "citta"}, RigheSalvate(S))
     End Sub
 
@@ -298,17 +299,11 @@ Partial Public Class DisegnoSchedaTest
     Public Sub RigaEliminataInSchemaRiaperto()
         Dim S As CSistema = Tabella("clienti", "nome")
         Dim E As New CPocketSell.CErrore
-        Dim D As New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
-        Using F As New Form
-            F.Controls.Add(D)
-            F.Show()
-            Dim Cella As CECella = Celle(D).First(Function(c) c.Riga.TABPadre IsNot Nothing)
-            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
-            Voce(AddressOf D.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
-            Assert.True(D.Salva(E), E.MessaggioErrore)
-        End Using
-        Dim G As String = D.GGUIDSchema
-        D = New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
+        Dim G As String = Disegna(Sub(Nuovo, Cella)
+                                      Voce(AddressOf Nuovo.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+                                      Voce(AddressOf Nuovo.PremoBottonePOP, "AGGIUNGIRIGA_CELLA", Cella)
+                                  End Sub).GGUIDSchema
+        Dim D = New CEDettaglio With {.NomeTabella = "clienti", .NomeSchema = "A"}
         Using F As New Form
             F.Controls.Add(D)
             F.Show()
